@@ -54,6 +54,9 @@ Public Class clsCom
         FULL_O2_PDIFF = &H40s
         FULL_O2 = &H41s
         FULL = &H42s
+        SensorsZeroingBestMethod = &H43
+        SensorsZeroingAverage = &H44
+        Valve1 = &H45
     End Enum
 #Region "old enums"
     ''' <summary>
@@ -69,6 +72,9 @@ Public Class clsCom
         CS5_GS_NDR
         CS6_GS_PDR
         CS7_GS_PVH
+        usb_mstp = 8
+        TR_ONLY_RS232 = 9
+        PARALLEL = 10
     End Enum
 
     Public Enum MemType As Byte
@@ -160,6 +166,11 @@ Public Class clsCom
         DTA
         SerialEE
         FlashRangesTable = 33
+        EE_MEM = 40
+        I2C = 41
+        Info = 42
+        SMCU = 43
+        CPU = 44
     End Enum
 
 #End Region
@@ -2363,7 +2374,7 @@ Public Class clsCom
     ''' page is split into low and high bytes, for example 268 gives 12 and 1. The reply is returned
     ''' raw: 9 bytes on the CPU route, 7 bytes otherwise, with every field two positions earlier.
     ''' </summary>
-    Public Function ReadMemory_EE(ByVal sensorNo As Byte, ByVal page As Integer, ByVal memType As Sensor_MemType,
+    Public Function ReadMemory_EE(ByVal sensorNo As Integer, ByVal page As Integer, ByVal memType As Sensor_MemType,
                                   Optional ByVal route As TRANSMISSION_ROUTE = TRANSMISSION_ROUTE.CS3_IR_CPU,
                                   Optional ByVal waitForResponse As Boolean = True, Optional ByVal dlgAnswer As WaitCallback = Nothing) As Array  ''
         Dim arrOrder() As Byte
@@ -2454,7 +2465,7 @@ Public Class clsCom
     End Function
 
     ''' <summary>Zapisuje na podana stronę wirtualnego EEPROM 2 bajty</summary>
-    Public Function Save2BToEE(ByVal sensorNo As Byte, ByVal page As Integer, ByVal shift As Byte, ByVal data_1 As Byte, ByVal data_2 As Byte,
+    Public Function Save2BToEE(ByVal sensorNo As Integer, ByVal page As Integer, ByVal shift As Byte, ByVal data_1 As Byte, ByVal data_2 As Byte,
                               Optional ByVal waitForResponse As Boolean = True, Optional ByVal dlgAnswer As WaitCallback = Nothing) As Boolean
         ' Success needs the two written bytes echoed back: at positions 4 and 5 of a 7-byte reply,
         ' or 6 and 7 of a 9-byte reply.

@@ -666,7 +666,7 @@ Partial Friend Class clsDataBase
                         "''")
         '----------------Printing templates----------------
         'Schema
-        CheckRecordExists(TableName.Files, "I_NAME = 'Schema'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Schema'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Schema', " & _
                         "'" & strData_Templates_Path & "prnTemplate.xsd', " & _
@@ -674,7 +674,7 @@ Partial Friend Class clsDataBase
                         "'Scheme for XML templates files.', " & _
                         "0")
         'Person
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default person'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default person'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default person', " & _
                         "'" & strData_Templates_Path & "tmplPerson.xml', " & _
@@ -682,7 +682,7 @@ Partial Friend Class clsDataBase
                         "'Default person`s data printing template.', " & _
                         "0")
         'PrtScr
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default PrtScr'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default PrtScr'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default PrtScr', " & _
                         "'" & strData_Templates_Path & "tmplPrintScr.xml', " & _
@@ -690,7 +690,7 @@ Partial Friend Class clsDataBase
                         "'Default print screen printing template.', " & _
                         "0")
         'Object
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default object'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default object'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default object', " & _
                         "'" & strData_Templates_Path & "tmplObject.xml', " & _
@@ -698,7 +698,7 @@ Partial Friend Class clsDataBase
                         "'Default working object`s data printing template.', " & _
                         "0")
         'Image
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default image'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default image'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default image', " & _
                         "'" & strData_Templates_Path & "tmplImage.xml', " & _
@@ -706,7 +706,7 @@ Partial Friend Class clsDataBase
                         "'Default template for images printing.', " & _
                         "0")
         'Results
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default results'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default results'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default results', " & _
                         "'" & strData_Templates_Path & "tmplResults.xml', " & _
@@ -714,7 +714,7 @@ Partial Friend Class clsDataBase
                         "'Default results printing template.', " & _
                         "0")
         'Fuel
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default fuel'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default fuel'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default fuel', " & _
                         "'" & strData_Templates_Path & "tmplFuel.xml', " & _
@@ -722,7 +722,7 @@ Partial Friend Class clsDataBase
                         "'Default fuel`s data printing template.', " & _
                         "0")
         'Firm
-        CheckRecordExists(TableName.Files, "I_NAME = 'Default company'", _
+        CheckRecordExists(TableName.IndexFile, "I_NAME = 'Default company'", _
                           "I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE", _
                         "'Default company', " & _
                         "'" & strData_Templates_Path & "tmplFirm.xml', " & _

@@ -259,46 +259,46 @@ Partial Friend Class clsDataBase
 
             'templates
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Schema', '" & strData_Templates_Path & "prnTemplate.xsd', " _
-            & Constans.eTypeFile.Template & ", 'Scheme for XML templates files.', 0 )"
+            & Constans.FileType.Tmpl_Schema & ", 'Scheme for XML templates files.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             ' strData_Templates_Path is joined directly to the file name in every template
             ' row, so it must already end with a path separator. The descriptions use a
             ' backtick instead of an apostrophe, because an apostrophe would close the SQL
-            ' literal. The eTypeFile member is written into the SQL as its numeric value.
+            ' literal. The FileType member is written into the SQL as its numeric value.
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default person', '" & strData_Templates_Path & "tmplPerson.xml', " _
-            & Constans.eTypeFile.PrnPerson & ", 'Default person`s data printing template.', 0 )"
+            & Constans.FileType.Tmpl_Person & ", 'Default person`s data printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default PrtScr', '" & strData_Templates_Path & "tmplPrintScr.xml', " _
-            & Constans.eTypeFile.PrintScr & ", 'Default print screen printing template.', 0 )"
+            & Constans.FileType.Tmpl_Printscreen & ", 'Default print screen printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default object', '" & strData_Templates_Path & "tmplObject.xml', " _
-            & Constans.eTypeFile.PrnObject & ", 'Default working object`s data printing template.', 0 )"
+            & Constans.FileType.Tmpl_Object & ", 'Default working object`s data printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default image', '" & strData_Templates_Path & "tmplImage.xml', " _
-            & Constans.eTypeFile.PrnImage & ", 'Default template for images printing.', 0 )"
+            & Constans.FileType.Tmpl_Image & ", 'Default template for images printing.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default results', '" & strData_Templates_Path & "tmplResults.xml', " _
-            & Constans.eTypeFile.Results & ", 'Default results printing template.', 0 )"
+            & Constans.FileType.Tmpl_Results & ", 'Default results printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default fuel', '" & strData_Templates_Path & "tmplFuel.xml', " _
-            & Constans.eTypeFile.PrnFuel & ", 'Default fuel`s data printing template.', 0 )"
+            & Constans.FileType.Tmpl_Fuel & ", 'Default fuel`s data printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 
             cm_a.CommandText = "INSERT INTO IndexFile (I_NAME, I_PATCH, I_TYPE, I_INFO, I_MODE) VALUES ('Default company', '" & strData_Templates_Path & "tmplFirm.xml', " _
-            & Constans.eTypeFile.PrnFirm & ", 'Default company`s data printing template.', 0 )"
+            & Constans.FileType.Tmpl_Firm & ", 'Default company`s data printing template.', 0 )"
             cm_a.CommandType = CommandType.Text
             cm_a.ExecuteNonQuery()
 

@@ -159,7 +159,7 @@ Partial Friend Class clsDataBase
         File.Copy(strDB_FilePath, strBackup_Path & PackageName)
 
         'Dodaj infile do bazy
-        mAddRecord(TableName.Backup, "I_NAME, I_PATCH, I_TYPE, I_MODE", "'" & PackageName & "','" & strBackup_Path & PackageName & "', " & FileType.DataBaseBackup & ", 1")
+        mAddRecord(TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE, I_MODE", "'" & PackageName & "','" & strBackup_Path & PackageName & "', " & FileType.DataBaseBackup & ", 1")
 
         i = 0
         ' Whole sessions are deleted in the order mGetRecords returned them, until the counter

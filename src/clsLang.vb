@@ -144,7 +144,7 @@ Public Class clsLang
             ' strPath and intLinia hold what the failing step set last: the file being read and
             ' the zero-based line index, or "arrLang create" and the index into arrActive when the
             ' merge failed.
-            Dim obfrmDecision As mDecisionWindow = New mDecisionWindow(cDecisionWindow.ANSWER_OK, _
+            Dim obfrmDecision As mDecisionWindow = New mDecisionWindow(cDecisionWindow.MESSAGE_BOX, _
                                                                       cDecisionIco.EXCLAMATION, _
                                                                         "National texts load", _
                                                                         "Loading the language texts from the file: " & ControlChars.NewLine _

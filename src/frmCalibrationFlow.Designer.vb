@@ -56,7 +56,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_1.Size = New System.Drawing.Size(120, 54)
         Me.labCaption_1.Text = CType(GlobalVariables.arrLang.Item("frmCalibPdif_001"), String)
         Me.labCaption_1.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleCenter
-        Me.labCaption_1.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab1bg")
+        Me.labCaption_1.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab1bg")
         '
         'labCaption_2
         '
@@ -66,7 +66,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_2.Size = New System.Drawing.Size(120, 54)
         Me.labCaption_2.Text = CType(GlobalVariables.arrLang.Item("frmCalibPdif_002"), String)
         Me.labCaption_2.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleCenter
-        Me.labCaption_2.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab1bg")
+        Me.labCaption_2.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab1bg")
         '
         'labCaption_3
         '
@@ -77,7 +77,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_3.Text = CType(GlobalVariables.arrLang.Item("frmCalibFlow_001"), String)
         Me.labCaption_3.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleLeft
         Me.labCaption_3.TextMarginLeft = 15
-        Me.labCaption_3.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab2bg")
+        Me.labCaption_3.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab2bg")
         '
         'labCaption_4
         '
@@ -88,7 +88,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_4.Text = CType(GlobalVariables.arrLang.Item("frmCalibFlow_002"), String)
         Me.labCaption_4.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleLeft
         Me.labCaption_4.TextMarginLeft = 15
-        Me.labCaption_4.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab2bg")
+        Me.labCaption_4.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab2bg")
         '
         'labDateCalib
         '
@@ -97,7 +97,7 @@ Partial Class frmCalibrationFlow
         Me.labDateCalib.Name = "labDateCalib"
         Me.labDateCalib.Size = New System.Drawing.Size(120, 41)
         Me.labDateCalib.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleCenter
-        Me.labDateCalib.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab3bg")
+        Me.labDateCalib.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab3bg")
         '
         'labDateFactory
         '
@@ -106,7 +106,7 @@ Partial Class frmCalibrationFlow
         Me.labDateFactory.Name = "labDateFactory"
         Me.labDateFactory.Size = New System.Drawing.Size(120, 41)
         Me.labDateFactory.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleCenter
-        Me.labDateFactory.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab3bg")
+        Me.labDateFactory.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab3bg")
         '
         'labPumpBg
         '
@@ -117,7 +117,7 @@ Partial Class frmCalibrationFlow
         Me.labPumpBg.Text = CType(GlobalVariables.arrLang.Item("frmDryerSettings_002"), String)
         Me.labPumpBg.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleLeft
         Me.labPumpBg.TextMarginLeft = 15
-        Me.labPumpBg.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab4bg")
+        Me.labPumpBg.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab4bg")
         '
         'labPompNow
         '
@@ -131,8 +131,8 @@ Partial Class frmCalibrationFlow
         '
         'btnMinus_Pump
         '
-        Me.btnMinus_Pump.IMG_Normal = Global.clsResources.getBitmap("btn_46x46_arrowDown_Up")
-        Me.btnMinus_Pump.IMG_Normal_over = Global.clsResources.getBitmap("btn_46x46_arrowDown_Down")
+        Me.btnMinus_Pump.IMG_Normal = Global.mPhoton_S.clsResources.getBitmap("btn_46x46_arrowDown_Up")
+        Me.btnMinus_Pump.IMG_Normal_over = Global.mPhoton_S.clsResources.getBitmap("btn_46x46_arrowDown_Down")
         Me.btnMinus_Pump.Location = New System.Drawing.Point(506, 212)
         Me.btnMinus_Pump.Name = "btnMinus_Pomp"
         Me.btnMinus_Pump.Size = New System.Drawing.Size(46, 46)
@@ -140,8 +140,8 @@ Partial Class frmCalibrationFlow
         '
         'btnPlus_Pump
         '
-        Me.btnPlus_Pump.IMG_Normal = Global.clsResources.getBitmap("btn_arrowUp_Up")
-        Me.btnPlus_Pump.IMG_Normal_over = Global.clsResources.getBitmap("btn_arrowUp_Down")
+        Me.btnPlus_Pump.IMG_Normal = Global.mPhoton_S.clsResources.getBitmap("btn_arrowUp_Up")
+        Me.btnPlus_Pump.IMG_Normal_over = Global.mPhoton_S.clsResources.getBitmap("btn_arrowUp_Down")
         Me.btnPlus_Pump.Location = New System.Drawing.Point(554, 212)
         Me.btnPlus_Pump.Name = "btnPlus_Pomp"
         Me.btnPlus_Pump.Size = New System.Drawing.Size(46, 46)
@@ -156,7 +156,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_7.Text = CType(GlobalVariables.arrLang.Item("frmCalibFlow_003"), String)
         Me.labCaption_7.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleLeft
         Me.labCaption_7.TextMarginLeft = 15
-        Me.labCaption_7.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab4bg")
+        Me.labCaption_7.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab4bg")
         '
         'labSignalZero
         '
@@ -176,8 +176,8 @@ Partial Class frmCalibrationFlow
         Me.btnZeroing.Size = New System.Drawing.Size(120, 50)
         Me.btnZeroing.Text = CType(GlobalVariables.arrLang.Item("frmCalibPdif_008"), String)
         Me.btnZeroing.Text_Align = mPhoton_S.clsButton.TextAlignType.MiddleCenter
-        Me.btnZeroing.IMG_Normal = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz2_off")
-        Me.btnZeroing.IMG_Normal_over = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz2_on")
+        Me.btnZeroing.IMG_Normal = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz2_off")
+        Me.btnZeroing.IMG_Normal_over = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz2_on")
         AddHandler Me.btnZeroing.Click, AddressOf Me.Zeroing
         '
         'labCaption_8
@@ -189,7 +189,7 @@ Partial Class frmCalibrationFlow
         Me.labCaption_8.Text = CType(GlobalVariables.arrLang.Item("frmCalibFlow_004"), String)
         Me.labCaption_8.TextAlign = mPhoton_S.clsLabel2.TextAlignType.MiddleLeft
         Me.labCaption_8.TextMarginLeft = 15
-        Me.labCaption_8.BackgroundImg = Global.clsResources.getBitmap("frm_KalibPdif_lab4bg")
+        Me.labCaption_8.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_lab4bg")
         '
         'labFlowNew_val
         '
@@ -210,8 +210,8 @@ Partial Class frmCalibrationFlow
         Me.btnCalib.Size = New System.Drawing.Size(120, 50)
         Me.btnCalib.Text = CType(GlobalVariables.arrLang.Item("frmCalibPdif_009"), String)
         Me.btnCalib.Text_Align = mPhoton_S.clsButton.TextAlignType.MiddleCenter
-        Me.btnCalib.IMG_Normal = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz2_off")
-        Me.btnCalib.IMG_Normal_over = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz2_on")
+        Me.btnCalib.IMG_Normal = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz2_off")
+        Me.btnCalib.IMG_Normal_over = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz2_on")
         AddHandler Me.btnCalib.Click, AddressOf Me.SaveCalibration
         '
         'labFlowNow
@@ -282,8 +282,8 @@ Partial Class frmCalibrationFlow
         Me.btnFactoryCalib.Size = New System.Drawing.Size(120, 54)
         Me.btnFactoryCalib.Text = CType(GlobalVariables.arrLang.Item("frmCalibPdif_007"), String)
         Me.btnFactoryCalib.Text_Align = mPhoton_S.clsButton.TextAlignType.MiddleCenter
-        Me.btnFactoryCalib.IMG_Normal = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz_Off")
-        Me.btnFactoryCalib.IMG_Normal_over = Global.clsResources.getBitmap("frm_KalibPdif_Klawisz_On")
+        Me.btnFactoryCalib.IMG_Normal = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz_Off")
+        Me.btnFactoryCalib.IMG_Normal_over = Global.mPhoton_S.clsResources.getBitmap("frm_KalibPdif_Klawisz_On")
         AddHandler Me.btnFactoryCalib.Click, AddressOf Me.restoreFactory
         '
         'btnClose
@@ -347,7 +347,7 @@ Partial Class frmCalibrationFlow
         Me.lblInfo.TextMarginLeft = 53
         Me.lblInfo.Size = New System.Drawing.Size(640, 50)
         Me.lblInfo.Location = New System.Drawing.Point(0, 380)
-        Me.lblInfo.BackgroundImg = Global.clsResources.getBitmap("bg_naviBar_1_4")
+        Me.lblInfo.BackgroundImg = Global.mPhoton_S.clsResources.getBitmap("bg_naviBar_1_4")
         '
         'frmCalibrationFlow
         '

@@ -383,7 +383,7 @@ Public Class frmCalibrationIR
                 ' dropped. Only the low 16 bits are stored. FillCorrectionsList reads them back
                 ' from 268 and converts them with FromOADate.
                 intTime = CInt(Fix(Date.Now.ToOADate))
-                pCom.Save2BToEE(intModule, 256 + intCanal * 16 + 12, 2, CByte(intTime And &HFF), CByte((intTime >> 8) And &HFF), True, Nothing)
+                pCom.Save2BToEE(intModule, 256 + intCanal * 16 + 12, CByte(2), CByte(intTime And &HFF), CByte((intTime >> 8) And &HFF), True, Nothing)
 
                 For I_ = 0 To intFactoryCalibPtsNo - 1
 
@@ -598,11 +598,11 @@ Public Class frmCalibrationIR
                 'sensor's range
                 If IsSecondRng < 1 Then
 
-                    byB = pCom.ReadMemory_EE(intModule, 14, 0, 3, True, Nothing)
+                    byB = pCom.ReadMemory_EE(intModule, 14, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                     ' 16-bit little-endian value, defaulting to 4 when the read fails. Serial-EE
                     ' replies carry their data two bytes later.
                     If byB IsNot Nothing Then intDeltaPPM = CInt(byB(4)) << 8 Or byB(3) Else intDeltaPPM = 4
-                    byB = pCom.ReadMemory_EE(intModule, 15, 0, 3, True, Nothing)
+                    byB = pCom.ReadMemory_EE(intModule, 15, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                     If byB IsNot Nothing Then intDivider = CInt(byB(4)) << 8 Or byB(3) Else intDivider = 1
 
                 Else
@@ -722,7 +722,7 @@ Public Class frmCalibrationIR
                 Me.Invoke(insertDelegate, arrLang("frmCalibIR_007") & I_.ToString & "/" & MAX_CALIB_PTS)
 
                 If IsSecondRng < 1 Then
-                    byB = pCom.ReadMemory_EE(intModule, 100 + I_, 0, 3, True, Nothing)
+                    byB = pCom.ReadMemory_EE(intModule, 100 + I_, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                 Else
                     byB = pCom.Read4BFromSerEE(intModule, 400 + I_ * 4, True, Nothing)
                 End If
@@ -737,7 +737,7 @@ Public Class frmCalibrationIR
 
                         ' get factory signal_ch1 point
                         If IsSecondRng < 1 Then
-                            byB = pCom.ReadMemory_EE(intModule, 120 + I_, 0, 3, True, Nothing)
+                            byB = pCom.ReadMemory_EE(intModule, 120 + I_, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                         Else
                             byB = pCom.Read4BFromSerEE(intModule, 500 + I_ * 4, True, Nothing)
                         End If
@@ -754,7 +754,7 @@ Public Class frmCalibrationIR
 
                         ' get factory signal_ch2 point
                         If IsSecondRng < 1 Then
-                            byB = pCom.ReadMemory_EE(intModule, 140 + I_, 0, 3, True, Nothing)
+                            byB = pCom.ReadMemory_EE(intModule, 140 + I_, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                         Else
                             byB = pCom.Read4BFromSerEE(intModule, 600 + I_ * 4, True, Nothing)
                         End If
@@ -802,7 +802,7 @@ skipPt:
                 Me.Invoke(insertDelegate, arrLang("frmCalibIR_008") & I_.ToString & "/" & arrCurrentSignals.GetUpperBound(1).ToString)
 
                 If IsSecondRng < 1 Then
-                    byB = pCom.ReadMemory_EE(intModule, 768 + I_ * 16, 0, 3, True, Nothing)
+                    byB = pCom.ReadMemory_EE(intModule, 768 + I_ * 16, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                 Else
                     byB = pCom.Read4BFromSerEE(intModule, 2048 + I_ * 4 * 16, True, Nothing)
                 End If
@@ -1163,7 +1163,7 @@ skipPt:
                     ' active table at 768 (serial 2048).
                     Case Correction_Type.Factory
                         If IsSecondRng < 1 Then
-                            byB = pCom.ReadMemory_EE(intModule, 512 + I_, 0, 3, True, Nothing)
+                            byB = pCom.ReadMemory_EE(intModule, 512 + I_, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
                             If byB IsNot Nothing Then
                                 tmpAdrBuff(0) = byB(3)
                                 tmpAdrBuff(1) = byB(4)
@@ -1366,7 +1366,7 @@ loop_end:
             tmpCorr.RefSignal_1 = arrFactorySignalsPts_ch1(intFactoryCalibPtsNo - 1)
             tmpCorr.RefSignal_2 = arrFactorySignalsPts_ch2(intFactoryCalibPtsNo - 1)
 
-            tmpArr = pCom.ReadMemory_EE(intModule, 1, 0, 3, True, Nothing)
+            tmpArr = pCom.ReadMemory_EE(intModule, 1, CType(0, clsCom.Sensor_MemType), CType(3, clsCom.TRANSMISSION_ROUTE), True, Nothing)
             If tmpArr IsNot Nothing Then
                 tmpInt = CInt(tmpArr(4)) << 8 Or tmpArr(3)
                 tmpCorr.DateTime = DateTime.FromOADate(tmpInt).ToString("yyyy-MM-dd")

@@ -244,7 +244,7 @@ Public Class frmCalibrationPDif
                     ' Today's day count is written to offset 12, where ReadPressNow reads the
                     ' calibration date, low byte first; 45000 is written as 200 and 175.
                     Dim today As Integer = Fix(Date.Now.ToOADate)
-                    pCom.Save2BToEE(intModule, 256 + intCanal * 16 + 12, 2, today And 255, today >> 8, True, Nothing)
+                    pCom.Save2BToEE(intModule, 256 + intCanal * 16 + 12, CByte(2), CByte(today And 255), CByte(today >> 8), True, Nothing)
                     lblInfo.Text = textPart(arrLang.Item("frmCalibPdif_014"), lblInfo.Font, 382)
                     BeepLong()
                     bolRefreshFactory = True

@@ -122,7 +122,7 @@ Public Class frmGSS
         Me.Close()
 
         'do databaze
-        Dim DryerTable As clsDataBase.TableName = clsDataBase.TableName.GSS
+        Dim DryerTable As clsDataBase.TableName = clsDataBase.TableName.Settings
         Dim col, val As String
         col = "SET_DRYER_POMP, SET_DRYER_COOLER1, SET_DRYER_HOSE, SET_PUMP2"
         val = PVHData.PumpEfficiency_new & ", " & CStr(40) & ", " & PVHData.HoseTemp_new & ", " & PVHData.PumpEfficiency2_new

@@ -525,7 +525,7 @@ Partial Public Class frmMain
         ' START always inserts a new row. Other event types insert one row the first time, keep
         ' its ID, and after that update that same row.
         If LogType = LogType.START Then
-            clsDataBase.mAddRecord(clsDataBase.TableName.WORK, "W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", ID.ToString & ", " & _
+            clsDataBase.mAddRecord(clsDataBase.TableName.WorkLog, "W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", ID.ToString & ", " & _
                 GetWarmingStatus.ToString & ", " & _
                 WarmingTemp.ToString & ", " & _
                 RunNumber.ToString & ", " & _
@@ -536,7 +536,7 @@ Partial Public Class frmMain
             ' LogRecNumber is 0 until the first non-START row is inserted, and it then holds that
             ' row's W_ID.
             If LogRecNumber = 0 Then
-                LogRecNumber = clsDataBase.mAddRecord(clsDataBase.TableName.WORK, "W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", _
+                LogRecNumber = clsDataBase.mAddRecord(clsDataBase.TableName.WorkLog, "W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", _
                                                       ID.ToString & ", " & _
                                                       GetWarmingStatus.ToString & ", " & _
                                                       WarmingTemp.ToString & ", " & _
@@ -545,7 +545,7 @@ Partial Public Class frmMain
                                                       CByte(WorkMode).ToString)
             Else
                 ' Updating the row also refreshes W_DATETIME to the database's current time.
-                Dim Retval As Boolean = clsDataBase.mSaveRecord(clsDataBase.TableName.WORK, "W_DATETIME, W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", _
+                Dim Retval As Boolean = clsDataBase.mSaveRecord(clsDataBase.TableName.WorkLog, "W_DATETIME, W_EVENT, W_WARM_STATUS, W_WARM_TEMP, W_SESSION, W_AMB_TEMP, W_MODE", _
                                                    "getdate(), " & _
                                                    ID.ToString & ", " & _
                                                    GetWarmingStatus.ToString & ", " & _

@@ -968,8 +968,8 @@ Public Class mMenu
     End Sub
 
     Public Sub NextLevelArchiveDBFiles(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' The filter uses the byte value of MeasurementsDBBackup as the I_TYPE.
-        If clsDataBase.mCount(clsDataBase.TableName.IndexFile, "I_TYPE = " & CByte(Constans.FileType.MeasurementsDBBackup).ToString, Nothing) = 0 Then Exit Sub
+        ' The filter uses the byte value of DataBaseBackup as the I_TYPE.
+        If clsDataBase.mCount(clsDataBase.TableName.IndexFile, "I_TYPE = " & CByte(Constans.FileType.DataBaseBackup).ToString, Nothing) = 0 Then Exit Sub
         ReloadMenu(28, False, GlobalVariables.arrLang("mDecision_065"), GlobalVariables.arrLang("mDecision_078")) 'Searching for database backups
         LoadLevel(sender)
     End Sub

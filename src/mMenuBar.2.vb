@@ -254,7 +254,7 @@ Partial Public Class mMenuBar
                 Me.AddSelectedShowEnabled = False
                 ' With no block at index 1, no memory read is attempted at all.
                 If pMeasureBlocks(1) Is Nothing = False Then
-                    Dim data() As Byte = pCom.ReadMemory_EE(pMeasureBlocks(1).address >> 4, 264, clsCom.Sensor_MemType.FROMregDef, clsCom.TRANSMISSION_ROUTE.SensorDef, True, Nothing)
+                    Dim data() As Byte = pCom.ReadMemory_EE(pMeasureBlocks(1).address >> 4, 264, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                     If data Is Nothing = False Then
                         ' The value is a 16-bit number taken low byte first from bytes 3 and 4;
                         ' for example, 16 and 2 give 16 + 2 × 256 = 528 ppm.
@@ -701,7 +701,7 @@ Partial Public Class mMenuBar
                             ' Math.Round on a Double rounds halves to even, so 12.5 s is stored as
                             ' 12. If the save fails, it is only written to debug output and the
                             ' computed time is still shown.
-                            If clsDataBase.mSaveRecord(clsDataBase.TableName.Sessions, "S_DURATION", Math.Round(Sessiontime.TotalSeconds, 0).ToString, "S_ID = " + SID.ToString) = False Then
+                            If clsDataBase.mSaveRecord(clsDataBase.TableName.Session, "S_DURATION", Math.Round(Sessiontime.TotalSeconds, 0).ToString, "S_ID = " + SID.ToString) = False Then
                                 System.Diagnostics.Debug.WriteLine("Błąd aktualizacji czasu trwania sesji!!!")
                             End If
                             ' This branch appends to the current ValueText, while the stored

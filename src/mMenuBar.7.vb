@@ -842,16 +842,16 @@ Partial Public Class mMenuBar
                 AdditionalSelected = 255
                 ' ImageFilesList is indexed by Code - ImageFilesLevelStart, so it must hold an
                 ' item for every code in the range. Its I_DATETIME must convert to Date.
-                ValueText = CType(GlobalVariables.PhotonMenu.ImageFilesList.Item(Code - GlobalVariables.PhotonMenu.ImageFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat)
+                ValueText = CType(GlobalVariables.PhotonMenu.ImageFilesList(Code - GlobalVariables.PhotonMenu.ImageFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat)
 
             Case GlobalVariables.PhotonMenu.PrintoutFilesLevelStart To (GlobalVariables.PhotonMenu.PrintoutFilesLevelStart + GlobalVariables.PhotonMenu.PrintoutFilesLevelLength - 1) 'Print save
 
                 AdditionalSelected = 255
                 ' The same index rule applies to PrintoutFilesList, and each of its items must
                 ' hold I_DATETIME, I_PRINT_PAGE and I_PRINT_NO.
-                ValueText = CType(GlobalVariables.PhotonMenu.PrintoutFilesList.Item(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat) & ", " & _
-                    CStr(arrLang("mMenuStr_117")) & GlobalVariables.PhotonMenu.PrintoutFilesList.Item(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_PRINT_PAGE") & ", " & _
-                    CStr(arrLang("mMenuStr_118")) & GlobalVariables.PhotonMenu.PrintoutFilesList.Item(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_PRINT_NO")
+                ValueText = CType(GlobalVariables.PhotonMenu.PrintoutFilesList(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat) & ", " & _
+                    CStr(arrLang("mMenuStr_117")) & GlobalVariables.PhotonMenu.PrintoutFilesList(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_PRINT_PAGE") & ", " & _
+                    CStr(arrLang("mMenuStr_118")) & GlobalVariables.PhotonMenu.PrintoutFilesList(Code - GlobalVariables.PhotonMenu.PrintoutFilesLevelStart).Item("I_PRINT_NO")
 
             Case GlobalVariables.PhotonMenu.TemplateFilesLevelStart To (GlobalVariables.PhotonMenu.TemplateFilesLevelStart + GlobalVariables.PhotonMenu.TemplateFilesLevelLength - 2) ' Template/settings
 
@@ -860,15 +860,15 @@ Partial Public Class mMenuBar
             Case GlobalVariables.PhotonMenu.PrintScrFilesLevelStart To (GlobalVariables.PhotonMenu.PrintScrFilesLevelStart + GlobalVariables.PhotonMenu.PrintScrFilesLevelLength - 1) 'Screen save
 
                 AdditionalSelected = 255
-                ValueText = CType(GlobalVariables.PhotonMenu.PrintScrFilesList.Item(Code - GlobalVariables.PhotonMenu.PrintScrFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat)
+                ValueText = CType(GlobalVariables.PhotonMenu.PrintScrFilesList(Code - GlobalVariables.PhotonMenu.PrintScrFilesLevelStart).Item("I_DATETIME"), Date).ToString(GlobalVariables.strDateTimeFormat)
 
             Case GlobalVariables.PhotonMenu.SessionsLevelStart To (GlobalVariables.PhotonMenu.SessionsLevelStart + GlobalVariables.PhotonMenu.SessionsLevelLength - 1) 'Session lists
 
                 ' This branch sets Me.Text rather than ValueText. SessionsList is indexed by Code
                 ' - SessionsLevelStart.
-                Me.Text = CType(GlobalVariables.PhotonMenu.SessionsList.Item(Code - GlobalVariables.PhotonMenu.SessionsLevelStart).Item("S_DATE_CREATION"), Date).ToString(GlobalVariables.strDateTimeFormat)
+                Me.Text = CType(GlobalVariables.PhotonMenu.SessionsList(Code - GlobalVariables.PhotonMenu.SessionsLevelStart).Item("S_DATE_CREATION"), Date).ToString(GlobalVariables.strDateTimeFormat)
                 ' Control 3 is disabled only for the session whose S_ID equals session_1ID.
-                If GlobalVariables.PhotonMenu.SessionsList.Item(Code - GlobalVariables.PhotonMenu.SessionsLevelStart).Item("S_ID") = GlobalVariables.session_1ID Then
+                If GlobalVariables.PhotonMenu.SessionsList(Code - GlobalVariables.PhotonMenu.SessionsLevelStart).Item("S_ID") = GlobalVariables.session_1ID Then
                     'Aktualnie pracujaca sesja - zablokuj tworzenie podglądu
                     AdditionalControls(3).Enabled = False
                 Else

@@ -190,9 +190,9 @@ Public Class ctrMenuBar
 
     Public Sub New(ByVal barStructure As clsMenuBar)
 
+        MyBase.New()
         Const LOWER_SHADOW As Integer = 2
 
-        MyBase.New()
         Me.SuspendLayout()
         ' The text starts at 52 px to clear the left icon drawn at x 3.
         Me.TextMarginLeft = 52
