@@ -54,9 +54,9 @@ Public Class clsCom
         FULL_O2_PDIFF = &H40s
         FULL_O2 = &H41s
         FULL = &H42s
-        SensorsZeroingBestMethod = &H43
-        SensorsZeroingAverage = &H44
-        Valve1 = &H45
+        SensorsZeroingBestMethod = FULL_O2_PDIFF
+        SensorsZeroingAverage = FULL_O2
+        Valve1 = FULL_O2
     End Enum
 #Region "old enums"
     ''' <summary>
@@ -187,13 +187,13 @@ Public Class clsCom
         PortRS.Handshake = Handshake.None
         ' Replies are read by ServeOrders polling BytesToRead, so this threshold does not decide
         ' when a reply is read.
-        PortRS.ReceivedBytesThreshold = 4
+        SetPortProperty(Sub() PortRS.ReceivedBytesThreshold = 4)
 
         ' Read is called only when BytesToRead is above zero, so this timeout rarely applies.
         PortRS.ReadTimeout = 500
 
         PortRS.BaudRate = 115200
-        PortRS.DiscardNull = False
+        SetPortProperty(Sub() PortRS.DiscardNull = False)
         PortRS.DataBits = 8
         PortRS.RtsEnable = False
         PortRS.DtrEnable = False

@@ -60,11 +60,11 @@ Public Class clsComAnaIns
         PortRS.StopBits = StopBits.One
         PortRS.Parity = Parity.Even
         PortRS.Handshake = Handshake.None
-        PortRS.ReceivedBytesThreshold = 8
+        SetPortProperty(Sub() PortRS.ReceivedBytesThreshold = 8)
         ' A Read that receives nothing throws after 300 ms, and orderData counts each such throw.
         PortRS.ReadTimeout = 300
         PortRS.BaudRate = 38400
-        PortRS.DiscardNull = False
+        SetPortProperty(Sub() PortRS.DiscardNull = False)
         PortRS.DataBits = 8
         PortRS.RtsEnable = False
         PortRS.DtrEnable = False

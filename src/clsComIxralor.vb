@@ -23,10 +23,10 @@ Public Class clsComIxralor
         PortRS.StopBits = StopBits.One
         PortRS.Parity = Parity.None
         PortRS.Handshake = Handshake.None
-        PortRS.ReceivedBytesThreshold = 8
+        SetPortProperty(Sub() PortRS.ReceivedBytesThreshold = 8)
         PortRS.ReadTimeout = -1
         PortRS.BaudRate = 19200
-        PortRS.DiscardNull = False
+        SetPortProperty(Sub() PortRS.DiscardNull = False)
         PortRS.DataBits = 8
         PortRS.RtsEnable = False
         PortRS.DtrEnable = False

@@ -4,7 +4,8 @@
  * Nothing here touches this machine: the ISA latch is a file the analyser stand-in reads, the
  * clock keeps an offset of its own, interrupts never fire.
  * Preloaded (LD_PRELOAD), it also answers the modem-line ioctls that Mono's SerialPort sends
- * and a pty refuses, so COM2 can be one end of a pty pair.
+ * and a pty refuses, and lets it set a pty's line without parity, so COM2 can be one end of a
+ * pty pair.
  */
 #define _GNU_SOURCE
 #include <dlfcn.h>
@@ -37,6 +38,24 @@ int ioctl(int fd, unsigned long request, ...)
         if (request == TIOCMGET && arg)
             *(int *)arg = TIOCM_DSR | TIOCM_CTS | TIOCM_CD;
         return 0;
+    }
+    return r;
+}
+
+/* ---- line settings of a pty ----
+ * A pty keeps no parity bit: glibc's tcsetattr reads the settings back and reports the dropped
+ * PARENB as EINVAL, which fails SerialPort.BaudRate on an open port (COM2 is 8E1). The settings
+ * are then applied without parity. */
+int tcsetattr(int fd, int actions, const struct termios *t)
+{
+    static int (*real_tcsetattr)(int, int, const struct termios *);
+    if (!real_tcsetattr)
+        real_tcsetattr = (int (*)(int, int, const struct termios *))dlsym(RTLD_NEXT, "tcsetattr");
+    int r = real_tcsetattr(fd, actions, t);
+    if (r < 0 && errno == EINVAL && (t->c_cflag & PARENB)) {
+        struct termios plain = *t;
+        plain.c_cflag &= ~PARENB;
+        r = real_tcsetattr(fd, actions, &plain);
     }
     return r;
 }
