@@ -240,7 +240,7 @@ Public Class frmOperatorSelect
         If arrUser IsNot Nothing Then
             strUser &= "MakeOperatorData"
             'Tworzenie tablicy z obrazkami
-            arrImage = clsDataBase.mGetRecords(clsDataBase.TableName.IndexFile, "*", "I_TYPE=" & clsDataBase.enumIndexType.Image, "")
+            arrImage = clsDataBase.mGetRecords(clsDataBase.TableName.IndexFile, "*", "I_TYPE=" & Constans.FileType.Image, "")
             If arrImage IsNot Nothing Then LoadUserImage()
         Else
             strUser &= "Pusty MakeOperatorData"

@@ -1,0 +1,152 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+Imports mPhoton_S
+
+''' <summary>
+''' A database made once by clsDataBase.InitBase on an empty device disk (a new database adds
+''' its ~780 columns at the code's 100 ms each); each test starts the program's database again
+''' on a copy of it.
+''' </summary>
+Public Class NewDatabase
+    Public ReadOnly DbPath As String
+
+    Public Sub New()
+        TestDevice.NewDisk()
+        ' What InitBase's progress windows need: texts, fonts and a skin.
+        GlobalVariables.arrLang = New Hashtable
+        clsLang.FontCreate()
+        clsResources.obKeys = New Collection
+        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+        clsDataBase.Dispose()
+        DbPath = Constans.strDB_Path
+    End Sub
+End Class
+
+Public Class DataBaseTests
+    Implements IClassFixture(Of NewDatabase), IDisposable
+
+    Private ReadOnly db As NewDatabase
+
+    Public Sub New(ByVal fixture As NewDatabase)
+        db = fixture
+    End Sub
+
+    ''' <summary>Runs act and fails, instead of hanging, when the program's error paths put up a modal dialog meanwhile.</summary>
+    Friend Shared Sub NoDialog(ByVal act As Action)
+        Dim strShown As String = Nothing
+        Using tmr As New System.Windows.Forms.Timer With {.Interval = 300}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                         If f.Modal Then strShown &= f.GetType().Name & " " & f.Text & "; " : f.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            act()
+        End Using
+        Assert.Null(strShown)
+    End Sub
+
+    ''' <summary>A second start: a fresh disk holding the made database and its mirror.</summary>
+    Private Sub Reopen()
+        TestDevice.NewDisk()
+        Directory.CreateDirectory(Constans.strDB_Path)
+        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
+        File.Copy(db.DbPath & "BaseMirror.sdf", Constans.strDBmirror_FilePath)
+        NoDialog(AddressOf clsDataBase.InitBase)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsDataBase.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub NewDatabaseHasEveryTableTheDefaultRowsAndAMirror()
+        Assert.True(File.Exists(db.DbPath & "mPhotonBase2.sdf"))
+        Assert.True(File.Exists(db.DbPath & "BaseMirror.sdf"))
+        Reopen()
+        For Each t As clsDataBase.TableName In [Enum].GetValues(GetType(clsDataBase.TableName))
+            Assert.True(clsDataBase.mCount(t) >= 0, t.ToString)
+        Next
+        Assert.Equal(55, clsDataBase.mCount(clsDataBase.TableName.Unit))
+        Assert.Equal(24, clsDataBase.mCount(clsDataBase.TableName.Fuel))
+        Assert.Equal(3, clsDataBase.mCount(clsDataBase.TableName.Person, "P_ACTIVE = 1"))
+        Assert.Equal(8, clsDataBase.mCount(clsDataBase.TableName.IndexFile))
+        Assert.True(clsDataBase.mCount(clsDataBase.TableName.Nation) > 200)
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.TimeCycle, "*", "T_ID=1")
+        Assert.Equal(#1/1/2008 8:00:00 AM#, rec("T_CYCLIC_M1_FULL_CYCLE_TIME_END"))
+        Assert.True(clsDataBase.compareWithMirror())
+    End Sub
+
+    <Fact>
+    Public Sub SecondStartReducesAndChecksWithoutError()
+        Reopen()
+        Assert.True(clsDataBase.mAddRecord(clsDataBase.TableName.Session, "S_DATE_CREATION, S_COUNT", "getdate(), 5") > 0)
+        clsDataBase.Dispose()
+        NoDialog(AddressOf clsDataBase.InitBase)
+        Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.Session))
+        Assert.True(clsDataBase.compareWithMirror())
+    End Sub
+
+    <Fact>
+    Public Sub LoadSettingsFillsTheGlobalsFromTheRows()
+        Reopen()
+        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_TAVR, SET_PITOT_FACTOR, SET_DEMO_MODE, SET_MODBUS_PORT", "30, 1500, 1, 5020")
+        clsDataBase.mSaveRecord(clsDataBase.TableName.TimeCycle, "T_ZEROING_TIME", "120", "T_ID = 1")
+        LoadSettings()
+        Assert.Equal(30, GlobalVariables.AVRtime)
+        Assert.Equal(1.5, GlobalVariables.PitotFactor)
+        Assert.True(GlobalVariables.DemoModeFromDB)
+        Assert.Equal(5020, GlobalVariables.intTCPModbusPort)
+        Assert.Equal(120, GlobalVariables.ZeroingTime)
+        Assert.Equal(Constans.UnitSS.hPa, GlobalVariables.UnitPressAtm)
+        Assert.Equal(CByte(3), GlobalVariables.O2Level)
+
+        ' An operator's own row is made on first load, found through P_SETTINGS afterwards.
+        LoadOperatorSettings(2)
+        Dim intPS_ID As Integer = CInt(clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = 2"))
+        Assert.True(clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_O2_REL, PS_TEMP_UNIT", "11, 3", "PS_ID=" & intPS_ID))
+        LoadOperatorSettings(2)
+        Assert.Equal(CByte(11), GlobalVariables.O2Level)
+        Assert.Equal(Constans.UnitSS.stF, GlobalVariables.UnitTemp)
+    End Sub
+
+    <Fact>
+    Public Sub RecordIsAddedSavedReadAndDeleted()
+        Reopen()
+        Dim intID As Integer = clsDataBase.mAddRecord(clsDataBase.TableName.Person, "P_FIRST_NAME, P_LAST_NAME, P_TYPE", "'Ann', 'Lee', 1")
+        Assert.True(intID > 3)
+        Assert.True(clsDataBase.mSaveRecord(clsDataBase.TableName.Person, "P_LAST_LOG, P_LAST_NAME", "GETDATE(), 'Hara'", "P_ID=" & intID))
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Person, "*", "P_ID=" & intID)
+        Assert.Equal("Hara", rec("P_LAST_NAME"))
+        Assert.InRange(CDate(rec("P_LAST_LOG")), Date.Now.AddMinutes(-1), Date.Now.AddMinutes(1))
+        Assert.True(clsDataBase.mDeleteRecords(clsDataBase.TableName.Person, "P_ID=" & intID))
+        Assert.Null(clsDataBase.mGetRecord(clsDataBase.TableName.Person, "*", "P_ID=" & intID))
+        Assert.True(clsDataBase.compareWithMirror())
+    End Sub
+
+    <Fact>
+    Public Sub ResultsAreReadByPositionAndInTimeOrder()
+        Reopen()
+        ' One date as the given SQL writes it, one as CStr(Date): kept as text they would sort wrongly.
+        clsDataBase.mExecuteQuery("INSERT INTO Result (R_DATETIME, R_SESSION_1, R_0_VALUE, R_115_VALUE) VALUES ('20250101 10:00:00', 7, 11, 22)")
+        clsDataBase.mExecuteQuery("INSERT INTO Result (R_DATETIME, R_SESSION_1, R_0_VALUE) VALUES ('" & CStr(#2/1/2026 9:30:00 AM#) & "', 7, 33)")
+        Dim dr As System.Data.SqlServerCe.SqlCeDataReader = clsDataBase.mGetDataRecord(clsDataBase.TableName.Result, "*", "R_SESSION_1 = 7", "R_DATETIME DESC")
+        Assert.True(dr.Read())
+        Assert.Equal(#2/1/2026 9:30:00 AM#, dr.GetDateTime(1))
+        Assert.Equal(33, CInt(dr.Item(5)))
+        Assert.Equal(32767, CInt(dr.Item(29)))
+        Assert.True(dr.Read())
+        Assert.Equal(22, CInt(dr.Item(29)))
+    End Sub
+
+    <Fact>
+    Public Sub BadQueriesGiveTheCallersFailureValues()
+        Reopen()
+        Assert.Null(clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "F_NO_SUCH_COLUMN"))
+        Assert.Equal(-1, clsDataBase.mCount(clsDataBase.TableName.Fuel, "F_ID = = 1"))
+        Assert.False(clsDataBase.mExecuteQuery("DELETE FROM NoSuchTable"))
+        Assert.Equal(0, clsDataBase.mAddRecord(clsDataBase.TableName.Fuel, "F_NO_SUCH_COLUMN", "1"))
+        Assert.Null(clsDataBase.mGetFieldBySQL("SELECT F_NAME FROM Fuel", "F_NO_SUCH_COLUMN"))
+    End Sub
+End Class
