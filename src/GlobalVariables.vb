@@ -22,42 +22,41 @@ Public Module GlobalVariables
     Public Delegate Sub Dlg_WorklogArg(ByVal value As Work_Log_Type)
 
     ''' <summary>
-    ''' Each LogFont stays Nothing until it is assigned, so no font can be built from it before
-    ''' start-up fills it in.
+    ''' Each LogFont exists from the start; clsLang.FontCreate fills in its fields.
     ''' </summary>
-    Public Font_12px_normal As Microsoft.WindowsCE.Forms.LogFont '--- Modif BA-13 w7
-    Public Font_12px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_12px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_12px_normal As New Microsoft.WindowsCE.Forms.LogFont '--- Modif BA-13 w7
+    Public Font_12px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_12px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
 
-    Public Font_14px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_14px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_14px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_14px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_14px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_14px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public Font_18px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_18px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_18px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_18px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_18px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_18px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public Font_20px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_20px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_20px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_20px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_20px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_20px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public Font_24px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_24px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_24px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_24px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_24px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_24px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public Font_28px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_28px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_28px_italic As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_28px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_28px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_28px_italic As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public FontCN_14px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public FontCN_18px_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public FontCN_24px_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public FontCN_40px_normal As Microsoft.WindowsCE.Forms.LogFont
+    Public FontCN_14px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public FontCN_18px_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public FontCN_24px_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public FontCN_40px_normal As New Microsoft.WindowsCE.Forms.LogFont
 
-    Public Font_24px_printer_bold As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_24px_printer_normal As Microsoft.WindowsCE.Forms.LogFont
-    Public Font_20px_printer_bold As Microsoft.WindowsCE.Forms.LogFont
+    Public Font_24px_printer_bold As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_24px_printer_normal As New Microsoft.WindowsCE.Forms.LogFont
+    Public Font_20px_printer_bold As New Microsoft.WindowsCE.Forms.LogFont
 
     '--- End Modif -------------------------------------
 

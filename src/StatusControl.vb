@@ -41,7 +41,7 @@ Class StatusControl
 
         For i As Integer = 0 To IcosNumber - 1
             IcosBox(i) = New mStretchPictbox
-            IcosBox(i).MainFont = Font.FromLogFont(Font_18px_bold)
+            IcosBox(i).MainFont = FontFromLogFont(Font_18px_bold)
             IcosBox(i).TextAlign = mStretchPictbox.TextAlignType.MiddleCenter
             Me.Controls.Add(IcosBox(i))
 

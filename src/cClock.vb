@@ -21,7 +21,7 @@ Public Class cClock
 
         Me.BackColor = Color.FromArgb(60, 71, 79)
         Me.FrameColor = Color.FromArgb(60, 71, 79)
-        Me.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        Me.Font = FontFromLogFont(GlobalVariables.Font_24px_bold)
         Me.TextColor = Color.White
         Me.TextAlignment = Alignment.Center
 

@@ -31,7 +31,7 @@ Public Class clsFlowGauge
         Height = 50
         Me.Location = New System.Drawing.Point(279, 0)
         BackColor = Color.FromArgb(6258327)
-        Font = Font.FromLogFont(mPhoton_S.Font_14px_bold)
+        Font = FontFromLogFont(mPhoton_S.Font_14px_bold)
 
         bg = mPhoton_S.clsResources.getBitmap("FlowGauge_Ico")
 

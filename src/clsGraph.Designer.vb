@@ -67,7 +67,7 @@ Partial Class clsGraph
     '
     Me.labVar1_Name.BackColor = System.Drawing.Color.FromArgb(&H5AC5F1)
     Me.labVar1_Name.BeepON = True
-    Me.labVar1_Name.Font = System.Drawing.Font.FromLogFont(Font_18px_normal)
+    Me.labVar1_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar1_Name.Location = New System.Drawing.Point(6, 6)
     Me.labVar1_Name.Name = "labVar1_Name"
     Me.labVar1_Name.Size = New System.Drawing.Size(150, 22)
@@ -82,7 +82,7 @@ Partial Class clsGraph
     '
     Me.labVar2_Name.BackColor = System.Drawing.Color.FromArgb(&HF18D49)
     Me.labVar2_Name.BeepON = True
-    Me.labVar2_Name.Font = System.Drawing.Font.FromLogFont(Font_18px_normal)
+    Me.labVar2_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar2_Name.Location = New System.Drawing.Point(165, 6)
     Me.labVar2_Name.Name = "labVar2_Name"
     Me.labVar2_Name.Size = New System.Drawing.Size(150, 22)
@@ -97,7 +97,7 @@ Partial Class clsGraph
     '
     Me.labVar3_Name.BackColor = System.Drawing.Color.FromArgb(&HFDFA0B)
     Me.labVar3_Name.BeepON = True
-    Me.labVar3_Name.Font = System.Drawing.Font.FromLogFont(Font_18px_normal)
+    Me.labVar3_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar3_Name.Location = New System.Drawing.Point(325, 6)
     Me.labVar3_Name.Name = "labVar3_Name"
     Me.labVar3_Name.Size = New System.Drawing.Size(150, 22)
@@ -112,7 +112,7 @@ Partial Class clsGraph
     '
     Me.labVar4_Name.BackColor = System.Drawing.Color.FromArgb(&H99DE71)
     Me.labVar4_Name.BeepON = True
-    Me.labVar4_Name.Font = System.Drawing.Font.FromLogFont(Font_18px_normal)
+    Me.labVar4_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar4_Name.Location = New System.Drawing.Point(483, 6)
     Me.labVar4_Name.Name = "labVar4_Name"
     Me.labVar4_Name.Size = New System.Drawing.Size(150, 22)
@@ -127,7 +127,7 @@ Partial Class clsGraph
     '
     Me.labValue_1.BackColor = System.Drawing.Color.FromArgb(&H5AC5F1)
     Me.labValue_1.BeepON = True
-    Me.labValue_1.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labValue_1.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_1.Location = New System.Drawing.Point(6, 30)
     Me.labValue_1.Name = "labValue_1"
     Me.labValue_1.Size = New System.Drawing.Size(150, 25)
@@ -142,7 +142,7 @@ Partial Class clsGraph
     '
     Me.labValue_2.BackColor = System.Drawing.Color.FromArgb(&HF18D49)
     Me.labValue_2.BeepON = True
-    Me.labValue_2.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labValue_2.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_2.Location = New System.Drawing.Point(165, 30)
     Me.labValue_2.Name = "labValue_2"
     Me.labValue_2.Size = New System.Drawing.Size(150, 25)
@@ -157,7 +157,7 @@ Partial Class clsGraph
     '
     Me.labValue_3.BackColor = System.Drawing.Color.FromArgb(&HFDFA0B)
     Me.labValue_3.BeepON = True
-    Me.labValue_3.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labValue_3.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_3.Location = New System.Drawing.Point(325, 30)
     Me.labValue_3.Name = "labValue_3"
     Me.labValue_3.Size = New System.Drawing.Size(150, 25)
@@ -172,7 +172,7 @@ Partial Class clsGraph
     '
     Me.labValue_4.BackColor = System.Drawing.Color.FromArgb(&H99DE71)
     Me.labValue_4.BeepON = True
-    Me.labValue_4.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labValue_4.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_4.Location = New System.Drawing.Point(483, 30)
     Me.labValue_4.Name = "labValue_4"
     Me.labValue_4.Size = New System.Drawing.Size(150, 25)
@@ -187,7 +187,7 @@ Partial Class clsGraph
     '
     Me.labMaxVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
     Me.labMaxVal.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
-    Me.labMaxVal.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labMaxVal.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labMaxVal.Location = New System.Drawing.Point(485, 62)
     Me.labMaxVal.Name = "labMaxVal"
     Me.labMaxVal.Size = New System.Drawing.Size(82, 20)
@@ -198,7 +198,7 @@ Partial Class clsGraph
     '
     Me.labMinVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
     Me.labMinVal.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
-    Me.labMinVal.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labMinVal.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labMinVal.Location = New System.Drawing.Point(485, 286)
     Me.labMinVal.Name = "labMinVal"
     Me.labMinVal.Size = New System.Drawing.Size(82, 20)
@@ -209,7 +209,7 @@ Partial Class clsGraph
     '
     Me.labAvr.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
     Me.labAvr.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
-    Me.labAvr.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labAvr.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labAvr.Location = New System.Drawing.Point(485, 207)
     Me.labAvr.Name = "labAvr"
     Me.labAvr.Size = New System.Drawing.Size(82, 20)
@@ -220,7 +220,7 @@ Partial Class clsGraph
     '
     Me.labSessions.BackColor = System.Drawing.Color.FromArgb(&H647C65)
     Me.labSessions.ForeColor = System.Drawing.Color.FromArgb(&HFFFFFF)
-    Me.labSessions.Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+    Me.labSessions.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labSessions.Location = New System.Drawing.Point(7, 62)
     Me.labSessions.Name = "labSessions"
     Me.labSessions.Size = New System.Drawing.Size(82, 20)

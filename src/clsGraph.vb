@@ -565,13 +565,13 @@ Public Class clsGraph
     ' tabLabels holds the value labels at 0 to 3 and the name labels at 4 to 7. The active channel
     ' gets the bold fonts.
     If activeVariable_ > -1 Then
-      tabLabels(activeVariable_ + 4).Font = System.Drawing.Font.FromLogFont(Font_18px_normal)
-      tabLabels(activeVariable_).Font = System.Drawing.Font.FromLogFont(FontCN_18px_normal)
+      tabLabels(activeVariable_ + 4).Font = FontFromLogFont(Font_18px_normal)
+      tabLabels(activeVariable_).Font = FontFromLogFont(FontCN_18px_normal)
     End If
     If variableNo > -1 Then
       activeVariable_ = variableNo
-      tabLabels(activeVariable_ + 4).Font = System.Drawing.Font.FromLogFont(Font_18px_bold)
-      tabLabels(activeVariable_).Font = System.Drawing.Font.FromLogFont(FontCN_24px_bold)
+      tabLabels(activeVariable_ + 4).Font = FontFromLogFont(Font_18px_bold)
+      tabLabels(activeVariable_).Font = FontFromLogFont(FontCN_24px_bold)
     End If
 
 

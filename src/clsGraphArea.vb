@@ -69,7 +69,7 @@ Public Class clsGraphArea
         labTime_1.ForeColor = Color.FromArgb(&HEDF1F6)
         labTime_1.Size = New Size(50, 20)
         labTime_1.Location = New Point(markersXPos(0) - labTime_1.Width, 0)
-        labTime_1.Font = Font.FromLogFont(Font_14px_normal)
+        labTime_1.Font = FontFromLogFont(Font_14px_normal)
         labTime_1.Visible = False
         labTime_1.Text = ""
         Controls.Add(labTime_1)
@@ -78,7 +78,7 @@ Public Class clsGraphArea
         labTime_2.ForeColor = Color.FromArgb(&HEDF1F6)
         labTime_2.Size = New Size(50, 20)
         labTime_2.Location = New Point(markersXPos(1) - labTime_2.Width, 0)
-        labTime_2.Font = Font.FromLogFont(Font_14px_normal)
+        labTime_2.Font = FontFromLogFont(Font_14px_normal)
         labTime_2.Visible = False
         Controls.Add(labTime_2)
 

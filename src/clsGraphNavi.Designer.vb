@@ -17,7 +17,7 @@ Partial Public Class clsGraphNavi
         progressBar.Location = New Point(25, 30)
         'Bar markers
         labAxe_0 = New clsLabel2
-        labAxe_0.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labAxe_0.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labAxe_0.Size = New Size(30, 20)
         labAxe_0.Location = New Point(414, 4)
         labAxe_0.Text = "0"
@@ -26,7 +26,7 @@ Partial Public Class clsGraphNavi
         labAxe_0.ForeColor = Color.FromArgb(&HEDF1F6)
 
         labAxe_1 = New clsLabel2
-        labAxe_1.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labAxe_1.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labAxe_1.Size = New Size(30, 20)
         labAxe_1.Location = New Point(264, 4)
         labAxe_1.Text = "5"
@@ -35,7 +35,7 @@ Partial Public Class clsGraphNavi
         labAxe_1.ForeColor = Color.FromArgb(&HEDF1F6)
 
         labAxe_2 = New clsLabel2
-        labAxe_2.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labAxe_2.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labAxe_2.Size = New Size(30, 20)
         labAxe_2.Location = New Point(152, 4)
         labAxe_2.Text = "10"
@@ -44,7 +44,7 @@ Partial Public Class clsGraphNavi
         labAxe_2.ForeColor = Color.FromArgb(&HEDF1F6)
 
         labAxe_3 = New clsLabel2
-        labAxe_3.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labAxe_3.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labAxe_3.Size = New Size(30, 20)
         labAxe_3.Location = New Point(4, 4)
         labAxe_3.Text = "15"
@@ -54,7 +54,7 @@ Partial Public Class clsGraphNavi
 
         'Bar ranges
         labRangeMin = New clsLabel2
-        labRangeMin.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labRangeMin.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labRangeMin.Size = New Size(20, 20)
         labRangeMin.Location = New Point(430, progressBar.Top + 7)
         labRangeMin.Text = "0h"
@@ -62,7 +62,7 @@ Partial Public Class clsGraphNavi
         labRangeMin.ForeColor = Color.FromArgb(&HEDF1F6)
 
         labRangeMax = New clsLabel2
-        labRangeMax.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
+        labRangeMax.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
         labRangeMax.Size = New Size(20, 20)
         labRangeMax.Location = New Point(0, progressBar.Top + 7)
         labRangeMax.Text = "1h"

@@ -250,7 +250,7 @@ Public Class clsMiniGraph
 
             TextLeftMargin = (20 + 2)
             Me.Active = False
-            Me.Font = Font.FromLogFont(Font_18px_bold)
+            Me.Font = FontFromLogFont(Font_18px_bold)
             Me.BackColor = Color.FromArgb(&H5A656D)
             Me.ForeColor = Color.FromArgb(&HEDF1F6)
             ' This runs after BackColor is set, because the off icon is filled with it.

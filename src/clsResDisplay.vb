@@ -254,16 +254,16 @@ Public Class clsResDisplay
             Select Case Value
                 Case DispType.Big
                     SuspendLayout()
-                    labName.Font = Font.FromLogFont(Font_18px_bold)
+                    labName.Font = FontFromLogFont(Font_18px_bold)
                     labName.Location = New Point(24, 0)
                     labName.Size = New Size(90, 52)
-                    labValue.Font = Font.FromLogFont(FontCN_40px_normal)
+                    labValue.Font = FontFromLogFont(FontCN_40px_normal)
                     labValue.Location = New Point(120, 2)
                     labValue.Size = New Size(162, 52)
-                    labMaxValue.Font = Font.FromLogFont(FontCN_18px_normal)
+                    labMaxValue.Font = FontFromLogFont(FontCN_18px_normal)
                     labMaxValue.Location = New Point(282, 0)
                     labMaxValue.Size = New Size(100, 22)
-                    labMinValue.Font = Font.FromLogFont(FontCN_18px_normal)
+                    labMinValue.Font = FontFromLogFont(FontCN_18px_normal)
                     labMinValue.Location = New Point(282, 32)
                     labMinValue.Size = New Size(100, 22)
                     picTrend.Location = New Point(382, 2)
@@ -273,16 +273,16 @@ Public Class clsResDisplay
 
                 Case DispType.Big_With_Graph
                     SuspendLayout()
-                    labName.Font = Font.FromLogFont(Font_18px_bold)
+                    labName.Font = FontFromLogFont(Font_18px_bold)
                     labName.Location = New Point(2, 0)
                     labName.Size = New Size(90, 52)
-                    labValue.Font = Font.FromLogFont(FontCN_40px_normal)
+                    labValue.Font = FontFromLogFont(FontCN_40px_normal)
                     labValue.Location = New Point(92, 0)
                     labValue.Size = New Size(173, 52)
-                    labMaxValue.Font = Font.FromLogFont(FontCN_18px_normal)
+                    labMaxValue.Font = FontFromLogFont(FontCN_18px_normal)
                     labMaxValue.Location = New Point(285, 0)
                     labMaxValue.Size = New Size(100, 22)
-                    labMinValue.Font = Font.FromLogFont(FontCN_18px_normal)
+                    labMinValue.Font = FontFromLogFont(FontCN_18px_normal)
                     labMinValue.Location = New Point(285, 32)
                     labMinValue.Size = New Size(100, 22)
                     picTrend.Location = New Point(385, 2)
@@ -292,11 +292,11 @@ Public Class clsResDisplay
 
                 Case DispType.Medium
                     SuspendLayout()
-                    labName.Font = Font.FromLogFont(Font_18px_bold)
+                    labName.Font = FontFromLogFont(Font_18px_bold)
                     labName.Location = New Point(2, 0)
                     labName.Size = New Size(80, 52)
                     labValue.TextAlign = clsLabel2.TextAlignType.MiddleRight
-                    labValue.Font = Font.FromLogFont(FontCN_24px_bold)
+                    labValue.Font = FontFromLogFont(FontCN_24px_bold)
                     labValue.Location = New Point(82, 0)
                     labValue.Size = New Size(125, 52)
                     picTrend.Location = New Point(207, 2)
@@ -306,10 +306,10 @@ Public Class clsResDisplay
 
                 Case DispType.Small
                     SuspendLayout()
-                    labName.Font = Font.FromLogFont(Font_14px_bold)
+                    labName.Font = FontFromLogFont(Font_14px_bold)
                     labName.Location = New Point(2, 0)
                     labName.Size = New Size(120, 20)
-                    labValue.Font = Font.FromLogFont(FontCN_24px_bold)
+                    labValue.Font = FontFromLogFont(FontCN_24px_bold)
                     labValue.Location = New Point(10, 22)
                     labValue.Size = New Size(130, 40)
                     labValue.TextAlign = clsLabel2.TextAlignType.MiddleRight

@@ -169,7 +169,7 @@ Public Class clsStatusBar
                 BackgroundPictBox.Image = Bkg
                 IsBackgroundBMP = True
                 Me.Controls.Add(BackgroundPictBox)
-                BackgroundPictBox.MainFont = Font.FromLogFont(Font_24px_bold)
+                BackgroundPictBox.MainFont = FontFromLogFont(Font_24px_bold)
             End If
         End If
     End Sub

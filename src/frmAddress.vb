@@ -298,9 +298,9 @@ Public Class frmAddress
 
         Me.SuspendLayout()
 
-        Font1 = System.Drawing.Font.FromLogFont(Font_24px_normal)
+        Font1 = FontFromLogFont(Font_24px_normal)
 
-        Font4 = System.Drawing.Font.FromLogFont(Font_12px_bold)
+        Font4 = FontFromLogFont(Font_12px_bold)
 
         Dim btnClose As New mGraphicButton
         btnClose.Name = "btnClose"
@@ -362,7 +362,7 @@ Public Class frmAddress
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = System.Drawing.Font.FromLogFont(Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New System.Drawing.Size(640, 50)

@@ -80,11 +80,11 @@ Partial Public Class frmAnaOuts
         MyBase.New()
 
         'Init Fonts
-        Font24 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font14 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_normal)
-        Font14B = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
-        Font18 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_normal)
-        Font18B = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_bold)
+        Font24 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font14 = FontFromLogFont(GlobalVariables.Font_14px_normal)
+        Font14B = FontFromLogFont(GlobalVariables.Font_14px_bold)
+        Font18 = FontFromLogFont(GlobalVariables.Font_18px_normal)
+        Font18B = FontFromLogFont(GlobalVariables.Font_18px_bold)
 
         'wywołanie wymagane przez Projektanta formularzy systemu Windows (Windows Form Designer).
         InitializeComponent()

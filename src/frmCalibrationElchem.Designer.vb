@@ -300,7 +300,7 @@ Partial Class frmCalibrationElchem
         '
         Me.lblInfo.Name = "lblInfo"
         Me.lblInfo.Text = ""
-        Me.lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        Me.lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         Me.lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         Me.lblInfo.TextMarginLeft = 53
         Me.lblInfo.Size = New System.Drawing.Size(640, 50)

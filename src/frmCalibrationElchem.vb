@@ -24,8 +24,8 @@ Public Class frmCalibrationElchem
     Private intCanal As Integer
     Private intModule As Integer
 
-    Private Font1 As Font = Font.FromLogFont(Font_24px_normal)
-    Private Font4 As Font = Font.FromLogFont(Font_18px_bold)
+    Private Font1 As Font = FontFromLogFont(Font_24px_normal)
+    Private Font4 As Font = FontFromLogFont(Font_18px_bold)
 
     Private blockNo_ As Integer
     Private strGasName As String

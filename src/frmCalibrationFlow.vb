@@ -36,8 +36,8 @@ Public Class frmCalibrationFlow
     ''' <summary>
     ''' Per-instance fonts, released in Dispose.
     ''' </summary>
-    Dim Font1 As Font = Font.FromLogFont(Font_24px_normal)
-    Dim Font4 As Font = Font.FromLogFont(Font_18px_bold)
+    Dim Font1 As Font = FontFromLogFont(Font_24px_normal)
+    Dim Font4 As Font = FontFromLogFont(Font_18px_bold)
 
 
     ''' <summary>

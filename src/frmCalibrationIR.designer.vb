@@ -156,7 +156,7 @@ Partial Class frmCalibrationIR
         Me.cbCorrectionsList = New System.Windows.Forms.ComboBox
         Me.cbCorrectionsList.Location = New Point(14, 10)
         Me.cbCorrectionsList.Size = New Size(512, 40)
-        Me.cbCorrectionsList.Font = System.Drawing.Font.FromLogFont(Font_28px_normal)
+        Me.cbCorrectionsList.Font = FontFromLogFont(Font_28px_normal)
         '
         'bgHistoryList
         '
@@ -308,7 +308,7 @@ Partial Class frmCalibrationIR
         '
         Me.lblInfo.Name = "lblInfo"
         Me.lblInfo.Text = ""
-        Me.lblInfo.Font = System.Drawing.Font.FromLogFont(Font_12px_bold)
+        Me.lblInfo.Font = FontFromLogFont(Font_12px_bold)
         Me.lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         Me.lblInfo.TextMarginLeft = 53
         Me.lblInfo.Size = New Size(640, 50)

@@ -50,9 +50,9 @@ Public Class frmCalibrationIR
     Private dSensorRange As Double
     Private dXValPerPx As Double
 
-    Private Font1 As Font = Font.FromLogFont(Font_24px_normal)
-    Private Font2 As Font = Font.FromLogFont(Font_14px_normal)
-    Private Font4 As Font = Font.FromLogFont(Font_14px_bold)
+    Private Font1 As Font = FontFromLogFont(Font_24px_normal)
+    Private Font2 As Font = FontFromLogFont(Font_14px_normal)
+    Private Font4 As Font = FontFromLogFont(Font_14px_bold)
 
     Private blockNo_ As Integer
     Private strGasName As String

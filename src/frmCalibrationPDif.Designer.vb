@@ -293,7 +293,7 @@ Partial Class frmCalibrationPDif
         '
         Me.lblInfo.Name = "lblInfo"
         Me.lblInfo.Text = ""
-        Me.lblInfo.Font = Font.FromLogFont(CType(Font_12px_bold, System.Object))
+        Me.lblInfo.Font = FontFromLogFont(CType(Font_12px_bold, System.Object))
         Me.lblInfo.TextAlign = mPhoton_S.clsLabel2.TextAlignType.TopLeft
         Me.lblInfo.TextMarginLeft = 53
         Me.lblInfo.Size = New System.Drawing.Size(640, 50)

@@ -29,8 +29,8 @@ Public Class frmCalibrationPDif
     ''' <summary>
     ''' Both fonts are disposed in Dispose.
     ''' </summary>
-    Private Font1 As Font = Font.FromLogFont(Font_24px_normal)
-    Private Font4 As Font = Font.FromLogFont(Font_18px_bold)
+    Private Font1 As Font = FontFromLogFont(Font_24px_normal)
+    Private Font4 As Font = FontFromLogFont(Font_18px_bold)
 
 
     Public Sub New()

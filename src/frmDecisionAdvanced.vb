@@ -97,13 +97,13 @@ Public Class frmDecisionAdvanced
         Dim BtnIndent As Integer = 30
 
         If smallFont = True Then
-            FontInfo = Font.FromLogFont(GlobalVariables.Font_14px_normal)
+            FontInfo = FontFromLogFont(GlobalVariables.Font_14px_normal)
         Else
-            FontInfo = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+            FontInfo = FontFromLogFont(GlobalVariables.Font_24px_bold)
         End If
 
-        FontWindowTitle = Font.FromLogFont(GlobalVariables.Font_24px_bold)
-        FontButton = Font.FromLogFont(GlobalVariables.Font_14px_normal)
+        FontWindowTitle = FontFromLogFont(GlobalVariables.Font_24px_bold)
+        FontButton = FontFromLogFont(GlobalVariables.Font_14px_normal)
         alignText = alignInfoText
 
         FormBorderStyle = Windows.Forms.FormBorderStyle.None

@@ -374,7 +374,7 @@ Partial Class frmDigitIO
 
         Me.lblInfo = New mPhoton_S.clsLabel2
         Me.lblInfo.Name = "lblInfo"
-        Me.lblInfo.Font = System.Drawing.Font.FromLogFont(Font_12px_bold)
+        Me.lblInfo.Font = FontFromLogFont(Font_12px_bold)
         Me.lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         Me.lblInfo.TextMarginLeft = 53
         Me.lblInfo.Size = New System.Drawing.Size(640, 50)

@@ -42,9 +42,9 @@ Public Class frmDigitIO
 
     Public Sub New()
         MyBase.New() 'call form designer
-        fntHeader = Font.FromLogFont(Font_28px_normal)
-        fntContent = Font.FromLogFont(Font_20px_normal)
-        fntInfo = Font.FromLogFont(Font_14px_italic)
+        fntHeader = FontFromLogFont(Font_28px_normal)
+        fntContent = FontFromLogFont(Font_20px_normal)
+        fntInfo = FontFromLogFont(Font_14px_italic)
         ' Both arrays must be sized before InitializeComponent, because the designer code stores
         ' every created button in them by index. The fonts must exist before it too.
         ReDim functionsBtns(visibleInFunctions.Length - 1)

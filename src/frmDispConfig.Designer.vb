@@ -135,7 +135,7 @@ Partial Class frmDispConfig
         Me.DolnaBelka.Location = New System.Drawing.Point(0, 380)
         Me.DolnaBelka.Size = New System.Drawing.Size(640, 50)
         Me.DolnaBelka.BackgroundImg = clsResources.getBitmap("bg_naviBar_1_5")
-        Me.DolnaBelka.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_normal)
+        Me.DolnaBelka.Font = FontFromLogFont(GlobalVariables.Font_14px_normal)
         Me.DolnaBelka.TextAlign = clsLabel2.TextAlignType.TopLeft
         '
         'HelpInfo
@@ -146,7 +146,7 @@ Partial Class frmDispConfig
         Me.HelpInfo.BackColor = System.Drawing.Color.FromArgb(CType(CType(106, Byte), Integer), CType(CType(148, Byte), Integer), CType(CType(178, Byte), Integer))
         Me.HelpInfo.TextMarginLeft = 3
         Me.HelpInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
-        Me.HelpInfo.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        Me.HelpInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         Me.DolnaBelka.Controls.Add(Me.HelpInfo)
         '
         'btnCompGases
@@ -159,7 +159,7 @@ Partial Class frmDispConfig
         Me.btnCompGases.Monostable = False
         Me.btnCompGases.IMG_Active = Me.Belka_150x54_on
         Me.btnCompGases.IMG_Normal = Me.Belka_150x54_off
-        Me.btnCompGases.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnCompGases.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnCompGases.Click, AddressOf Me.btnCompGases_Click
         '
         'btnToxGases
@@ -172,7 +172,7 @@ Partial Class frmDispConfig
         Me.btnToxGases.Monostable = False
         Me.btnToxGases.IMG_Active = Me.Belka_150x54_on
         Me.btnToxGases.IMG_Normal = Me.Belka_150x54_off
-        Me.btnToxGases.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnToxGases.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnToxGases.Click, AddressOf Me.btnToxGases_Click
         '
         'btnAmbVariables
@@ -185,7 +185,7 @@ Partial Class frmDispConfig
         Me.btnAmbVariables.Monostable = False
         Me.btnAmbVariables.IMG_Active = Me.Belka_150x54_on
         Me.btnAmbVariables.IMG_Normal = Me.Belka_150x54_off
-        Me.btnAmbVariables.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnAmbVariables.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnAmbVariables.Click, AddressOf Me.btnAmbVariables_Click
         '
         'btnBurnParameters
@@ -198,7 +198,7 @@ Partial Class frmDispConfig
         Me.btnBurnParameters.Monostable = False
         Me.btnBurnParameters.IMG_Active = Me.Belka_150x54_on
         Me.btnBurnParameters.IMG_Normal = Me.Belka_150x54_off
-        Me.btnBurnParameters.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnBurnParameters.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnBurnParameters.Click, AddressOf Me.btnBurnParameters_Click
         '
         'btnIntVariables
@@ -211,7 +211,7 @@ Partial Class frmDispConfig
         Me.btnIntVariables.Monostable = False
         Me.btnIntVariables.IMG_Active = Me.Belka_150x54_on
         Me.btnIntVariables.IMG_Normal = Me.Belka_150x54_off
-        Me.btnIntVariables.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnIntVariables.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnIntVariables.Click, AddressOf Me.btnIntVariables_Click
         '
         'btnExtVariables
@@ -224,7 +224,7 @@ Partial Class frmDispConfig
         Me.btnExtVariables.Monostable = False
         Me.btnExtVariables.IMG_Active = Me.Belka_150x54_on
         Me.btnExtVariables.IMG_Normal = Me.Belka_150x54_off
-        Me.btnExtVariables.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnExtVariables.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnExtVariables.Click, AddressOf Me.btnExtVariables_Click
         '
         'btnVacat
@@ -237,7 +237,7 @@ Partial Class frmDispConfig
         Me.btnVacat.Monostable = False
         Me.btnVacat.IMG_Active = Me.Belka_150x54_on
         Me.btnVacat.IMG_Normal = Me.Belka_150x54_off
-        Me.btnVacat.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Me.btnVacat.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         AddHandler Me.btnVacat.Click, AddressOf Me.btnVacat_Click
         '
         'Create controls "Composition Gases"
@@ -261,7 +261,7 @@ Partial Class frmDispConfig
             tblCompGases(idx).Name = getBlockName(tabCompGases(idx))
             tblCompGases(idx).Index = tabCompGases(idx)
             tblCompGases(idx).Text = tblCompGases(idx).Name
-            tblCompGases(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblCompGases(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblCompGases(idx))
             AddHandler tblCompGases(idx).Click, AddressOf Me.tblCompGases_Click
         Next
@@ -285,7 +285,7 @@ Partial Class frmDispConfig
             tblToxGases(idx).Name = getBlockName(tabToxGases(idx))
             tblToxGases(idx).Index = tabToxGases(idx)
             tblToxGases(idx).Text = tblToxGases(idx).Name
-            tblToxGases(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblToxGases(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblToxGases(idx))
             AddHandler tblToxGases(idx).Click, AddressOf Me.tblToxGases_Click
         Next
@@ -309,7 +309,7 @@ Partial Class frmDispConfig
             tblAmbVariables(idx).Name = getBlockName(tabAmbVariables(idx))
             tblAmbVariables(idx).Index = tabAmbVariables(idx)
             tblAmbVariables(idx).Text = tblAmbVariables(idx).Name
-            tblAmbVariables(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblAmbVariables(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblAmbVariables(idx))
             AddHandler tblAmbVariables(idx).Click, AddressOf Me.tblAmbVariables_Click
         Next
@@ -333,7 +333,7 @@ Partial Class frmDispConfig
             tblBurnParameters(idx).Name = getBlockName(tabBurnParameters(idx))
             tblBurnParameters(idx).Index = tabBurnParameters(idx)
             tblBurnParameters(idx).Text = tblBurnParameters(idx).Name
-            tblBurnParameters(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblBurnParameters(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblBurnParameters(idx))
             AddHandler tblBurnParameters(idx).Click, AddressOf Me.tblBurnParameters_Click
         Next
@@ -357,7 +357,7 @@ Partial Class frmDispConfig
             tblIntVariables(idx).Name = getBlockName(tabIntVariables(idx))
             tblIntVariables(idx).Index = tabIntVariables(idx)
             tblIntVariables(idx).Text = tblIntVariables(idx).Name
-            tblIntVariables(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblIntVariables(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblIntVariables(idx))
             AddHandler tblIntVariables(idx).Click, AddressOf Me.tblIntVariables_Click
         Next
@@ -381,7 +381,7 @@ Partial Class frmDispConfig
             tblExtVariables(idx).Name = getBlockName(tabExtVariables(idx))
             tblExtVariables(idx).Index = tabExtVariables(idx)
             tblExtVariables(idx).Text = tblExtVariables(idx).Name
-            tblExtVariables(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblExtVariables(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblExtVariables(idx))
             AddHandler tblExtVariables(idx).Click, AddressOf Me.tblExtVariables_Click
         Next
@@ -400,7 +400,7 @@ Partial Class frmDispConfig
             tblToxResType(idx).IMG_Normal = Belka_150x54_off
             tblToxResType(idx).IMG_Disabled = Belka_150x54_disabled
             tblToxResType(idx).Visible = False
-            tblToxResType(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblToxResType(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblToxResType(idx))
             AddHandler tblToxResType(idx).Click, AddressOf Me.tblToxResType_Click
         Next
@@ -439,7 +439,7 @@ Partial Class frmDispConfig
             tblVacat(idx).Index = tabVacat(idx)
             tblVacat(idx).Name = getBlockName(tabVacat(idx))
             tblVacat(idx).Text = tblVacat(idx).Name
-            tblVacat(idx).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblVacat(idx).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             Me.Controls.Add(tblVacat(idx))
             AddHandler tblVacat(idx).Click, AddressOf Me.tblVacat_Click
             If idx = 0 Then StartX += 160

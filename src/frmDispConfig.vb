@@ -217,7 +217,7 @@ Public Class frmDispConfig
         End Select
 
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     ''' <summary>
@@ -847,7 +847,7 @@ Public Class frmDispConfig
 
         FindCompGas(CType(sender, clsButton).Name)
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     'Toxic gases
@@ -869,7 +869,7 @@ Public Class frmDispConfig
         ' id.
         FindToxGas(toxBtn.Index)
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     'Ambient Variables
@@ -886,7 +886,7 @@ Public Class frmDispConfig
         End If
         FindAmbVariable(toxBtn.Name)
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     'Burn parameters
@@ -904,7 +904,7 @@ Public Class frmDispConfig
         FindBurnParameter(toxBtn.Name)
 
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
 
     End Sub
 
@@ -922,7 +922,7 @@ Public Class frmDispConfig
         End If
         FindIntVariable(toxBtn.Name)
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     'External Variables
@@ -939,7 +939,7 @@ Public Class frmDispConfig
         End If
         FindExtVariable(toxBtn.Name)
         'pokazanie helpa
-        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+        HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
     End Sub
 
     'Vacat
@@ -962,9 +962,9 @@ Public Class frmDispConfig
 
         'pokazanie helpa --wartosz [TextPart] nie obslugije NONE
         If NewVariableID = -1 Then
-            HelpInfo.Text = textPart(getBlockName(255) & ": " & getBlockInfo(255), Font.FromLogFont(Font_12px_bold), 330)
+            HelpInfo.Text = textPart(getBlockName(255) & ": " & getBlockInfo(255), FontFromLogFont(Font_12px_bold), 330)
         Else
-            HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+            HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
         End If
     End Sub
 
@@ -997,7 +997,7 @@ Public Class frmDispConfig
             NewVariableID = tabToxGases(LastSelBtn + NewResType * NoOfToxes)
             btnToxGases.ForeColor = ColorChanged
             btnSave.Enabled = True
-            HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), Font.FromLogFont(Font_12px_bold), 330)
+            HelpInfo.Text = textPart(getBlockName(NewVariableID) & ": " & getBlockInfo(NewVariableID), FontFromLogFont(Font_12px_bold), 330)
         End If
         If NewVariableID = VariableID Then btnToxGases.ForeColor = ColorNotChanged
         ' Updated last because the release of the old unit button above needs the previous value.

@@ -1402,8 +1402,8 @@ Public Class frmExport
         SuspendLayout()
 
         ' These replace the fonts created at the fields, and Dispose releases these two.
-        Font1 = Font.FromLogFont(Font_24px_normal)
-        Font4 = Font.FromLogFont(Font_14px_bold)
+        Font1 = FontFromLogFont(Font_24px_normal)
+        Font4 = FontFromLogFont(Font_14px_bold)
 
 
         'poczatek paska z dolu 
@@ -1474,7 +1474,7 @@ Public Class frmExport
         Me.lblInfo = New clsLabel2()
         Me.lblInfo.Name = "lblInfo"
         Me.lblInfo.Text = ""
-        Me.lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        Me.lblInfo.Font = FontFromLogFont(Font_12px_bold)
         Me.lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         ' Text starts at 53 so it clears the 50-pixel close button on the same strip.
         Me.lblInfo.TextMarginLeft = 53

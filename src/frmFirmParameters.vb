@@ -718,7 +718,7 @@ Public Class frmFirmParameters
         Me.SuspendLayout()
         ' Font1 is shared by all 14 labels and is disposed only in Dispose. A label must not
         ' dispose it on its own.
-        Font1 = Font.FromLogFont(Font_24px_normal)  '17.0F
+        Font1 = FontFromLogFont(Font_24px_normal)  '17.0F
 
         'Zamknij formatkę
         Dim btn As New mGraphicButton
@@ -768,7 +768,7 @@ Public Class frmFirmParameters
         'labelka z infomacja o przyciskach
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo" : lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 55
         lblInfo.TextMarginTop = 3

@@ -164,7 +164,7 @@ Public Class frmFirmSelect
     With lblInfo
       .Name = "lblInfo"
       .Text = ""
-      .Font = Font.FromLogFont(Font_12px_bold)
+      .Font = FontFromLogFont(Font_12px_bold)
       .TextAlign = clsLabel2.TextAlignType.TopLeft
       .BackColor = clrStart
     End With

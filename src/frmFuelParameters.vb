@@ -518,9 +518,9 @@ Public Class frmFuelParameters
 
         ' These replace the fonts created at field initialisation. Dispose releases whatever these
         ' fields hold when the form closes.
-        Font1 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font2 = Font.FromLogFont(GlobalVariables.Font_20px_normal)
-        Font3 = Font.FromLogFont(GlobalVariables.Font_18px_bold)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font2 = FontFromLogFont(GlobalVariables.Font_20px_normal)
+        Font3 = FontFromLogFont(GlobalVariables.Font_18px_bold)
 
         '----------------------------------------------------
         '--- przycisk wyjście
@@ -608,7 +608,7 @@ Public Class frmFuelParameters
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New Size(640, 50)

@@ -145,7 +145,7 @@ Option Explicit On
         Me.labStatus.TransparentBackground = False
         Me.labStatus.ForeColor = Color.White
         Me.labStatus.BackColor = Color.FromArgb(54, 54, 54)
-        Me.labStatus.Font = Font.FromLogFont(FontCN_14px_normal)
+        Me.labStatus.Font = FontFromLogFont(FontCN_14px_normal)
         Me.labStatus.Location = New Point(30, 150)
         Me.labStatus.Name = "labStatus"
         Me.labStatus.TextAlign = mStuff.clsLabel2.TextAlignType.TopLeft

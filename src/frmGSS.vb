@@ -56,9 +56,9 @@ Public Class frmGSS
 
         Me.bolFirstTime = True
 
-        Me.Font1 = Font.FromLogFont(CType(Font_24px_normal, Object))
-        Me.Font2 = Font.FromLogFont(CType(Font_14px_normal, Object))
-        Me.Font4 = Font.FromLogFont(CType(Font_18px_bold, Object))
+        Me.Font1 = FontFromLogFont(CType(Font_24px_normal, Object))
+        Me.Font2 = FontFromLogFont(CType(Font_14px_normal, Object))
+        Me.Font4 = FontFromLogFont(CType(Font_18px_bold, Object))
 
         'Nastaveni rozliseni
         Me.baseUnit_1DPTemp = getUnit(UnitGroup.Temp, Nothing)

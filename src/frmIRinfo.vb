@@ -391,7 +391,7 @@ Public Class frmIRinfo
         lblInfo = New clsLabel2()
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 55
         lblInfo.Size = New System.Drawing.Size(640, 50)
@@ -411,7 +411,7 @@ Public Class frmIRinfo
             ' Rows are 54 px apart: y = 8, 62, 116, 170, 224, 278. lblCheckSum (116) and
             ' lblDefCalib (278) reuse rows 2 and 5 in the right column.
             arrLabelInfo(i).Location = New System.Drawing.Point(10, 8 + i * 54)
-            arrLabelInfo(i).Font = Font.FromLogFont(Font_14px_bold)
+            arrLabelInfo(i).Font = FontFromLogFont(Font_14px_bold)
             arrLabelInfo(i).TextAlign = clsLabel2.TextAlignType.MiddleLeft
             arrLabelInfo(i).TextMarginLeft = 4
             arrLabelInfo(i).Name = "arrLabelInfo" & i.ToString
@@ -424,7 +424,7 @@ Public Class frmIRinfo
             ' The value label is a child of its row label, so this position is relative to the
             ' row. 187 + 109 = 296 fits inside the 300 px row.
             arrLabelInfoTxt(i).Location = New System.Drawing.Point(187, 6)
-            arrLabelInfoTxt(i).Font = Font.FromLogFont(Font_14px_bold)
+            arrLabelInfoTxt(i).Font = FontFromLogFont(Font_14px_bold)
             arrLabelInfoTxt(i).TextMarginRight = 3
             arrLabelInfoTxt(i).Name = "arrLabelInfoTxt" & i.ToString
             arrLabelInfoTxt(i).Text = ""
@@ -437,7 +437,7 @@ Public Class frmIRinfo
         lblReults = New clsLabel2()
         lblReults.Size = New System.Drawing.Size(620, 40)
         lblReults.Location = New System.Drawing.Point(10, 332)
-        lblReults.Font = Font.FromLogFont(Font_14px_bold)
+        lblReults.Font = FontFromLogFont(Font_14px_bold)
         lblReults.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblReults.TextMarginLeft = 3
         lblReults.Name = "lblResults"
@@ -453,7 +453,7 @@ Public Class frmIRinfo
             ' The columns are 114 px apart: x = 164, 278, 392, 506. The last column ends at 615,
             ' inside the 620 px bar.
             arrResults(j).Location = New System.Drawing.Point(164 + (109 * j) + (5 * j), 21)
-            arrResults(j).Font = Font.FromLogFont(Font_14px_bold)
+            arrResults(j).Font = FontFromLogFont(Font_14px_bold)
             arrResults(j).TextMarginLeft = 3
             arrResults(j).Name = "arrResults" & j.ToString
             arrResults(j).Text = ""
@@ -463,7 +463,7 @@ Public Class frmIRinfo
             arrResultsNames(j) = New clsLabel2()
             arrResultsNames(j).Size = New System.Drawing.Size(109, 15)
             arrResultsNames(j).Location = New System.Drawing.Point(164 + (109 * j) + (5 * j), 6)
-            arrResultsNames(j).Font = Font.FromLogFont(Font_14px_normal)
+            arrResultsNames(j).Font = FontFromLogFont(Font_14px_normal)
             arrResultsNames(j).TextMarginRight = 3
             arrResultsNames(j).Name = "arrResultsNames" & j.ToString
             arrResultsNames(j).Text = ""
@@ -476,7 +476,7 @@ Public Class frmIRinfo
         lblCheckSum = New clsLabel2()
         lblCheckSum.Size = New System.Drawing.Size(300, 40)
         lblCheckSum.Location = New System.Drawing.Point(330, 116)
-        lblCheckSum.Font = Font.FromLogFont(Font_14px_bold)
+        lblCheckSum.Font = FontFromLogFont(Font_14px_bold)
         lblCheckSum.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblCheckSum.TextMarginLeft = 3
         lblCheckSum.Name = "lblCheckSum"
@@ -487,7 +487,7 @@ Public Class frmIRinfo
         lblCheckSumTxt = New clsLabel2()
         lblCheckSumTxt.Size = New System.Drawing.Size(109, 30)
         lblCheckSumTxt.Location = New System.Drawing.Point(187, 6)
-        lblCheckSumTxt.Font = Font.FromLogFont(Font_14px_bold)
+        lblCheckSumTxt.Font = FontFromLogFont(Font_14px_bold)
         lblCheckSumTxt.TextMarginRight = 3
         lblCheckSumTxt.Name = "lblCheckSumTxt"
         lblCheckSumTxt.Text = ""
@@ -497,7 +497,7 @@ Public Class frmIRinfo
         lblDefCalib = New clsLabel2()
         lblDefCalib.Size = New System.Drawing.Size(300, 40)
         lblDefCalib.Location = New System.Drawing.Point(330, 278)
-        lblDefCalib.Font = Font.FromLogFont(Font_14px_bold)
+        lblDefCalib.Font = FontFromLogFont(Font_14px_bold)
         lblDefCalib.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblDefCalib.TextMarginLeft = 3
         lblDefCalib.Name = "lblDefCalib"
@@ -508,7 +508,7 @@ Public Class frmIRinfo
         lblDefCalibTxt = New clsLabel2()
         lblDefCalibTxt.Size = New System.Drawing.Size(109, 30)
         lblDefCalibTxt.Location = New System.Drawing.Point(187, 6)
-        lblDefCalibTxt.Font = Font.FromLogFont(Font_14px_bold)
+        lblDefCalibTxt.Font = FontFromLogFont(Font_14px_bold)
         lblDefCalibTxt.TextMarginRight = 3
         lblDefCalibTxt.Name = "lblDefCalibTxt"
         lblDefCalibTxt.Text = ""
@@ -523,7 +523,7 @@ Public Class frmIRinfo
         SaveOnPen = New clsButton()
         SaveOnPen.Size = New System.Drawing.Size(300, 80)
         SaveOnPen.Location = New System.Drawing.Point(330, 178)
-        SaveOnPen.Font = Font.FromLogFont(Font_14px_bold)
+        SaveOnPen.Font = FontFromLogFont(Font_14px_bold)
         SaveOnPen.Enabled = True
         SaveOnPen.Disabled = False
         SaveOnPen.IMG_Normal = btn_300x80_up
@@ -539,7 +539,7 @@ Public Class frmIRinfo
         MemBackups = New clsLabel2()
         MemBackups.Size = New System.Drawing.Size(300, 94)
         MemBackups.Location = New System.Drawing.Point(330, 8)
-        MemBackups.Font = Font.FromLogFont(Font_14px_bold)
+        MemBackups.Font = FontFromLogFont(Font_14px_bold)
         MemBackups.TextAlign = clsLabel2.TextAlignType.TopCenter
         MemBackups.TextMarginLeft = 3
         MemBackups.Name = "MemBackups"
@@ -561,7 +561,7 @@ Public Class frmIRinfo
             arrBackupFiles(k).Size = New System.Drawing.Size(90, 30)
             ' The buttons sit 130 px apart inside MemBackups, at x = 40 and 170.
             arrBackupFiles(k).Location = New System.Drawing.Point(40 + 130 * k, 54)
-            arrBackupFiles(k).Font = Font.FromLogFont(Font_12px_bold)
+            arrBackupFiles(k).Font = FontFromLogFont(Font_12px_bold)
             arrBackupFiles(k).Enabled = True
             arrBackupFiles(k).Disabled = False
             arrBackupFiles(k).IMG_Normal = btn_90x30_up

@@ -370,7 +370,7 @@ Public Class frmImageSelect
         Me.SuspendLayout()
 
         'Zrob czcionki
-        Font4 = Font.FromLogFont(Font_14px_bold)
+        Font4 = FontFromLogFont(Font_14px_bold)
 
         Const constBmpWidth As Integer = 197
         Const constBmpHeight As Integer = 150

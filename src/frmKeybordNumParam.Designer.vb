@@ -40,7 +40,7 @@ Partial Public Class frmKeybordNum
         'labDisplay
         '
         Me.labDisplay.BackColor = System.Drawing.Color.FromArgb(CType(CType(214, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(221, Byte), Integer))
-        Me.labDisplay.Font = Drawing.Font.FromLogFont(FontCN_40px_normal)
+        Me.labDisplay.Font = FontFromLogFont(FontCN_40px_normal)
         Me.labDisplay.Location = New System.Drawing.Point(414, 20)
         Me.labDisplay.Name = "labDisplay"
         Me.labDisplay.Size = New System.Drawing.Size(200, 52)
@@ -50,7 +50,7 @@ Partial Public Class frmKeybordNum
         'labVariable
         '
         Me.labVariable.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.labVariable.Font = Drawing.Font.FromLogFont(Font_24px_bold)
+        Me.labVariable.Font = FontFromLogFont(Font_24px_bold)
         Me.labVariable.Location = New System.Drawing.Point(20, 17)
         Me.labVariable.Name = "labVariable"
         Me.labVariable.Size = New System.Drawing.Size(364, 38)
@@ -60,7 +60,7 @@ Partial Public Class frmKeybordNum
         'labError
         '
         Me.labError.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.labError.Font = Drawing.Font.FromLogFont(Font_14px_bold)
+        Me.labError.Font = FontFromLogFont(Font_14px_bold)
         Me.labError.ForeColor = System.Drawing.Color.Black
         Me.labError.Location = New System.Drawing.Point(20, 344)
         Me.labError.Name = "labError"
@@ -71,7 +71,7 @@ Partial Public Class frmKeybordNum
         'labUnit
         '
         Me.labUnit.BackgroundImg = clsResources.getBitmap("frm_NumKbd_lab1_bg")
-        Me.labUnit.Font = Drawing.Font.FromLogFont(Font_18px_normal)
+        Me.labUnit.Font = FontFromLogFont(Font_18px_normal)
         Me.labUnit.Location = New System.Drawing.Point(54, 85)
         Me.labUnit.Name = "labUnit"
         Me.labUnit.Size = New System.Drawing.Size(123, 49)
@@ -83,7 +83,7 @@ Partial Public Class frmKeybordNum
         'labFormat
         '
         Me.labFormat.BackgroundImg = clsResources.getBitmap("frm_NumKbd_lab1_bg")
-        Me.labFormat.Font = Drawing.Font.FromLogFont(Font_18px_normal)
+        Me.labFormat.Font = FontFromLogFont(Font_18px_normal)
         Me.labFormat.Location = New System.Drawing.Point(54, 145)
         Me.labFormat.Name = "labFormat"
         Me.labFormat.Size = New System.Drawing.Size(123, 49)
@@ -95,7 +95,7 @@ Partial Public Class frmKeybordNum
         'labRangeMin
         '
         Me.labRangeMin.BackgroundImg = clsResources.getBitmap("frm_NumKbd_lab1_bg")
-        Me.labRangeMin.Font = Drawing.Font.FromLogFont(Font_18px_normal)
+        Me.labRangeMin.Font = FontFromLogFont(Font_18px_normal)
         Me.labRangeMin.Location = New System.Drawing.Point(54, 204)
         Me.labRangeMin.Name = "labRangeMin"
         Me.labRangeMin.Size = New System.Drawing.Size(123, 49)
@@ -107,7 +107,7 @@ Partial Public Class frmKeybordNum
         'labRangeMax
         '
         Me.labRangeMax.BackgroundImg = clsResources.getBitmap("frm_NumKbd_lab1_bg")
-        Me.labRangeMax.Font = Drawing.Font.FromLogFont(Font_20px_normal)
+        Me.labRangeMax.Font = FontFromLogFont(Font_20px_normal)
         Me.labRangeMax.Location = New System.Drawing.Point(54, 264)
         Me.labRangeMax.Name = "labRangeMax"
         Me.labRangeMax.Size = New System.Drawing.Size(123, 49)
@@ -119,7 +119,7 @@ Partial Public Class frmKeybordNum
         'labFormatVal
         '
         Me.labFormatVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.labFormatVal.Font = Drawing.Font.FromLogFont(Font_18px_bold)
+        Me.labFormatVal.Font = FontFromLogFont(Font_18px_bold)
         Me.labFormatVal.ForeColor = System.Drawing.Color.FromArgb(CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer))
         Me.labFormatVal.Location = New System.Drawing.Point(181, 151)
         Me.labFormatVal.Name = "labFormatVal"
@@ -129,7 +129,7 @@ Partial Public Class frmKeybordNum
         'labMaxVal
         '
         Me.labMaxVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.labMaxVal.Font = Drawing.Font.FromLogFont(Font_18px_bold)
+        Me.labMaxVal.Font = FontFromLogFont(Font_18px_bold)
         Me.labMaxVal.ForeColor = System.Drawing.Color.FromArgb(CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer))
         Me.labMaxVal.Location = New System.Drawing.Point(181, 270)
         Me.labMaxVal.Name = "labMaxVal"
@@ -140,7 +140,7 @@ Partial Public Class frmKeybordNum
         'labMinVal
         '
         Me.labMinVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.labMinVal.Font = Drawing.Font.FromLogFont(Font_18px_bold)
+        Me.labMinVal.Font = FontFromLogFont(Font_18px_bold)
         Me.labMinVal.ForeColor = System.Drawing.Color.FromArgb(CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer), CType(CType(130, Byte), Integer))
         Me.labMinVal.Location = New System.Drawing.Point(181, 210)
         Me.labMinVal.Name = "labMinVal"

@@ -60,7 +60,7 @@ Partial Public Class frmKeybordNum
             GlobalVariables.numKeybord.Maximum = max
             GlobalVariables.numKeybord.labVariable.Text = name
             GlobalVariables.numKeybord.cbUnits.Enabled = Not blockUnit
-            GlobalVariables.numKeybord.labError.Text = textPart(comment, Drawing.Font.FromLogFont(Font_14px_bold), 364)
+            GlobalVariables.numKeybord.labError.Text = textPart(comment, FontFromLogFont(Font_14px_bold), 364)
             ' LastComment is what setError("") puts back in labError once an error clears.
             GlobalVariables.numKeybord.LastComment = comment
             ' Check unit
@@ -174,7 +174,7 @@ Partial Public Class frmKeybordNum
         BG_kbn_key_smallSpec_n = clsResources.getBitmap("frm_NumKbd_key_smallSpec_Up")
         BG_kbn_key_smallSpec_a = clsResources.getBitmap("frm_NumKbd_key_smallSpec_Down")
 
-        _btnFont = Drawing.Font.FromLogFont(Font_18px_normal)
+        _btnFont = FontFromLogFont(Font_18px_normal)
 
         GenKeysRows(1, _keys_r1)
         GenKeysRows(2, _keys_r2)
@@ -655,11 +655,11 @@ Partial Public Class frmKeybordNum
             labDisplay.ForeColor = Color.Red
             labError.ForeColor = Color.Red
             ' The text is fitted to 364 px, the width of labError.
-            labError.Text = textPart(msg, Drawing.Font.FromLogFont(Font_14px_bold), 364)
+            labError.Text = textPart(msg, FontFromLogFont(Font_14px_bold), 364)
         Else
             labDisplay.ForeColor = Color.Black
             labError.ForeColor = Color.Black
-            labError.Text = textPart(LastComment, Drawing.Font.FromLogFont(Font_14px_bold), 364)
+            labError.Text = textPart(LastComment, FontFromLogFont(Font_14px_bold), 364)
         End If
     End Sub
 #End Region

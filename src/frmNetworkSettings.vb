@@ -253,7 +253,7 @@ Public Class frmNetworkSettings
         btnDHCPmode.Location = New Point(370, 170)
         btnDHCPmode.Size = New Size(100, 50)
         btnDHCPmode.Text = arrLang("frmInternet_012")
-        btnDHCPmode.Font = Font.FromLogFont(Font_28px_normal)
+        btnDHCPmode.Font = FontFromLogFont(Font_28px_normal)
         btnDHCPmode.IMG_Active = clsResources.getBitmap("btn_110x50_Down")
         btnDHCPmode.IMG_Normal = clsResources.getBitmap("btn_110x50_Up")
         btnDHCPmode.IMG_Disabled = clsResources.getBitmap("btn_110x50_Disabled")
@@ -269,7 +269,7 @@ Public Class frmNetworkSettings
         btnDHCPrenew.Location = New Point(470, 170)
         btnDHCPrenew.Size = New Size(100, 50)
         btnDHCPrenew.Text = arrLang("frmInternet_012")
-        btnDHCPrenew.Font = Font.FromLogFont(Font_28px_normal)
+        btnDHCPrenew.Font = FontFromLogFont(Font_28px_normal)
         btnDHCPrenew.IMG_Active = clsResources.getBitmap("btn_110x50_Down")
         btnDHCPrenew.IMG_Normal = clsResources.getBitmap("btn_110x50_Up")
         btnDHCPrenew.IMG_Disabled = clsResources.getBitmap("btn_110x50_Disabled")
@@ -358,7 +358,7 @@ Public Class frmNetworkSettings
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 110
         lblInfo.TextMarginTop = 3
@@ -372,7 +372,7 @@ Public Class frmNetworkSettings
         Dim field_Image As Drawing.Image = clsResources.getBitmap("frm_DateTime_lblDay")
         ' FontLabel is replaced here. lblDHCPmode keeps the font set earlier, while the row and
         ' title labels below get this one.
-        FontLabel = Font.FromLogFont(Font_24px_normal)
+        FontLabel = FontFromLogFont(Font_24px_normal)
         Dim y As Integer
         Dim x As Integer
 
@@ -385,7 +385,7 @@ Public Class frmNetworkSettings
                 arrLabelIP(y * 4 + x).BeepON = True
                 arrLabelIP(y * 4 + x).Size = New Size(50, 50)
                 arrLabelIP(y * 4 + x).Location = New Point(370 + 50 * x, 220 + 50 * y)
-                arrLabelIP(y * 4 + x).Font = Font.FromLogFont(Font_14px_bold)
+                arrLabelIP(y * 4 + x).Font = FontFromLogFont(Font_14px_bold)
                 arrLabelIP(y * 4 + x).Enabled = True
                 arrLabelIP(y * 4 + x).TextAlign = clsLabel2.TextAlignType.MiddleCenter
                 arrLabelIP(y * 4 + x).TextMarginLeft = 3
@@ -401,7 +401,7 @@ Public Class frmNetworkSettings
                 arrLabelIPtxt(y * 4 + x).BeepON = True
                 arrLabelIPtxt(y * 4 + x).Size = New Size(40, 40)
                 arrLabelIPtxt(y * 4 + x).Location = New Point(5, 5)
-                arrLabelIPtxt(y * 4 + x).Font = Font.FromLogFont(Font_14px_bold)
+                arrLabelIPtxt(y * 4 + x).Font = FontFromLogFont(Font_14px_bold)
                 arrLabelIPtxt(y * 4 + x).Enabled = True
                 arrLabelIPtxt(y * 4 + x).TextMarginRight = 3
                 arrLabelIPtxt(y * 4 + x).Name = "arrLabelIPtxt" & y.ToString
@@ -468,7 +468,7 @@ Public Class frmNetworkSettings
         arrLabelBUS.BeepON = True
         arrLabelBUS.Size = New Size(216, 130)
         arrLabelBUS.Location = New Point(345, 28)
-        arrLabelBUS.Font = Font.FromLogFont(Font_14px_bold)
+        arrLabelBUS.Font = FontFromLogFont(Font_14px_bold)
         arrLabelBUS.Enabled = True
         arrLabelBUS.TextAlign = clsLabel2.TextAlignType.MiddleCenter
         arrLabelBUS.TextMarginLeft = 3
@@ -485,7 +485,7 @@ Public Class frmNetworkSettings
 
         arrLabelBUSPorttxt.Size = New Size(96, 26)
         arrLabelBUSPorttxt.Location = New Point(111, 60)
-        arrLabelBUSPorttxt.Font = Font.FromLogFont(Font_14px_bold)
+        arrLabelBUSPorttxt.Font = FontFromLogFont(Font_14px_bold)
         arrLabelBUSPorttxt.Enabled = True
         arrLabelBUSPorttxt.TextMarginRight = 3
         arrLabelBUSPorttxt.Name = "arrLabelBUSporttxt"
@@ -501,7 +501,7 @@ Public Class frmNetworkSettings
 
         arrLabelBUSAddrtxt.Size = New Size(96, 26)
         arrLabelBUSAddrtxt.Location = New Point(111, 95)
-        arrLabelBUSAddrtxt.Font = Font.FromLogFont(Font_14px_bold)
+        arrLabelBUSAddrtxt.Font = FontFromLogFont(Font_14px_bold)
         arrLabelBUSAddrtxt.Enabled = True
         arrLabelBUSAddrtxt.TextMarginRight = 3
         arrLabelBUSAddrtxt.Name = "arrLabelBUSAddrtxt"
@@ -515,7 +515,7 @@ Public Class frmNetworkSettings
 
         LabelMODBUStxt.Size = New Size(216, 32)
         LabelMODBUStxt.Location = New Point(0, 5)
-        LabelMODBUStxt.Font = Font.FromLogFont(Font_24px_bold)
+        LabelMODBUStxt.Font = FontFromLogFont(Font_24px_bold)
         LabelMODBUStxt.Enabled = True
         LabelMODBUStxt.TextMarginRight = 3
         LabelMODBUStxt.Name = "LabelMODBUStxt"
@@ -528,7 +528,7 @@ Public Class frmNetworkSettings
 
         LabelMODBUSAddrtxt.Size = New Size(96, 26)
         LabelMODBUSAddrtxt.Location = New Point(5, 95)
-        LabelMODBUSAddrtxt.Font = Font.FromLogFont(Font_18px_bold)
+        LabelMODBUSAddrtxt.Font = FontFromLogFont(Font_18px_bold)
         LabelMODBUSAddrtxt.Enabled = True
         LabelMODBUSAddrtxt.TextMarginRight = 3
         LabelMODBUSAddrtxt.Name = "LabelMODBUSAddrtxt"
@@ -541,7 +541,7 @@ Public Class frmNetworkSettings
 
         LabelMODBUSPorttxt.Size = New Size(96, 26)
         LabelMODBUSPorttxt.Location = New Point(5, 60)
-        LabelMODBUSPorttxt.Font = Font.FromLogFont(Font_18px_bold)
+        LabelMODBUSPorttxt.Font = FontFromLogFont(Font_18px_bold)
         LabelMODBUSPorttxt.Enabled = True
         LabelMODBUSPorttxt.TextMarginRight = 3
         LabelMODBUSPorttxt.Name = "LabelMODBUSPorttxt"

@@ -1228,7 +1228,7 @@ ERREOR_EXIT:
     Private Sub CreateForm()
         Me.SuspendLayout()
 
-        Font1 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
 
         Dim btnClosed As New mGraphicButton
         btnClosed.Name = "btnClose"
@@ -1298,7 +1298,7 @@ ERREOR_EXIT:
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 55
         lblInfo.TextMarginTop = 3
@@ -1469,7 +1469,7 @@ ERREOR_EXIT:
         btnSwitch.Location = New Point(354, 335)
         btnSwitch.Size = New Drawing.Size(279, 38)
         btnSwitch.Text = "Parameters"
-        btnSwitch.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_28px_normal)
+        btnSwitch.Font = FontFromLogFont(GlobalVariables.Font_28px_normal)
         btnSwitch.IMG_Normal = clsResources.getBitmap("field_311x38_switch_Down")
         btnSwitch.IMG_Normal_over = clsResources.getBitmap("field_311x38_switch_press")
         AddHandler btnSwitch.Click, AddressOf ScreenSwitch

@@ -138,7 +138,7 @@ Public Class frmObjectSelect
         With lblInfo
             .Name = "lblInfo"
             .Text = ""
-            .Font = Font.FromLogFont(Font_12px_bold)
+            .Font = FontFromLogFont(Font_12px_bold)
             .TextAlign = clsLabel2.TextAlignType.TopLeft
             .BackColor = clrObjectStart
             .Size = New Size(112, 57)

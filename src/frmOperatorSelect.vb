@@ -19,7 +19,7 @@ Public Class frmOperatorSelect
     Private bolCancelVisible As Boolean ' Widocznosc przycisku Cancel
 
     ' Konfiguracja
-    Private Font1 As System.Drawing.Font = Font.FromLogFont(Font_24px_normal)
+    Private Font1 As System.Drawing.Font = FontFromLogFont(Font_24px_normal)
 
     Private clrOperatorStart As Color = Color.FromArgb(239, 238, 227)
     Private clrOperatorSelect As Color = Color.FromArgb(252, 240, 200)
@@ -156,7 +156,7 @@ Public Class frmOperatorSelect
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.BackColor = clrOperatorStart
         lblInfo.Size = New Size(112, 57)

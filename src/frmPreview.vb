@@ -350,8 +350,8 @@ Public Class frmPreview
 	Private Sub CreateForm
 		Me.SuspendLayout
 
-		Font1 = Font.FromLogFont(Font_24px_normal)
-		Font4 = Font.FromLogFont(Font_14px_bold)
+		Font1 = FontFromLogFont(Font_24px_normal)
+		Font4 = FontFromLogFont(Font_14px_bold)
 
 		' container pro stenu
 

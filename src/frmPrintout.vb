@@ -147,9 +147,9 @@ Public Class frmPrintout
 	SuspendLayout()
 
 	'create fonts
-	Font1 = System.Drawing.Font.FromLogFont(Font_24px_normal)
-	Font2 = System.Drawing.Font.FromLogFont(Font_24px_bold)
-	Font4 = System.Drawing.Font.FromLogFont(Font_14px_bold)
+	Font1 = FontFromLogFont(Font_24px_normal)
+	Font2 = FontFromLogFont(Font_24px_bold)
+	Font4 = FontFromLogFont(Font_14px_bold)
 
 	' col1 is the preview column and col2 is the right-hand column for the template controls.
 	Const col1 As Integer = 3
@@ -311,7 +311,7 @@ Public Class frmPrintout
 	'1.5 info
 	lblInfo = New clsLabel2
 	lblInfo.Text = ""
-	lblInfo.Font = System.Drawing.Font.FromLogFont(Font_12px_bold)
+	lblInfo.Font = FontFromLogFont(Font_12px_bold)
 	lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
 	lblInfo.TextMarginLeft = 53
 	lblInfo.Size = New Size(640, 50)

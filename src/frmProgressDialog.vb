@@ -56,13 +56,14 @@ Public Class frmProgressDialog
 
         SuspendLayout()
 
-        FontInfo = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_bold)
-        FontWindowTitle = System.Drawing.Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        FontInfo = FontFromLogFont(GlobalVariables.Font_18px_bold)
+        FontWindowTitle = FontFromLogFont(GlobalVariables.Font_24px_bold)
         alignText = clsLabel2.TextAlignType.MiddleCenter
 
         InitializeComponent()
 
         WindowTitle.MainText = Title
+        TextBoard.Text = textPart(Text, TextBoard.Font, TextBoard.Width - 4)
 
         ' ProgressMax is 10, so ten IncrementProgress calls fill the bar.
         Progress.Maximum = ProgressMax

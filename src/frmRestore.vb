@@ -201,7 +201,7 @@ Partial Public Class frmRestore
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.BackColor = clrObjectStart
         lblInfo.Size = New System.Drawing.Size(532, 35)

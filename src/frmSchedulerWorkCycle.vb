@@ -892,9 +892,9 @@ ByVal intHeight As Integer, ByVal colColor As Color, ByVal strText As String) As
         TimerDelay.Interval = intTimeSelectOff
 
         '--- Fonts create
-        Font1 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font2 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font4 = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font2 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font4 = FontFromLogFont(GlobalVariables.Font_14px_bold)
 
         '---- Close button
         Dim btnBtnClose As New mGraphicButton
@@ -967,7 +967,7 @@ ByVal intHeight As Integer, ByVal colColor As Color, ByVal strText As String) As
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New System.Drawing.Size(640, 50)

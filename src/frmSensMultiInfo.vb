@@ -155,7 +155,7 @@ Public Class frmSensMultiInfo
         Dim lblInfo As New clsLabel2()
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New Size(640, 50)
@@ -172,7 +172,7 @@ Public Class frmSensMultiInfo
         lblSerial = New clsLabel2()
         lblSerial.Size = New Size(300, 40)
         lblSerial.Location = New Point(10, 8)
-        lblSerial.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblSerial.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblSerial.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblSerial.TextMarginLeft = 4
         lblSerial.Name = "lblSerial"
@@ -185,7 +185,7 @@ Public Class frmSensMultiInfo
         ' The value label is a child of its caption label. At x = 187 with width 109 it ends at
         ' 296, inside the 300 px parent, and shows right-aligned.
         lblSerialTxt.Location = New Point(187, 6)
-        lblSerialTxt.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblSerialTxt.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblSerialTxt.TextMarginRight = 3
         lblSerialTxt.Name = "lblSerialTxt"
         lblSerialTxt.Text = ""
@@ -196,7 +196,7 @@ Public Class frmSensMultiInfo
         lblCheckSum = New clsLabel2()
         lblCheckSum.Size = New Size(300, 40)
         lblCheckSum.Location = New Point(10, 114)
-        lblCheckSum.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblCheckSum.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblCheckSum.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblCheckSum.TextMarginLeft = 4
         lblCheckSum.Name = "lblCheckSum"
@@ -207,7 +207,7 @@ Public Class frmSensMultiInfo
         lblCheckSumTxt = New clsLabel2()
         lblCheckSumTxt.Size = New Size(109, 30)
         lblCheckSumTxt.Location = New Point(187, 6)
-        lblCheckSumTxt.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblCheckSumTxt.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblCheckSumTxt.TextMarginRight = 3
         lblCheckSumTxt.Name = "lblCheckSumTxt"
         lblCheckSumTxt.Text = ""
@@ -218,7 +218,7 @@ Public Class frmSensMultiInfo
         lblDefCalib = New clsLabel2()
         lblDefCalib.Size = New Size(300, 40)
         lblDefCalib.Location = New Point(10, 61)
-        lblDefCalib.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblDefCalib.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblDefCalib.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblDefCalib.TextMarginLeft = 4
         lblDefCalib.Name = "lblDefCalib"
@@ -229,7 +229,7 @@ Public Class frmSensMultiInfo
         lblDefCalibTxt = New clsLabel2()
         lblDefCalibTxt.Size = New Size(109, 30)
         lblDefCalibTxt.Location = New Point(187, 6)
-        lblDefCalibTxt.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblDefCalibTxt.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblDefCalibTxt.TextMarginRight = 3
         lblDefCalibTxt.Name = "lblDefCalibTxt"
         lblDefCalibTxt.Text = ""
@@ -239,7 +239,7 @@ Public Class frmSensMultiInfo
         SaveOnPen = New clsButton
         SaveOnPen.Size = New Size(300, 80)
         SaveOnPen.Location = New Point(10, 273)
-        SaveOnPen.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        SaveOnPen.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         SaveOnPen.Enabled = True
         SaveOnPen.Disabled = False
         SaveOnPen.IMG_Normal = clsResources.getBitmap("btn_300x80_up")
@@ -253,7 +253,7 @@ Public Class frmSensMultiInfo
         MemBackups = New clsLabel2()
         MemBackups.Size = New Size(300, 94)
         MemBackups.Location = New Point(10, 167)
-        MemBackups.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        MemBackups.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         MemBackups.Enabled = True
         MemBackups.TextAlign = clsLabel2.TextAlignType.TopCenter
         MemBackups.TextMarginLeft = 4
@@ -271,7 +271,7 @@ Public Class frmSensMultiInfo
             arrBackupFiles(x).Size = New Size(90, 30)
             ' The two buttons sit at x = 40 and x = 170 inside MemBackups.
             arrBackupFiles(x).Location = New Point(40 + (130 * x), 54)
-            arrBackupFiles(x).Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+            arrBackupFiles(x).Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
             arrBackupFiles(x).Enabled = True
             arrBackupFiles(x).Disabled = False
             arrBackupFiles(x).IMG_Normal = clsResources.getBitmap("btn_90x30_up")
@@ -286,7 +286,7 @@ Public Class frmSensMultiInfo
         lblResult = New clsLabel2()
         lblResult.Size = New Size(300, 343)
         lblResult.Location = New Point(330, 8)
-        lblResult.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblResult.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblResult.TextAlign = clsLabel2.TextAlignType.TopCenter
         lblResult.TextMarginLeft = 4
         lblResult.Name = "lblResult"
@@ -298,7 +298,7 @@ Public Class frmSensMultiInfo
         btnArrowRight = New clsButton
         btnArrowRight.Size = New Size(46, 46)
         btnArrowRight.Location = New Point(250, 40)
-        btnArrowRight.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        btnArrowRight.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         btnArrowRight.Enabled = True
         btnArrowRight.Disabled = False
         btnArrowRight.IMG_Normal = clsResources.getBitmap("btn_46x46_arrowRight_up")
@@ -312,7 +312,7 @@ Public Class frmSensMultiInfo
         btnArrowLeft = New clsButton
         btnArrowLeft.Size = New Size(46, 46)
         btnArrowLeft.Location = New Point(5, 40)
-        btnArrowLeft.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        btnArrowLeft.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         btnArrowLeft.Enabled = True
         btnArrowLeft.Disabled = False
         btnArrowLeft.IMG_Normal = clsResources.getBitmap("btn_46x46_arrowLeft_up")
@@ -326,7 +326,7 @@ Public Class frmSensMultiInfo
         lblChannelName = New clsLabel2()
         lblChannelName.Size = New Size(150, 46)
         lblChannelName.Location = New Point(75, 40)
-        lblChannelName.Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        lblChannelName.Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
         lblChannelName.TextAlign = clsLabel2.TextAlignType.MiddleCenter
         lblChannelName.TextMarginLeft = 4
         lblChannelName.Name = "lblChannelName"
@@ -345,7 +345,7 @@ Public Class frmSensMultiInfo
             lblResultsVal(x) = New clsLabel2()
             lblResultsVal(x).Size = New Size(290, 30)
             lblResultsVal(x).Location = New Point(5, 95 + (x * 35))
-            lblResultsVal(x).Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            lblResultsVal(x).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             lblResultsVal(x).TextMarginLeft = 4
             lblResultsVal(x).Name = "lblResultsVal" & x.ToString
             lblResultsVal(x).Text = "lblResultsVal" & x.ToString
@@ -357,7 +357,7 @@ Public Class frmSensMultiInfo
             lblResultsValTxt(x) = New clsLabel2()
             lblResultsValTxt(x).Size = New Size(106, 24)
             lblResultsValTxt(x).Location = New Point(177, 3)
-            lblResultsValTxt(x).Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            lblResultsValTxt(x).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
 
             lblResultsValTxt(x).TextMarginRight = 3
             lblResultsValTxt(x).Name = "lblResultsValTxt" & x.ToString

@@ -143,7 +143,7 @@ Partial Public Class frmStatus
 
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New Size(640, 50)
@@ -163,7 +163,7 @@ Partial Public Class frmStatus
             tblTabs(Cntr).IMG_Active = Belka_150x54_on
             tblTabs(Cntr).IMG_Normal = Belka_150x54_off
             tblTabs(Cntr).IMG_Disabled = Belka_150x54_disabled
-            tblTabs(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_18px_bold)
+            tblTabs(Cntr).Font = FontFromLogFont(GlobalVariables.Font_18px_bold)
             ' The name is the tab index as text. Click handlers and the Up and Down buttons turn
             ' it back into an index with Convert.ToByte, so it must stay numeric.
             tblTabs(Cntr).Name = Cntr.ToString
@@ -192,7 +192,7 @@ Partial Public Class frmStatus
             tblProgInfo(Cntr).Size = New Size(457, 38)
             ' Each 38 px row is centred on its 54 px tab: 8 above, 38, 8 below.
             tblProgInfo(Cntr).Location = New Point(167, 8 + (Cntr * 54))
-            tblProgInfo(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblProgInfo(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblProgInfo(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblProgInfo(Cntr).TextAlign = clsLabel2.TextAlignType.MiddleLeft
             tblProgInfo(Cntr).TextMarginLeft = 3
@@ -216,7 +216,7 @@ Partial Public Class frmStatus
             ' The value label sits in the right part of the caption row: 148 + 303 = 451 of 457 px
             ' wide, and 5 + 30 of 38 px high.
             tblProgInfoText(Cntr).Location = New Point(148, 5)
-            tblProgInfoText(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblProgInfoText(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblProgInfoText(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblProgInfoText(Cntr).TextMarginRight = 3
             tblProgInfoText(Cntr).Name = "ProgInfo" & Cntr.ToString
@@ -240,7 +240,7 @@ Partial Public Class frmStatus
             tblPC104Info(Cntr) = New clsLabel2
             tblPC104Info(Cntr).Size = New Size(457, 38)
             tblPC104Info(Cntr).Location = New Point(167, 8 + (Cntr * 54))
-            tblPC104Info(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblPC104Info(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblPC104Info(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblPC104Info(Cntr).TextAlign = clsLabel2.TextAlignType.MiddleLeft
             tblPC104Info(Cntr).TextMarginLeft = 3
@@ -258,7 +258,7 @@ Partial Public Class frmStatus
             tblPC104InfoText(Cntr) = New clsLabel2
             tblPC104InfoText(Cntr).Size = New Size(303, 30)
             tblPC104InfoText(Cntr).Location = New Point(148, 5)
-            tblPC104InfoText(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblPC104InfoText(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblPC104InfoText(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblPC104InfoText(Cntr).TextMarginRight = 3
             tblPC104InfoText(Cntr).Name = "PC104InfoText" & Cntr.ToString
@@ -282,7 +282,7 @@ Partial Public Class frmStatus
             tblAnalyzerInfo(Cntr) = New clsLabel2
             tblAnalyzerInfo(Cntr).Size = New Size(457, 38)
             tblAnalyzerInfo(Cntr).Location = New Point(167, 8 + (Cntr * 54))
-            tblAnalyzerInfo(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblAnalyzerInfo(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblAnalyzerInfo(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblAnalyzerInfo(Cntr).TextAlign = clsLabel2.TextAlignType.MiddleLeft
             tblAnalyzerInfo(Cntr).TextMarginLeft = 3
@@ -299,7 +299,7 @@ Partial Public Class frmStatus
             tblAnalyzerInfoText(Cntr) = New clsLabel2
             tblAnalyzerInfoText(Cntr).Size = New Size(303, 30)
             tblAnalyzerInfoText(Cntr).Location = New Point(148, 5)
-            tblAnalyzerInfoText(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblAnalyzerInfoText(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblAnalyzerInfoText(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblAnalyzerInfoText(Cntr).TextMarginRight = 3
             tblAnalyzerInfoText(Cntr).Name = "AnalyzerInfoText" & Cntr.ToString
@@ -329,7 +329,7 @@ Partial Public Class frmStatus
 
             tblModules(Cntr).Size = New Size(150, 50)
             tblModules(Cntr).Location = New Point(167 + jjj, 164 + (Cntr Mod 4) * 52)
-            tblModules(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblModules(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblModules(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblModules(Cntr).IMG_Normal = Belka_150x50_off
             tblModules(Cntr).IMG_Disabled = Belka_150x50_disabled
@@ -351,7 +351,7 @@ Partial Public Class frmStatus
             tblDataBaseInfo(Cntr) = New clsLabel2
             tblDataBaseInfo(Cntr).Size = New Size(457, 38)
             tblDataBaseInfo(Cntr).Location = New Point(167, 8 + (Cntr * 54))
-            tblDataBaseInfo(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblDataBaseInfo(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblDataBaseInfo(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblDataBaseInfo(Cntr).TextAlign = clsLabel2.TextAlignType.MiddleLeft
             tblDataBaseInfo(Cntr).TextMarginLeft = 3
@@ -368,7 +368,7 @@ Partial Public Class frmStatus
             tblDataBaseInfoText(Cntr) = New clsLabel2
             tblDataBaseInfoText(Cntr).Size = New Size(303, 30)
             tblDataBaseInfoText(Cntr).Location = New Point(148, 5)
-            tblDataBaseInfoText(Cntr).Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            tblDataBaseInfoText(Cntr).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             tblDataBaseInfoText(Cntr).Enabled = True 'no beep cu blokirana strna za da klikat vo prazno
             tblDataBaseInfoText(Cntr).TextMarginRight = 3
             tblDataBaseInfoText(Cntr).Name = "DataBaseInfoText" & Cntr.ToString

@@ -72,8 +72,8 @@ Public Class frmSynchronize
 
         ' The designer's Dispose disposes Font1 and Font4, so both must still hold a font when the
         ' form is disposed.
-        Font1 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font4 = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font4 = FontFromLogFont(GlobalVariables.Font_14px_bold)
 
         arrLabelCaption(0) = New clsLabel2()
         arrLabelCaption(0).Location = New Point(5, 48)

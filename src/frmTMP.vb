@@ -10,11 +10,11 @@ Public Class frmTMP
     ''' <summary>
     ''' These fonts belong to the form and are disposed in Dispose.
     ''' </summary>
-    Private Font24 As Font = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-    Private Font14 As Font = Font.FromLogFont(GlobalVariables.Font_14px_normal)
-    Private Font14B As Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
-    Private Font18 As Font = Font.FromLogFont(GlobalVariables.Font_18px_normal)
-    Private Font18B As Font = Font.FromLogFont(GlobalVariables.Font_18px_bold)
+    Private Font24 As Font = FontFromLogFont(GlobalVariables.Font_24px_normal)
+    Private Font14 As Font = FontFromLogFont(GlobalVariables.Font_14px_normal)
+    Private Font14B As Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
+    Private Font18 As Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
+    Private Font18B As Font = FontFromLogFont(GlobalVariables.Font_18px_bold)
 
     Private blockNo_ As Integer
     Public Property BlockNo() As Integer

@@ -595,14 +595,14 @@ Public Class frmTimeCalendar
         Dim bmpTempWeek As System.Drawing.Image = clsResources.getBitmap("frm_DateTime_lblWeek")
         ' These replace the fonts created by the field initialisers, using the program's shared
         ' LogFont definitions.
-        FontLabelToday = Font.FromLogFont(GlobalVariables.Font_24px_bold)
-        FontLabelDay = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        FontLabelDaySelect = Font.FromLogFont(GlobalVariables.Font_28px_bold)
-        FontLabelDayCaption = Font.FromLogFont(GlobalVariables.Font_24px_bold)
-        FontLabelWeek = Font.FromLogFont(GlobalVariables.Font_24px_bold)
-        FontLabelInfo = Font.FromLogFont(GlobalVariables.Font_14px_bold)
-        FontTimeFormat_normal = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        FontTimeFormat_bold = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        FontLabelToday = FontFromLogFont(GlobalVariables.Font_24px_bold)
+        FontLabelDay = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        FontLabelDaySelect = FontFromLogFont(GlobalVariables.Font_28px_bold)
+        FontLabelDayCaption = FontFromLogFont(GlobalVariables.Font_24px_bold)
+        FontLabelWeek = FontFromLogFont(GlobalVariables.Font_24px_bold)
+        FontLabelInfo = FontFromLogFont(GlobalVariables.Font_14px_bold)
+        FontTimeFormat_normal = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        FontTimeFormat_bold = FontFromLogFont(GlobalVariables.Font_24px_bold)
         ' Captions go to columns 0-6 in order. FormReload treats column 0 as Monday and column 6
         ' as Sunday, so the resource order must follow that.
         strWeekCaption(0) = GlobalVariables.arrLang("frmTimeCal_002")
@@ -841,7 +841,7 @@ Public Class frmTimeCalendar
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         ' The 55 px left margin keeps the text clear of btnClose, which shares this bottom strip
         ' at x 0.

@@ -985,7 +985,7 @@ Public Class frmUserParameters
         Dim iP As Integer = 0
 
         '---------------------------------------------
-        Font1 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
 
         Dim btnClose As New mGraphicButton
 
@@ -1080,7 +1080,7 @@ Public Class frmUserParameters
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = System.Drawing.Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 55
         lblInfo.TextMarginTop = 3

@@ -934,9 +934,9 @@ Partial Public Class frmWorkCycle
     Private Sub CreateForm()
         Me.SuspendLayout()
         'Font
-        Font1 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font2 = Font.FromLogFont(GlobalVariables.Font_24px_normal)
-        Font4 = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+        Font1 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font2 = FontFromLogFont(GlobalVariables.Font_24px_normal)
+        Font4 = FontFromLogFont(GlobalVariables.Font_14px_bold)
 
         'button close
         Dim btnClose As New mGraphicButton
@@ -1171,7 +1171,7 @@ Partial Public Class frmWorkCycle
         lblInfo = New clsLabel2
         lblInfo.Name = "lblInfo"
         lblInfo.Text = ""
-        lblInfo.Font = Font.FromLogFont(GlobalVariables.Font_12px_bold)
+        lblInfo.Font = FontFromLogFont(GlobalVariables.Font_12px_bold)
         lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         lblInfo.TextMarginLeft = 53
         lblInfo.Size = New Size(640, 50)

@@ -110,12 +110,12 @@ Public Class mDecisionWindow
         Me.dlgDoAfterClose = dlgDoAfterClose_
 
         If smallFont Then
-            FontInfo = Font.FromLogFont(GlobalVariables.Font_14px_normal)
+            FontInfo = FontFromLogFont(GlobalVariables.Font_14px_normal)
         Else
-            FontInfo = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+            FontInfo = FontFromLogFont(GlobalVariables.Font_24px_bold)
         End If
-        FontWindowTitle = Font.FromLogFont(GlobalVariables.Font_24px_bold)
-        FontButton = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        FontWindowTitle = FontFromLogFont(GlobalVariables.Font_24px_bold)
+        FontButton = FontFromLogFont(GlobalVariables.Font_24px_bold)
         alignText = alignInfoText
 
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None

@@ -67,7 +67,7 @@ Public Class mFastNavigation
             ' 380.
             ButtonsTable(i).Top = TopPadding + (TopPadding * topRow) + (topRow * topStart60)
             ButtonsTable(i).BorderPenWidth = 3
-            ButtonsTable(i).Font = Font.FromLogFont(GlobalVariables.Font_14px_bold)
+            ButtonsTable(i).Font = FontFromLogFont(GlobalVariables.Font_14px_bold)
             AddHandler ButtonsTable(i).Click, AddressOf ButtonClick
             Me.Controls.Add(ButtonsTable(i))
         Next i

@@ -35,7 +35,7 @@ Partial Class mInfoWindow
         '
         Me.lblInfo.Name = "lblInfo"
         Me.lblInfo.Text = ""
-        Me.lblInfo.Font = Font.FromLogFont(Font_12px_bold)
+        Me.lblInfo.Font = FontFromLogFont(Font_12px_bold)
         Me.lblInfo.TextAlign = clsLabel2.TextAlignType.TopLeft
         Me.lblInfo.TextMarginLeft = 55
         Me.lblInfo.TextMarginTop = 3

@@ -21,7 +21,7 @@ Partial Public Class mMenuBar
     ''' </summary>
     Private Sub EnableBar()
         Me.Font.Dispose()
-        Me.Font = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        Me.Font = FontFromLogFont(GlobalVariables.Font_24px_bold)
         Me.TextColor = Color.White
         Me.Enabled = True
     End Sub

@@ -143,7 +143,7 @@ Partial Public Class mMenuBar
         Me.ClickType = mPhoton_S.ClickType.MENU_BAR
         Me.PlacementType = mPhoton_S.PlacementType.MENU_BAR
 
-        Font = Font.FromLogFont(Font_24px_bold)
+        Font = FontFromLogFont(Font_24px_bold)
         Width = 640
         Height = 54
 

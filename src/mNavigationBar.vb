@@ -226,7 +226,7 @@ Public Class mNavigationBar
                 arrButtonNaviVisible(6) = 0
                 LocButtons()
         End Select
-        BackgroundPictBox.MainFont = Font.FromLogFont(Font_12px_bold)
+        BackgroundPictBox.MainFont = FontFromLogFont(Font_12px_bold)
     End Sub
 
 #End Region

@@ -204,7 +204,7 @@ Public Class ctrMenuBar
         Me.BackColor = Color.FromArgb(90, 101, 109)
         Me.Width = 640
         Me.Height = 54
-        Me.Font = Font.FromLogFont(GlobalVariables.Font_24px_bold)
+        Me.Font = FontFromLogFont(GlobalVariables.Font_24px_bold)
 
         If (barStructure Is Nothing) Then
             Me.Text = "---ERROR---"
