@@ -337,11 +337,11 @@ Public Module Constans
 
 #Region "--- Diagnostyka ---"
     ''' <summary>
-    ''' Equals Error_.RTC_Failure, the highest error code, so a table indexed 0 To TotalErrors
+    ''' Equals Error_.RestartLimited, the highest error code, so a table indexed 0 To TotalErrors
     ''' has one slot per Error_ member including NoErrors. It has to grow when a member is appended
     ''' to Error_.
     ''' </summary>
-    Public Const TotalErrors As Integer = 21
+    Public Const TotalErrors As Integer = 22
 
     ' Status sond temperaturowych
     ' ---------------------------
@@ -471,18 +471,9 @@ Public Module Constans
         Tint = 131
         PFlow = 132
         NONE = 255
-        IR_O2 = 34
-        IR_CO = 35
-        IR_CO2 = 36
-        CmHn_IR = 37
-        CO2_IR_Ext = 38
-        NH3 = 39
-        H2S = 40
-        NO_EC = 41
-        SO2_EC = 42
-        NO2_EC = 45
-        Sens2EC_AUX = 46
-        CO_EC = 47
+        CmHn_IR = 45
+        CO2_IR_Ext = 46
+        Sens2EC_AUX = 47
         CH4_CAT = 48
         CO2_EC = 49
     End Enum
@@ -1492,7 +1483,7 @@ Public Module Constans
 #Region "Tab.TOTAL_ERRORS"
     ''' <summary>
     ''' NoErrors is 0 and the static items 1 to 10 match the numbers in their comments. The dynamic
-    ''' items continue from CPUError 11 to RTC_Failure 21, which is the value of TotalErrors.
+    ''' items continue from CPUError 11 to RestartLimited 22, which is the value of TotalErrors.
     ''' </summary>
     Public Enum Error_ As Byte
         'Static Items:
@@ -1521,6 +1512,7 @@ Public Module Constans
         NoExcludesFile
         Continous_Failure
         RTC_Failure
+        RestartLimited
     End Enum
 
 #End Region

@@ -185,7 +185,7 @@ Partial Public Class clsPrintTemplate
         Dim colPages As Collection()
         Dim lngFileID As Long
         If Not Long.TryParse(FileID, lngFileID) Then Exit Sub
-        colFile = clsDataBase.mGetRecord(clsDataBase.TableName.IndexFile, "*", "I_ID=" & lngFileID.ToString & " and I_TYPE=" & clsTemplateInfo.FileTypeDB.PRINTOUT, "")
+        colFile = clsDataBase.mGetRecord(clsDataBase.TableName.IndexFile, "*", "I_ID=" & lngFileID.ToString & " and I_TYPE=" & Constans.FileType.Printout, "")
         If Not colFile Is Nothing Then
             colPages = clsDataBase.mGetRecords(clsDataBase.TableName.IndexFile, "*", "I_PRINT_NO=" & colFile("I_PRINT_NO"), "")
             If Not colPages Is Nothing Then
@@ -248,7 +248,7 @@ Partial Public Class clsPrintTemplate
                 f = New IO.FileStream(strPath, IO.FileMode.Create)
                 BmpPage.Save(f, System.Drawing.Imaging.ImageFormat.Png)
                 clsDataBase.mAddRecord(clsDataBase.TableName.IndexFile, "I_NAME,I_PATCH,I_TYPE,I_PRINT_NO,I_PRINT_PAGE,I_TMPL_NAME,I_INFO", _
-                                                "'" & strName & "','" & strPath.Replace("'", "''") & "'," & clsTemplateInfo.FileTypeDB.PRINTOUT & "," & _
+                                                "'" & strName & "','" & strPath.Replace("'", "''") & "'," & Constans.FileType.Printout & "," & _
                                                 printNo & "," & PageNo & ",'" & strTempaltet.Replace("'", "''") & "', '" & strName & "'")
                 bolRezult = True
                 If Not f Is Nothing Then
@@ -383,7 +383,7 @@ Partial Public Class clsPrintTemplate
         If bolFromFile Then
             Try
                 Dim colFile As Collection = Nothing
-                colFile = clsDataBase.mGetRecord(clsDataBase.TableName.IndexFile, "*", "I_PRINT_NO=" & intTmpPrintNo & " and I_PRINT_PAGE=" & pageNo_ & " and I_TYPE=" & clsTemplateInfo.FileTypeDB.PRINTOUT, "")
+                colFile = clsDataBase.mGetRecord(clsDataBase.TableName.IndexFile, "*", "I_PRINT_NO=" & intTmpPrintNo & " and I_PRINT_PAGE=" & pageNo_ & " and I_TYPE=" & Constans.FileType.Printout, "")
                 If Not colFile Is Nothing Then
                     If Not BmpPage Is Nothing Then BmpPage.Dispose()
                     Dim img As ImageLoader.ImgLoader = ImageLoader.ImgLoader.CreateFromFile(colFile("I_PATCH").ToString)
@@ -1095,7 +1095,7 @@ Partial Public Class clsPrintTemplate
                     Dim varLabel As String
                     txt = node_.InnerXml
                     varLabel = GlobalVariables.arrLang("prnTemplate_001")
-                    If n = GlobalVariables.MeasureBlockNo.BarometricPressure Or n = GlobalVariables.MeasureBlockNo.PressureCO Then varLabel = GlobalVariables.arrLang("prnTemplate_007")
+                    If n = Constans.BLOCK_NUMBER.Pdif Or n = Constans.BLOCK_NUMBER.Pabs Then varLabel = GlobalVariables.arrLang("prnTemplate_007")
                     txt = txt.Replace("varLabel", varLabel)
                     txt = txt.Replace("varVariableName", getBlockName(n))
                     txt = txt.Replace("varVariableUnit", GlobalVariables.pMeasureBlocks_tmp(n).baseUnit.ToString)
@@ -1122,13 +1122,13 @@ Partial Public Class clsPrintTemplate
                         Continue For
                     Else
                         Dim blockUnit As Unit = GlobalVariables.pMeasureBlocks_tmp(n).baseUnit
-                        If n = GlobalVariables.MeasureBlockNo.BarometricPressure Then
+                        If n = Constans.BLOCK_NUMBER.Pdif Then
                             varLabel = GlobalVariables.arrLang("prnTemplate_007")
                             blockUnit = getUnit(GlobalVariables.UnitPressDiff, blockUnit)
-                        ElseIf n = GlobalVariables.MeasureBlockNo.PressureCO Then
+                        ElseIf n = Constans.BLOCK_NUMBER.Pabs Then
                             varLabel = GlobalVariables.arrLang("prnTemplate_007")
                             blockUnit = getUnit(GlobalVariables.UnitPressAtm, blockUnit)
-                        ElseIf n = GlobalVariables.MeasureBlockNo.Temperature Or n = GlobalVariables.MeasureBlockNo.TemperatureIN Then
+                        ElseIf n = Constans.BLOCK_NUMBER.Tgas Or n = Constans.BLOCK_NUMBER.Tamb Then
                             varLabel = GlobalVariables.arrLang("prnTemplate_008")
                             blockUnit = getUnit(GlobalVariables.UnitTemp, blockUnit)
                         End If

@@ -504,9 +504,9 @@ Partial Public Class frmMain
                 NaviBar.ForeColor = System.Drawing.Color.Black
                 ' A DispVariable of -1 means the cOptBlock block is shown.
                 If DispVariable = -1 Then
-                    mString = clsForm.GetBlockName(cOptBlock) & ": " & clsForm.GetBlockInfo(cOptBlock)
+                    mString = getBlockName(cOptBlock) & ": " & getBlockInfo(cOptBlock)
                 Else
-                    mString = clsForm.GetBlockName(DispVariable) & ": " & clsForm.GetBlockInfo(DispVariable)
+                    mString = getBlockName(DispVariable) & ": " & getBlockInfo(DispVariable)
                 End If
             End If
             PramInfoCnt += CByte(1)

@@ -344,7 +344,7 @@ Partial Public Class frmMain
         ModePhase = Mode_Phase.Zeroing
 
         ' Clears only the ZEROING bit and keeps the other flags.
-        DigitInFuncInProgress = DigitInFuncInProgress And Not DigitInFunc.ZEROING
+        DigitInFuncInProgress = DigitInFuncInProgress And Not clsDigitIO.DigIOFunction.Zero_sensors
 
 
     End Sub

@@ -196,7 +196,7 @@ Partial Public Class frmMain
                 Case Constans.Work_Mode.Continous
 
                     If ContinousPhase = Constans.Continous.Measurements Then
-                        If DateTime.Now.CompareTo(NextRestartTime) > 0 And OtherErrors(Constans.OtherError.RestartLimited) Then
+                        If DateTime.Now.CompareTo(NextRestartTime) > 0 And OtherErrors(Constans.Error_.RestartLimited) Then
                             System.Diagnostics.Debug.WriteLine("RESTART: Continous." & "Measurements ")
                             Return True
                         End If

@@ -212,7 +212,7 @@ Public Class frmUserSelect
         ' paths are looked up only when at least one user was found.
         arrData = mGetRecords(TableName.Person, "*", "P_TYPE=1 AND P_ACTIVE = 1", "P_FIRST_NAME, P_LAST_NAME ASC")
         If Not arrData Is Nothing Then
-            arrImage = mGetRecords(TableName.IndexFile, "*", "I_TYPE=" & IndexFileType.USER_IMAGE, "")
+            arrImage = mGetRecords(TableName.IndexFile, "*", "I_TYPE=" & Constans.FileType.Image, "")
             If Not arrImage Is Nothing Then
                 LoadUserImage()
             End If

@@ -1775,7 +1775,7 @@ Public Module modCalculations
                     End If
 
                     Select Case pMeasureBlocks(nWpetli).SensorCode
-                        Case Constans.SENSOR_CODE.IR_O2, Constans.SENSOR_CODE.IR_CO, Constans.SENSOR_CODE.IR_CO2
+                        Case Constans.SENSOR_CODE.O2_ELCH, Constans.SENSOR_CODE.O2_MOX, Constans.SENSOR_CODE.O2_PMAG
                             ' 2095 equals the 20.95 that calculate_CO2 and calculate_Lambda use as
                             ' the O2 ceiling. Readings above 2070 are lifted to it only when
                             ' bolPullUpO2Result is set.
@@ -1784,7 +1784,7 @@ Public Module modCalculations
                         Case Constans.SENSOR_CODE.CO_IR, Constans.SENSOR_CODE.CH4_IR, Constans.SENSOR_CODE.CmHn_IR, _
                              Constans.SENSOR_CODE.NO_IR, Constans.SENSOR_CODE.NO2_IR, Constans.SENSOR_CODE.SO2_IR, _
                              Constans.SENSOR_CODE.CO2_IR, Constans.SENSOR_CODE.CO2_IR_Ext, _
-                             Constans.SENSOR_CODE.NH3, Constans.SENSOR_CODE.H2S
+                             Constans.SENSOR_CODE.NH3_ELCH, Constans.SENSOR_CODE.H2S_ELCH
 
                             If tmp_value <= pMeasureBlocks(nWpetli).MeasureRange Then
                                 ' &HAA selects one-point and &H5A multi-point pressure
@@ -1810,8 +1810,8 @@ Public Module modCalculations
                                 End If
                             End If
 
-                        Case Constans.SENSOR_CODE.NO_EC, Constans.SENSOR_CODE.SO2_EC, Constans.SENSOR_CODE.NO2_EC, Constans.SENSOR_CODE.Sens2EC_AUX, _
-                             Constans.SENSOR_CODE.CO_EC, Constans.SENSOR_CODE.CH4_CAT, Constans.SENSOR_CODE.CO2_EC, Constans.SENSOR_CODE.NH3
+                        Case Constans.SENSOR_CODE.NO_ELCH, Constans.SENSOR_CODE.SO2_ELCH, Constans.SENSOR_CODE.NO2_ELCH, Constans.SENSOR_CODE.Sens2EC_AUX, _
+                             Constans.SENSOR_CODE.CO_ELCH, Constans.SENSOR_CODE.CH4_CAT, Constans.SENSOR_CODE.CO2_EC, Constans.SENSOR_CODE.NH3_ELCH
 
                             'KOMPENSACJA GAZGW TOKSYCZNYCH
                             tmp_value = CompensateSO2(tmp_value, CByte(pMeasureBlocks(nWpetli).address And 15))
