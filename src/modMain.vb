@@ -277,9 +277,9 @@ Partial Public Module modMain
     ''' <summary>
     ''' Puts a module into Modules(slot); with an address (module × 16 + channel) the slot is the
     ''' address's module. A status reply is the CPU's 7-byte frame or a sensor's 9-byte frame
-    ''' (0A, module, then the same 7 bytes): command 09, module type, firmware (25 = "2.5"),
-    ''' serial number (2 bytes, LE), CRC state (0 = good), production year - 2000. Without a reply
-    ''' a module already present is kept, and a new one gets only the given type.
+    ''' (0A, module, then the same 7 bytes): 09, module type, firmware major, minor, -, CRC state
+    ''' (0 = good), -. Without a reply a module already there is kept, and a new one gets the given
+    ''' type. The serial number is the analyser's (SET_SERIAL).
     ''' </summary>
     Public Sub AddModule(ByVal slot As Integer, ByVal status As Byte(), ByVal address As Integer, _
                          ByVal type As Module_Type)
@@ -292,10 +292,9 @@ Partial Public Module modMain
         If status IsNot Nothing Then
             Dim d As Integer = status.Length - 7
             m.Type = CType(status(d + 1), Module_Type)
-            m.Firmware = (status(d + 2) \ 10) & "." & (status(d + 2) Mod 10)
-            m.SerialNo = (status(d + 3) Or CInt(status(d + 4)) << 8).ToString("00000000")
-            m.ProductionDate = New Date(2000 + status(d + 6), 1, 1)
+            m.Firmware = status(d + 2) & "." & status(d + 3)
         End If
+        m.SerialNo = CStr(clsDataBase.mGetField(clsDataBase.TableName.Settings, "SET_SERIAL"))
         m.Name = m.Type.ToString
 
         Select Case m.Type And &HF0

@@ -1,0 +1,139 @@
+Imports System.IO
+Imports System.Runtime.Serialization
+Imports System.Threading
+Imports mPhoton_S
+Imports Xunit
+
+''' <summary>
+''' The measuring path: the CPU's 320-byte reply through modCalculations.updateResults into the
+''' blocks and buffers, the derived values, the units, and the loss of a sensor.
+''' </summary>
+Public Class MeasurementTests
+    Implements IClassFixture(Of NewDatabase), IDisposable
+
+    Private ReadOnly db As NewDatabase
+
+    Public Sub New(ByVal fixture As NewDatabase)
+        db = fixture
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsDataBase.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' What the program's start sets up before the first reply: the database, the global arrays,
+    ''' the settings (LoadSettings, and the active fuel's CO2max as loadFuelParams gives it) and
+    ''' InitMeasureBlocks. pCom stands for a serial line that is not open: it keeps the CPU
+    ''' settings order, and InitMeasureBlocks finds no module.
+    ''' </summary>
+    Private Sub StartMeasuring()
+        TestDevice.NewDisk()
+        Directory.CreateDirectory(Constans.strDB_Path)
+        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
+        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+        LoadSettings()
+        Fuel_CO2max = 15.4F ' F_CO2_MAX of fuel 1, the active fuel of a new database
+        FuelIDOld = ActiveFuelID
+        pMeasureBlocks = New measurementBlock(119) {}
+        pBuffers = New clsBuffers(100, pMeasureBlocks)
+        Modules = New ModulInfo(12) {}
+        OtherErrors = New Boolean(Constans.TotalErrors) {}
+        mainCPUSettingsOrder = New Byte(19) {}
+        pCom = CType(FormatterServices.GetUninitializedObject(GetType(clsCom)), clsCom)
+        modCalculations.InitMeasureBlocks()
+    End Sub
+
+    ''' <summary>
+    ''' A reply with one 10-byte record per sensor from offset 20: address, -, sensor code, value
+    ''' + 32768 (LE), DP + 1, unit code.
+    ''' </summary>
+    Private Shared Function Reply(ParamArray records As Integer()()) As Byte()
+        Dim r(319) As Byte
+        For k As Integer = 0 To records.Length - 1
+            Dim rec As Integer() = records(k)
+            Dim i As Integer = 20 + 10 * k
+            Dim v As Integer = rec(2) + 32768
+            r(i) = CByte(rec(0)) : r(i + 2) = CByte(rec(1))
+            r(i + 3) = CByte(v And 255) : r(i + 4) = CByte(v >> 8)
+            r(i + 5) = CByte(rec(3) + 1) : r(i + 6) = CByte(rec(4))
+        Next
+        Return r
+    End Function
+
+    ' {address, sensor code, value, DP, unit}: O2 4.00 % (module 1) and CO 100 ppm (module 2).
+    Private Shared ReadOnly O2 As Integer() = {&H15, Constans.SENSOR_CODE.O2_ELCH, 400, 2, Constans.UnitSS.Procent}
+    Private Shared ReadOnly CO As Integer() = {&H26, Constans.SENSOR_CODE.CO_ELCH, 100, 0, Constans.UnitSS.ppm}
+
+    ''' <summary>
+    ''' One pass of the 2 s cycle; waits for the derived values, which are computed on a pool
+    ''' thread (block 95 is the last of them here).
+    ''' </summary>
+    Private Shared Sub Pass(ByVal reply As Byte())
+        results = reply
+        Dim n As Integer = pBuffers.getSize_AvrValueBuf(95)
+        modCalculations.updateResults()
+        Dim limit As Date = Date.Now.AddSeconds(10)
+        Do While pBuffers.getSize_AvrValueBuf(95) = n AndAlso Date.Now < limit
+            Thread.Sleep(10)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub ReplyGivesBlocksAndDerivedValues()
+        StartMeasuring()
+        Pass(Reply(O2, CO))
+
+        Assert.Equal("%", pMeasureBlocks(0).baseUnit.Name)
+        Assert.Equal(2, pMeasureBlocks(0).baseUnit.DP)
+        Assert.Equal(400, pBuffers.getLastValue(0))
+        Assert.Equal("ppm", pMeasureBlocks(5).baseUnit.Name)
+        Assert.Equal(0, pMeasureBlocks(5).baseUnit.DP)
+        Assert.Equal(100, pBuffers.getLastValue(5))
+        Assert.Equal(2, intSensorsCount)
+        Assert.Equal("CO", CType(Sensors(1), Sensor).Name)
+
+        ' CO2 from O2 for fuel 1 (CO2max 15.4): 15.4 × (1 − 4/20.95) = 12.46 %; lambda by CO2
+        ' 15.4/12.46 = 1.24.
+        Assert.Equal(1246, pBuffers.getLastValue(98))
+        Assert.Equal(124, pBuffers.getLastValue(93))
+        ' The CPU gets O2 and CO2 in hundredths of a percent, + 32768 (LE).
+        Assert.Equal(New Byte() {&H90, &H81, &HDE, &H84}, mainCPUSettingsOrder.Skip(14).Take(4).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub UnitsConvert()
+        StartMeasuring()
+        Dim celsius As Unit = getUnit(Constans.UnitSS.stC, Nothing)
+        celsius.DP = 1
+        Dim fahrenheit As Unit = getUnit(Constans.UnitSS.stF, celsius)
+
+        Assert.Equal("°F", fahrenheit.ToString())
+        Assert.Equal("######0.0", fahrenheit.Format)
+        Assert.Equal(212.0F, ChangeUnit(1000, celsius, fahrenheit))
+        Assert.Equal(0.04F, ChangeUnit(400, getUnit(UNITS.PPM), getUnit("%")), 5)
+        Assert.Equal(101300.0F, ChangeUnit_noDP(1013, getUnit("hPa"), getUnit("Pa")), 1)
+    End Sub
+
+    <Fact>
+    Public Sub SensorMissingFromRepliesIsDropped()
+        StartMeasuring()
+        Pass(Reply(O2, CO))
+
+        ' Five replies without CO repeat its last value and count the misses up to 5 (failed).
+        For i As Integer = 1 To 5
+            Pass(Reply(O2))
+        Next
+        Assert.Equal(5, pMeasureBlocks(5).errors)
+        Assert.Equal(100, pBuffers.getLastValue(5))
+        Assert.Equal(1, SensorOnList(5))
+
+        ' The next one drops the sensor and its module.
+        Pass(Reply(O2))
+        Assert.Equal(-32768, pBuffers.getLastValue(5))
+        Assert.Equal(-1, SensorOnList(5))
+        Assert.Equal(1, intSensorsCount)
+        Assert.Null(Modules(2))
+        Assert.NotNull(Modules(1))
+    End Sub
+End Class
