@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports System.Threading
 Imports mPhoton_S
@@ -23,9 +24,9 @@ Public Class MeasurementTests
 
     ''' <summary>
     ''' What the program's start sets up before the first reply: the database, the global arrays,
-    ''' the settings (LoadSettings, and the active fuel's CO2max as loadFuelParams gives it) and
-    ''' InitMeasureBlocks. pCom stands for a serial line that is not open: it keeps the CPU
-    ''' settings order, and InitMeasureBlocks finds no module.
+    ''' the settings (LoadSettings, and the active fuel's CO2max as loadFuelParams gives it) and the
+    ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line that is
+    ''' not open: its orders queue up unsent.
     ''' </summary>
     Private Sub StartMeasuring()
         TestDevice.NewDisk()
@@ -40,8 +41,11 @@ Public Class MeasurementTests
         Modules = New ModulInfo(12) {}
         OtherErrors = New Boolean(Constans.TotalErrors) {}
         mainCPUSettingsOrder = New Byte(19) {}
+        Sensors = New ArrayList
+        intSensorsCount = 0
+        modCalculations.initUnits()
         pCom = CType(FormatterServices.GetUninitializedObject(GetType(clsCom)), clsCom)
-        modCalculations.InitMeasureBlocks()
+        GetType(clsCom).GetField("bufOrders", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(pCom, New Queue)
     End Sub
 
     ''' <summary>
