@@ -370,7 +370,7 @@ Public Class MODBUSTcpListener
                 End Select
 
 
-                bolsave = clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_PRESS_DIFF_UNIT", tymNOinNOxSource.ToString, "PS_ID=" & strfield.ToString)
+                bolsave = clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_NO_IN_NOX_SOURCE", tymNOinNOxSource.ToString, "PS_ID=" & strfield.ToString)
 
                 If bolsave = True Then
                     NOinNOxSource = tymNOinNOxSource

@@ -22,6 +22,44 @@ Public Class MyTcpListener
     ' Remote Display
     Private wyTablica() As Byte
 
+    ''' <summary>
+    ''' Status bytes of the replies: those the boards answer with on COM2 (&amp;HE5 the CPU's
+    ''' acknowledge, &amp;H3A a refused order), and &amp;H0A that heads a sensor's reply.
+    ''' </summary>
+    Public Enum SerialRespond As Byte
+        DataReceived = &HE5
+        DataSaved = &HA
+        [Error] = &H3A
+    End Enum
+
+    ''' <summary>
+    ''' Order codes that head the replies: the client's file orders and the sensor's memory
+    ''' sub-orders they answer.
+    ''' </summary>
+    Public Enum SerialOrders As Byte
+        Save1B_ToEE = &H10
+        RequestToOpenFileToRead = &H11
+        RequestToOpenFileToWrite = &H12
+        SavePage_ToEE = &H13
+        RequestForFilePart = &H15
+        CloseFile = &H17
+    End Enum
+
+    ''' <summary>
+    ''' The kind of a file the client sends (order &amp;H12), kept as the I_TYPE of its IndexFile
+    ''' row, so each is the Constans.FileType that lists it.
+    ''' </summary>
+    Public Enum TransmitionType As Byte
+        Image = Constans.FileType.Image
+        Printouts = Constans.FileType.Printout
+        Printscreen = Constans.FileType.PrintScreen
+        Flesh_MCU = Constans.FileType.FirmwareBackup
+        Language = Constans.FileType.LangFile
+        Flesh_Photon = Constans.FileType.FlashBackup
+        Templates = Constans.FileType.Tmpl_Other
+        IxralorTemplates = Constans.FileType.Tmpl_Ixralor
+    End Enum
+
     Public Function CloseFile() As Boolean
         Try
             If Not binReader Is Nothing Then
@@ -124,6 +162,7 @@ Public Class MyTcpListener
                 Application.DoEvents()
             ElseIf iFileIDinDataBase = -1 Then ' open remote display file on Data Card
                 FilePath = "RemoteSnapShot.jpg"
+                MainForm.makeRemoteSnapShot(Nothing)
                 binReader = New BinaryReader(GlobalVariables.snapShotStream)
                 binReader.BaseStream.Seek(0, SeekOrigin.Begin)
                 OpenFile = binReader.BaseStream.Length
@@ -562,7 +601,7 @@ Public Class MyTcpListener
                                     Dim mXdif As Integer = mX - ptMouseAt.X
                                     Dim mYdif As Integer = mY - ptMouseAt.Y
 
-                                    modWinAPI.mouse_event(MOUSEEVENTF_LEFTDOWN Or MOUSEEVENTF_LEFTUP, mXdif / 2, mYdif / 2, 0, 0)
+                                    modWinAPI.mouse_event(MouseEventFlags.LEFTDOWN Or MouseEventFlags.LEFTUP, mXdif / 2, mYdif / 2, 0, 0)
                                     ReDim msg(1)
                                     msg(0) = &H14
                                     msg(1) = SerialRespond.DataReceived

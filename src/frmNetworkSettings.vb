@@ -9,6 +9,24 @@ Public Class frmNetworkSettings
     Private Shared Function KernelIoControl(ByVal dwIoControlCode As Integer, ByVal lpInBuf As IntPtr, ByVal nInBufSize As Integer, ByVal lpOutBuf As IntPtr, ByVal nOutBufSize As Integer, ByVal lpBytesReturned As IntPtr) As Integer
     End Function
 
+    ''' <summary>
+    ''' Restarts the panel, which takes the saved network settings.
+    ''' </summary>
+    Private Sub Reboot()
+        KernelIoControl(IOCTL_HAL_REBOOT, IntPtr.Zero, 0, IntPtr.Zero, 0, IntPtr.Zero)
+    End Sub
+
+    ''' <summary>
+    ''' The TCP/IP settings of the panel's network adapter (clsUDPserver reads the same key),
+    ''' opened for writing at each use, as the form closes it after reading and after saving;
+    ''' Nothing when the key is absent.
+    ''' </summary>
+    Private ReadOnly Property regKey() As RegistryKey
+        Get
+            Return Registry.LocalMachine.OpenSubKey("Comm\PCI\E100CE51\Parms\TCPIP\", True)
+        End Get
+    End Property
+
 #Region "InitializeComponent"
 
     Private btnSave As mGraphicButton

@@ -198,9 +198,8 @@ Partial Public Module modMain
         Dim strName As String = "PrtScr_" & Date.Now.ToString("yyyyMMdd_HHmmss") & ".jpg"
         Try
             Directory.CreateDirectory(strPath)
-            Using bmpScreen As New Bitmap(rectArea.Width, rectArea.Height), g As Graphics = Graphics.FromImage(bmpScreen), fs As New FileStream(strPath & strName, FileMode.Create)
-                g.CopyFromScreen(rectArea.Location, Point.Empty, rectArea.Size)
-                bmpScreen.Save(fs, Imaging.ImageFormat.Jpeg)
+            Using fs As New FileStream(strPath & strName, FileMode.Create)
+                SaveScreen(rectArea, fs)
             End Using
             If strTarget <> "pendrive" Then
                 clsDataBase.mAddRecord2(TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE, I_MODE", "'" & strName & "', '" & Replace(strPath & strName, "'", "''") & "', " & FileType.PrintScreen & ", 1")
@@ -209,6 +208,33 @@ Partial Public Module modMain
             MyMsgBox(cDecisionIco.EXCLAMATION, arrLang("mDecision_016"), ex.Message)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The screen as a JPEG in snapShotStream, which the TCP server sends as its file -1.
+    ''' </summary>
+    Public Sub RemoteSnapShot()
+        Dim msScreen As New MemoryStream
+        SaveScreen(Screen.PrimaryScreen.Bounds, msScreen)
+        snapShotStream = msScreen
+    End Sub
+
+    Private Sub SaveScreen(ByVal rectArea As Rectangle, ByVal stream As Stream)
+        Using bmpScreen As New Bitmap(rectArea.Width, rectArea.Height), g As Graphics = Graphics.FromImage(bmpScreen)
+            g.CopyFromScreen(rectArea.Location, Point.Empty, rectArea.Size)
+            bmpScreen.Save(stream, Imaging.ImageFormat.Jpeg)
+        End Using
+    End Sub
+#End Region
+
+#Region "Network"
+    ''' <summary>
+    ''' Part intPart (1 to 4) of a dotted address such as "192.168.0.1"; "" when it has fewer.
+    ''' </summary>
+    Public Function GetAddressPart(ByVal strAddress As String, ByVal intPart As Integer) As String
+        Dim arrParts() As String = Split(strAddress, ".")
+        If intPart > arrParts.Length Then Return ""
+        Return arrParts(intPart - 1)
+    End Function
 #End Region
 
 #Region "Times and names"

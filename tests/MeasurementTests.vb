@@ -28,7 +28,7 @@ Public Class MeasurementTests
     ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line that is
     ''' not open: its orders queue up unsent.
     ''' </summary>
-    Private Sub StartMeasuring()
+    Friend Shared Sub StartMeasuring(ByVal db As NewDatabase)
         TestDevice.NewDisk()
         Directory.CreateDirectory(Constans.strDB_Path)
         File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
@@ -52,7 +52,7 @@ Public Class MeasurementTests
     ''' A reply with one 10-byte record per sensor from offset 20: address, -, sensor code, value
     ''' + 32768 (LE), DP + 1, unit code.
     ''' </summary>
-    Private Shared Function Reply(ParamArray records As Integer()()) As Byte()
+    Friend Shared Function Reply(ParamArray records As Integer()()) As Byte()
         Dim r(319) As Byte
         For k As Integer = 0 To records.Length - 1
             Dim rec As Integer() = records(k)
@@ -66,14 +66,14 @@ Public Class MeasurementTests
     End Function
 
     ' {address, sensor code, value, DP, unit}: O2 4.00 % (module 1) and CO 100 ppm (module 2).
-    Private Shared ReadOnly O2 As Integer() = {&H15, Constans.SENSOR_CODE.O2_ELCH, 400, 2, Constans.UnitSS.Procent}
-    Private Shared ReadOnly CO As Integer() = {&H26, Constans.SENSOR_CODE.CO_ELCH, 100, 0, Constans.UnitSS.ppm}
+    Friend Shared ReadOnly O2 As Integer() = {&H15, Constans.SENSOR_CODE.O2_ELCH, 400, 2, Constans.UnitSS.Procent}
+    Friend Shared ReadOnly CO As Integer() = {&H26, Constans.SENSOR_CODE.CO_ELCH, 100, 0, Constans.UnitSS.ppm}
 
     ''' <summary>
     ''' One pass of the 2 s cycle; waits for the derived values, which are computed on a pool
     ''' thread (block 95 is the last of them here).
     ''' </summary>
-    Private Shared Sub Pass(ByVal reply As Byte())
+    Friend Shared Sub Pass(ByVal reply As Byte())
         results = reply
         Dim n As Integer = pBuffers.getSize_AvrValueBuf(95)
         modCalculations.updateResults()
@@ -85,7 +85,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub ReplyGivesBlocksAndDerivedValues()
-        StartMeasuring()
+        StartMeasuring(db)
         Pass(Reply(O2, CO))
 
         Assert.Equal("%", pMeasureBlocks(0).baseUnit.Name)
@@ -107,7 +107,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub UnitsConvert()
-        StartMeasuring()
+        StartMeasuring(db)
         Dim celsius As Unit = getUnit(Constans.UnitSS.stC, Nothing)
         celsius.DP = 1
         Dim fahrenheit As Unit = getUnit(Constans.UnitSS.stF, celsius)
@@ -121,7 +121,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub SensorMissingFromRepliesIsDropped()
-        StartMeasuring()
+        StartMeasuring(db)
         Pass(Reply(O2, CO))
 
         ' Five replies without CO repeat its last value and count the misses up to 5 (failed).

@@ -95,11 +95,70 @@ int WaitForSingleObject(intptr_t h, int ms)
     return 0x102; /* WAIT_TIMEOUT */
 }
 
+/* IOCTL_HAL_REBOOT restarts the panel: here it ends the program, as the panel's restart did;
+ * this machine is not restarted. */
 unsigned int KernelIoControl(unsigned int code, intptr_t *in, unsigned int insize,
                              intptr_t *out, unsigned int outsize, unsigned int *returned)
 {
+    if (code == 0x0101003C)
+        _exit(0);
     if (returned)
         *returned = 0;
+    return 1;
+}
+
+/* ---- coredll: the pointer, on the program's own X display ($DISPLAY) through XTest ----
+ * libX11 and libXtst are loaded when first needed; without them both calls fail.
+ * mouse_event moves the pointer by twice dx, dy, as the panel's pointer speed did (the TCP
+ * server's click order halves the distance for it), then presses and releases the buttons. */
+typedef struct { int32_t x, y; } POINT;
+static void *dpy;
+static void *(*pXOpenDisplay)(const char *);
+static unsigned long (*pXDefaultRootWindow)(void *);
+static int (*pXQueryPointer)(void *, unsigned long, unsigned long *, unsigned long *, int *, int *,
+                             int *, int *, unsigned int *);
+static int (*pXFlush)(void *);
+static int (*pXTestFakeRelativeMotionEvent)(void *, int, int, unsigned long);
+static int (*pXTestFakeButtonEvent)(void *, unsigned int, int, unsigned long);
+
+static int x_open(void)
+{
+    if (dpy)
+        return 1;
+    void *x11 = dlopen("libX11.so.6", RTLD_NOW), *xtst = dlopen("libXtst.so.6", RTLD_NOW);
+    if (!x11 || !xtst)
+        return 0;
+    pXOpenDisplay = dlsym(x11, "XOpenDisplay");
+    pXDefaultRootWindow = dlsym(x11, "XDefaultRootWindow");
+    pXQueryPointer = dlsym(x11, "XQueryPointer");
+    pXFlush = dlsym(x11, "XFlush");
+    pXTestFakeRelativeMotionEvent = dlsym(xtst, "XTestFakeRelativeMotionEvent");
+    pXTestFakeButtonEvent = dlsym(xtst, "XTestFakeButtonEvent");
+    dpy = pXOpenDisplay(NULL);
+    return dpy != NULL;
+}
+
+int GetCursorPos(POINT *pt)
+{
+    unsigned long root, child;
+    int wx, wy;
+    unsigned int mask;
+    if (!x_open())
+        return 0;
+    return pXQueryPointer(dpy, pXDefaultRootWindow(dpy), &root, &child, &pt->x, &pt->y, &wx, &wy, &mask);
+}
+
+int mouse_event(int flags, int dx, int dy, int buttons, int extra)
+{
+    if (!x_open())
+        return 0;
+    if (dx || dy)
+        pXTestFakeRelativeMotionEvent(dpy, 2 * dx, 2 * dy, 0);
+    if (flags & 0x2) /* MOUSEEVENTF_LEFTDOWN */
+        pXTestFakeButtonEvent(dpy, 1, 1, 0);
+    if (flags & 0x4) /* MOUSEEVENTF_LEFTUP */
+        pXTestFakeButtonEvent(dpy, 1, 0, 0);
+    pXFlush(dpy);
     return 1;
 }
 

@@ -1,0 +1,189 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports mPhoton_S
+Imports Xunit
+
+''' <summary>
+''' The network servers through their own listeners, reached from this machine (127.0.0.1) as a
+''' client on the panel's network reaches them, and the network settings screen.
+''' </summary>
+Public Class NetworkTests
+    Implements IClassFixture(Of NewDatabase), IDisposable
+
+    Private ReadOnly db As NewDatabase
+
+    Public Sub New(ByVal fixture As NewDatabase)
+        db = fixture
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("Comm\PCI\E100CE51\Parms\TCPIP")
+            key.SetValue("EnableDHCP", 0)
+            key.SetValue("IpAddress", New String() {"127.0.0.1"})
+            key.SetValue("Subnetmask", New String() {"255.0.0.0"})
+            key.SetValue("DefaultGateway", New String() {"127.0.0.1"})
+        End Using
+        Modules = New ModulInfo(11) {}
+        Modules(0) = New ModulInfo With {.SerialNo = "AB123456"}
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsDataBase.Dispose()
+    End Sub
+
+    ''' <summary>A client of the server on port intPort of this machine, once it listens (10 s at most).</summary>
+    Private Shared Function Connect(ByVal intPort As Integer) As TcpClient
+        Dim limit As Date = Date.Now.AddSeconds(10)
+        Do
+            Try
+                Dim client As New TcpClient("127.0.0.1", intPort)
+                client.GetStream().ReadTimeout = 10000
+                Return client
+            Catch ex As SocketException When Date.Now < limit
+                Thread.Sleep(100)
+            End Try
+        Loop
+    End Function
+
+    ''' <summary>Sends one request and reads a reply of intLength bytes.</summary>
+    Private Shared Function Ask(ByVal client As TcpClient, ByVal request As Byte(), ByVal intLength As Integer) As Byte()
+        Dim stream As NetworkStream = client.GetStream()
+        stream.Write(request, 0, request.Length)
+        Dim reply(intLength - 1) As Byte
+        Dim n As Integer
+        Do While n < intLength
+            Dim k As Integer = stream.Read(reply, n, intLength - n)
+            If k = 0 Then Exit Do
+            n += k
+        Loop
+        Return reply.Take(n).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ServiceServerGivesStatusAndLiveBlock()
+        results = Enumerable.Range(0, 320).Select(Function(i) CByte(i Mod 251)).ToArray()
+        Serwerek = New MyTcpListener
+        Serwerek.makeThreade(Nothing)
+        Serwerek.startThreade()
+        Try
+            Using client As TcpClient = Connect(50505)
+                Dim status As Byte() = Ask(client, {&H18}, 20)
+                Assert.Equal(&H18, status(0))
+                Assert.Equal("AB123456", Encoding.ASCII.GetString(status, 1, 8))
+                Assert.Equal(New Byte() {&HC8, &H55}, status.Skip(9).Take(2))
+                Assert.Equal(New Byte() {&H8}.Concat(results), Ask(client, {&H8}, 321))
+            End Using
+        Finally
+            Serwerek.stopThreade()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ModbusReadsBlocksAndWritesSettings()
+        MeasurementTests.StartMeasuring(db)
+        MeasurementTests.Pass(MeasurementTests.Reply(MeasurementTests.O2, MeasurementTests.CO))
+        ActiveUserID = 1
+        LoadOperatorSettings(ActiveUserID)
+        Dim free As New TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        intTCPModbusPort = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+        SerwMODBUS = New MODBUSTcpListener
+        SerwMODBUS.makeThreade(Nothing)
+        SerwMODBUS.startThreade()
+        Try
+            Using client As TcpClient = Connect(intTCPModbusPort)
+                ' FC3: 12 registers from 30000, blocks 0 to 5, each its average + 32768 and its unit's
+                ' base unit (ppm for both) with the decimals; block 0 is O2 4.00 %, block 5 CO 100 ppm.
+                Dim reply As Byte() = Ask(client, {0, 1, 0, 0, 0, 6, 1, 3, &H75, &H30, 0, 12}, 33)
+                Assert.Equal(New Byte() {0, 1, 0, 0, 0, 27, 1, 3, 24}, reply.Take(9))
+                Assert.Equal(New Byte() {&H81, &H90, Constans.UnitSS.ppm, 2, 0, 0, &HFF, &HFF}, reply.Skip(9).Take(8))
+                Assert.Equal(New Byte() {&H80, 100, Constans.UnitSS.ppm, 0}, reply.Skip(29).Take(4))
+
+                ' FC6 40241: the NO source (high byte) and the averaging time (low byte).
+                Dim write As Byte() = {0, 2, 0, 0, 0, 6, 1, 6, &H9D, &H31, 1, 10}
+                Assert.Equal(write, Ask(client, write, 12))
+            End Using
+        Finally
+            SerwMODBUS.stopThreade()
+        End Try
+        Assert.Equal(1, NOinNOxSource)
+        Assert.Equal(10, AVRtime)
+        Dim ps As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.PersonSettings, "*", "PS_ID=" & clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID=1", "").ToString, "")
+        Assert.Equal(1, CInt(ps("PS_NO_IN_NOX_SOURCE")))
+        Assert.Equal(CInt(UnitPressDiff), CInt(ps("PS_PRESS_DIFF_UNIT")))
+        Assert.Equal(10, CInt(clsDataBase.mGetField(clsDataBase.TableName.Settings, "SET_TAVR", "SET_ID=1", "")))
+    End Sub
+
+    <Fact>
+    Public Sub DiscoveryGetsSerialAndAddresses()
+        SerwerUDP = New clsUDPserver
+        SerwerUDP.makeThreade(Nothing)
+        SerwerUDP.startThreade()
+        Dim reply As Byte() = Nothing
+        Using client As New UdpClient(New IPEndPoint(IPAddress.Loopback, 11000))
+            client.Client.ReceiveTimeout = 2000
+            ' The server binds its port on its own thread: the request is sent again until a reply comes.
+            For i As Integer = 1 To 5
+                client.Send(Encoding.ASCII.GetBytes("0123456789"), 10, New IPEndPoint(IPAddress.Loopback, 11001))
+                Try
+                    reply = client.Receive(Nothing)
+                    Exit For
+                Catch ex As SocketException
+                End Try
+            Next
+        End Using
+        SerwerUDP.stopThreade()
+        Assert.Equal(New Byte() {&H55, &HAA}.Concat(Encoding.ASCII.GetBytes("AB123456")).Concat({127, 0, 0, 1, 255, 0, 0, 0, 127, 0, 0, 1}), reply)
+    End Sub
+
+    <Fact>
+    Public Sub NetworkFormSavesWhatIsTyped()
+        MeasurementTests.StartMeasuring(db)
+        IO.Directory.CreateDirectory(Constans.strData_Language_Path)
+        clsResources.Init()
+        clsLang.FontCreate()
+        arrLang = New Hashtable
+        clsLang.Language_LoadActive()
+        Clock = New cClock
+        StatusBar = New clsStatusBar
+        numKeybord = New frmKeybordNum
+        Dim frm As New frmNetworkSettings
+        ScreenTests.WhenShown(Of frmNetworkSettings)(
+            Sub(f)
+                Dim field = Function(strName As String) GetType(frmNetworkSettings).GetField(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                TypeInto(CType(field("arrLabelIPtxt"), clsLabel2())(3), "5")
+                TypeInto(CType(field("arrLabelBUSPorttxt"), clsLabel2), "1502")
+                ScreenTests.WhenShown(Of mDecisionWindow)(Sub(dlg) dlg.Close())
+                ScreenTests.Tap(f.Controls("btnSave"))
+                f.Close()
+            End Sub)
+
+        ' A screen left open is closed after 30 s, so that the test fails instead of hanging.
+        Using guard As New Windows.Forms.Timer With {.Interval = 30000}
+            AddHandler guard.Tick, Sub() Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f) f.Close())
+            guard.Start()
+            frm.ShowDialog()
+        End Using
+
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("Comm\PCI\E100CE51\Parms\TCPIP")
+            Assert.Equal({"127.0.0.5"}, CType(key.GetValue("IpAddress"), String()))
+            Assert.Equal({"255.0.0.0"}, CType(key.GetValue("Subnetmask"), String()))
+        End Using
+        Assert.Equal(1502, intTCPModbusPort)
+        Assert.Equal(1502, CInt(clsDataBase.mGetField(clsDataBase.TableName.Settings, "SET_MODBUS_PORT", "SET_ID=1", "")))
+    End Sub
+
+    ''' <summary>Taps a field and types the digits on the numeric keyboard it opens, then OK.</summary>
+    Private Shared Sub TypeInto(ByVal ctl As Control, ByVal strDigits As String)
+        ScreenTests.WhenShown(Of frmKeybordNum)(
+            Sub(kbd)
+                For Each c As Char In strDigits
+                    ScreenTests.Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c))
+                Next
+                ScreenTests.Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Location = New Drawing.Point(411, 362)))
+            End Sub)
+        ScreenTests.Tap(ctl)
+    End Sub
+End Class
