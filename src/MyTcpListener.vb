@@ -542,7 +542,7 @@ Public Class MyTcpListener
                                 Case &H10 ' File Search
                                     ReDim msg(8)
                                     msg(0) = Data(0)
-                                    Dim tmpStr As String = System.Text.Encoding.ASCII.GetString(Data, 0, Data.Length - 2)
+                                    Dim tmpStr As String = System.Text.Encoding.ASCII.GetString(Data, 1, cnt - 1).TrimEnd(Chr(0))
                                     Dim result As Integer
                                     result = IsFileExist(tmpStr)
                                     msg(1) = result And &HFF

@@ -80,6 +80,35 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
+    Public Sub ServiceServerTakesAndGivesFiles()
+        MeasurementTests.StartMeasuring(db)
+        IO.Directory.CreateDirectory(Constans.strData_Image_Path)
+        Dim body As Byte() = {1, 2, 3, 4, 5}
+        Serwerek = New MyTcpListener
+        Serwerek.makeThreade(Nothing)
+        Serwerek.startThreade()
+        Try
+            Using client As TcpClient = Connect(50505)
+                Dim name As Byte() = Encoding.ASCII.GetBytes("pic.jpg")
+                Assert.Equal(New Byte() {&H12, &HE5}, Ask(client, New Byte() {&H12, MyTcpListener.TransmitionType.Image}.Concat(name).Concat({0}).ToArray(), 2))
+                ' A chunk has no reply; each read of the server is one order, so the next waits.
+                client.GetStream().Write(New Byte() {&H13, 5, 0, 0, 0}.Concat(body).ToArray(), 0, 10)
+                Thread.Sleep(500)
+                Assert.Equal(New Byte() {&H17, &HE5}, Ask(client, {&H17}, 2))
+
+                ' Found by its name, listed with the images, read back whole.
+                Dim id As Byte() = Ask(client, New Byte() {&H10}.Concat(name).ToArray(), 9).Skip(1).Take(4).ToArray()
+                Assert.Equal(Constans.FileType.Image, CType(clsDataBase.mGetRecord(clsDataBase.TableName.IndexFile, "I_NAME, I_TYPE", "I_ID=" & BitConverter.ToInt32(id, 0), "")("I_TYPE"), Constans.FileType))
+                Assert.Equal(New Byte() {&H11}.Concat(id).Concat({&HE5, 5, 0, 0, 0, 0}), Ask(client, New Byte() {&H11}.Concat(id).ToArray(), 11))
+                Assert.Equal(body, Ask(client, {&H15, 0, 0, 0, 0, 5, 0, 0, 0}, 15).Skip(9).Take(5))
+                Ask(client, {&H17}, 2)
+            End Using
+        Finally
+            Serwerek.stopThreade()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ModbusReadsBlocksAndWritesSettings()
         MeasurementTests.StartMeasuring(db)
         MeasurementTests.Pass(MeasurementTests.Reply(MeasurementTests.O2, MeasurementTests.CO))
