@@ -4,5 +4,5 @@
 set -e
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q
-export MONO_IOMAP=all LANG=C.UTF-8
+export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d)
 xvfb-run -a -s "-screen 0 800x600x24" env LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow "$@"

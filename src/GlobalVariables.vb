@@ -69,6 +69,10 @@ Public Module GlobalVariables
     Public bolShuttingDownWndOpen As Boolean   '--- Modif BA-4
     Public bolShuttingDownConfirmed As Boolean   '--- Modif BA-4
     ''' <summary>
+    ''' Set by the first power-key report; the second one asks for the shutdown.
+    ''' </summary>
+    Public bolPytajOKlawisz As Boolean
+    ''' <summary>
     ''' A Hashtable returns Nothing for a missing key rather than throwing, so a lookup of an absent
     ''' entry has to handle Nothing.
     ''' </summary>

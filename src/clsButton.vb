@@ -53,7 +53,7 @@ Public Class clsButton
     Public TransparentBackground As Boolean
     Private ParentBg As Bitmap
 
-    Public DisabledColor As Color = Color.FromArgb(CType(4276545, Integer))
+    Public DisabledColor As Color = ColorFromRgb(CType(4276545, Integer))
 
     Private _background As Bitmap
     Private _background_alpha As String

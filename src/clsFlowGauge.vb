@@ -30,7 +30,7 @@ Public Class clsFlowGauge
         Width = 100
         Height = 50
         Me.Location = New System.Drawing.Point(279, 0)
-        BackColor = Color.FromArgb(6258327)
+        BackColor = ColorFromRgb(6258327)
         Font = FontFromLogFont(mPhoton_S.Font_14px_bold)
 
         bg = mPhoton_S.clsResources.getBitmap("FlowGauge_Ico")
@@ -82,9 +82,9 @@ Public Class clsFlowGauge
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' With any of these errors set, the bar is replaced by "-E-" in the first colour.
         If OtherErrors(7) = True Or OtherErrors(12) = True Or OtherErrors(13) = True Then
-            e.Graphics.DrawString("-E-", Font, New SolidBrush(Color.FromArgb(arrColor(0))), New RectangleF(intStartX, intStartY, intBarWidthMax, intBarHeightMax), textFormat)
+            e.Graphics.DrawString("-E-", Font, New SolidBrush(ColorFromRgb(arrColor(0))), New RectangleF(intStartX, intStartY, intBarWidthMax, intBarHeightMax), textFormat)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(arrColor(intColorIndex))), intStartX, intStartY, intBarWidth, intBarHeightMax)
+            e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(arrColor(intColorIndex))), intStartX, intStartY, intBarWidth, intBarHeightMax)
         End If
     End Sub
 

@@ -65,7 +65,7 @@ Partial Class clsGraph
     '
     'labVar1_Name
     '
-    Me.labVar1_Name.BackColor = System.Drawing.Color.FromArgb(&H5AC5F1)
+    Me.labVar1_Name.BackColor = ColorFromRgb(&H5AC5F1)
     Me.labVar1_Name.BeepON = True
     Me.labVar1_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar1_Name.Location = New System.Drawing.Point(6, 6)
@@ -80,7 +80,7 @@ Partial Class clsGraph
     '
     'labVar2_Name
     '
-    Me.labVar2_Name.BackColor = System.Drawing.Color.FromArgb(&HF18D49)
+    Me.labVar2_Name.BackColor = ColorFromRgb(&HF18D49)
     Me.labVar2_Name.BeepON = True
     Me.labVar2_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar2_Name.Location = New System.Drawing.Point(165, 6)
@@ -95,7 +95,7 @@ Partial Class clsGraph
     '
     'labVar3_Name
     '
-    Me.labVar3_Name.BackColor = System.Drawing.Color.FromArgb(&HFDFA0B)
+    Me.labVar3_Name.BackColor = ColorFromRgb(&HFDFA0B)
     Me.labVar3_Name.BeepON = True
     Me.labVar3_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar3_Name.Location = New System.Drawing.Point(325, 6)
@@ -110,7 +110,7 @@ Partial Class clsGraph
     '
     'labVar4_Name
     '
-    Me.labVar4_Name.BackColor = System.Drawing.Color.FromArgb(&H99DE71)
+    Me.labVar4_Name.BackColor = ColorFromRgb(&H99DE71)
     Me.labVar4_Name.BeepON = True
     Me.labVar4_Name.Font = FontFromLogFont(Font_18px_normal)
     Me.labVar4_Name.Location = New System.Drawing.Point(483, 6)
@@ -125,7 +125,7 @@ Partial Class clsGraph
     '
     'labValue_1
     '
-    Me.labValue_1.BackColor = System.Drawing.Color.FromArgb(&H5AC5F1)
+    Me.labValue_1.BackColor = ColorFromRgb(&H5AC5F1)
     Me.labValue_1.BeepON = True
     Me.labValue_1.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_1.Location = New System.Drawing.Point(6, 30)
@@ -140,7 +140,7 @@ Partial Class clsGraph
     '
     'labValue_2
     '
-    Me.labValue_2.BackColor = System.Drawing.Color.FromArgb(&HF18D49)
+    Me.labValue_2.BackColor = ColorFromRgb(&HF18D49)
     Me.labValue_2.BeepON = True
     Me.labValue_2.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_2.Location = New System.Drawing.Point(165, 30)
@@ -155,7 +155,7 @@ Partial Class clsGraph
     '
     'labValue_3
     '
-    Me.labValue_3.BackColor = System.Drawing.Color.FromArgb(&HFDFA0B)
+    Me.labValue_3.BackColor = ColorFromRgb(&HFDFA0B)
     Me.labValue_3.BeepON = True
     Me.labValue_3.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_3.Location = New System.Drawing.Point(325, 30)
@@ -170,7 +170,7 @@ Partial Class clsGraph
     '
     'labValue_4
     '
-    Me.labValue_4.BackColor = System.Drawing.Color.FromArgb(&H99DE71)
+    Me.labValue_4.BackColor = ColorFromRgb(&H99DE71)
     Me.labValue_4.BeepON = True
     Me.labValue_4.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labValue_4.Location = New System.Drawing.Point(483, 30)
@@ -186,7 +186,7 @@ Partial Class clsGraph
     'labMaxVal
     '
     Me.labMaxVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
-    Me.labMaxVal.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
+    Me.labMaxVal.ForeColor = ColorFromRgb(&HEDF1F6)
     Me.labMaxVal.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labMaxVal.Location = New System.Drawing.Point(485, 62)
     Me.labMaxVal.Name = "labMaxVal"
@@ -197,7 +197,7 @@ Partial Class clsGraph
     'labMinVal
     '
     Me.labMinVal.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
-    Me.labMinVal.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
+    Me.labMinVal.ForeColor = ColorFromRgb(&HEDF1F6)
     Me.labMinVal.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labMinVal.Location = New System.Drawing.Point(485, 286)
     Me.labMinVal.Name = "labMinVal"
@@ -208,7 +208,7 @@ Partial Class clsGraph
     'labAvr
     '
     Me.labAvr.BackColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(101, Byte), Integer), CType(CType(107, Byte), Integer))
-    Me.labAvr.ForeColor = System.Drawing.Color.FromArgb(&HEDF1F6)
+    Me.labAvr.ForeColor = ColorFromRgb(&HEDF1F6)
     Me.labAvr.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labAvr.Location = New System.Drawing.Point(485, 207)
     Me.labAvr.Name = "labAvr"
@@ -218,8 +218,8 @@ Partial Class clsGraph
     '
     'labSessions
     '
-    Me.labSessions.BackColor = System.Drawing.Color.FromArgb(&H647C65)
-    Me.labSessions.ForeColor = System.Drawing.Color.FromArgb(&HFFFFFF)
+    Me.labSessions.BackColor = ColorFromRgb(&H647C65)
+    Me.labSessions.ForeColor = ColorFromRgb(&HFFFFFF)
     Me.labSessions.Font = FontFromLogFont(FontCN_18px_normal)
     Me.labSessions.Location = New System.Drawing.Point(7, 62)
     Me.labSessions.Name = "labSessions"

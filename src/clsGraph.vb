@@ -268,22 +268,22 @@ Public Class clsGraph
   End Sub
 
   Friend Sub setPhaseColors(ByVal scheme As Colors_Scheme)
-    Dim clrBk As Color = Color.FromArgb(&H5A656D)
-    Dim clrFont As Color = Color.FromArgb(&HEDF1F6)
+    Dim clrBk As Color = ColorFromRgb(&H5A656D)
+    Dim clrFont As Color = ColorFromRgb(&HEDF1F6)
 
     Select Case scheme
       Case Colors_Scheme.RESULTS_DEFAULT
-        clrFont = Color.FromArgb(&HEDF1F6)
+        clrFont = ColorFromRgb(&HEDF1F6)
       Case Colors_Scheme.RESULTS_USELESS
-        clrFont = Color.FromArgb(&H7A7A7B)
+        clrFont = ColorFromRgb(&H7A7A7B)
       Case Colors_Scheme.RESULTS_UNSAFE
-        clrFont = Color.FromArgb(&HEFBABD)
+        clrFont = ColorFromRgb(&HEFBABD)
       Case Colors_Scheme.RESULTS_ERROR
-        clrFont = Color.FromArgb(&HFF0000)
+        clrFont = ColorFromRgb(&HFF0000)
       ' The archive scheme is the only one that also changes the background.
       Case Colors_Scheme.RESULTS_ARCHIVE
-        clrFont = Color.FromArgb(&H0)
-        clrBk = Color.FromArgb(&H647C65)
+        clrFont = ColorFromRgb(&H0)
+        clrBk = ColorFromRgb(&H647C65)
     End Select
 
     labMaxVal.ForeColor = clrFont
@@ -633,7 +633,7 @@ Public Class clsGraph
     End If
     If bolArchiveSession Then
       ' Tints the side panel with the same colour as the archive background.
-      e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(&H647C65)), 482, 61, 153, 246)
+      e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(&H647C65)), 482, 61, 153, 246)
     End If
   End Sub
 #End Region

@@ -66,7 +66,7 @@ Public Class clsGraphArea
         markersXPos(0) = Width - 1
         markersXPos(1) = Width - 1
         labTime_1 = New clsLabel2
-        labTime_1.ForeColor = Color.FromArgb(&HEDF1F6)
+        labTime_1.ForeColor = ColorFromRgb(&HEDF1F6)
         labTime_1.Size = New Size(50, 20)
         labTime_1.Location = New Point(markersXPos(0) - labTime_1.Width, 0)
         labTime_1.Font = FontFromLogFont(Font_14px_normal)
@@ -75,7 +75,7 @@ Public Class clsGraphArea
         Controls.Add(labTime_1)
 
         labTime_2 = New clsLabel2
-        labTime_2.ForeColor = Color.FromArgb(&HEDF1F6)
+        labTime_2.ForeColor = ColorFromRgb(&HEDF1F6)
         labTime_2.Size = New Size(50, 20)
         labTime_2.Location = New Point(markersXPos(1) - labTime_2.Width, 0)
         labTime_2.Font = FontFromLogFont(Font_14px_normal)
@@ -96,7 +96,7 @@ Public Class clsGraphArea
 
         markers(0) = labTime_1
         markers(1) = labTime_2
-        colMarker = Color.FromArgb(&HEDF1F6)
+        colMarker = ColorFromRgb(&HEDF1F6)
         intActiveMarker = -1
 
     End Sub

@@ -198,7 +198,7 @@ Public Class clsGraphData
     ''' <remarks></remarks>
     Public Sub New(ByVal width As Integer, ByVal height As Integer, Optional ByVal bgColor_ As Integer = 16777215, Optional ByVal varsNo As Integer = 3, Optional ByVal dataFromOutBuffer As Boolean = False)
         Dim i As Integer
-        BgColor = Color.FromArgb(bgColor_)
+        BgColor = ColorFromRgb(bgColor_)
         width_ = width
         height_ = height
         ' Must match the two-pixel margin in the Height setter.
@@ -231,13 +231,13 @@ Public Class clsGraphData
         Next
         '' default variables and colors
         If VARIABLES_NUMBER = 0 Then
-            colors_(0) = Color.FromArgb(15593974)
+            colors_(0) = ColorFromRgb(15593974)
         Else
-            colors_(0) = Color.FromArgb(46335)
+            colors_(0) = ColorFromRgb(46335)
         End If
-        colors_(1) = Color.FromArgb(15830345)
-        colors_(2) = Color.FromArgb(16644619)
-        colors_(3) = Color.FromArgb(6749952)
+        colors_(1) = ColorFromRgb(15830345)
+        colors_(2) = ColorFromRgb(16644619)
+        colors_(3) = ColorFromRgb(6749952)
         Suspend = True    'variables are not transfert to the graphic buffer yet. 
         ' The shared event holds this instance until Dispose removes the handler.
         AddHandler clsBuffers.ResetGraph, AddressOf Reset
@@ -272,11 +272,11 @@ Public Class clsGraphData
     End Function
     Public Function getColor(ByVal variableNo As Integer) As Color
         ' Out-of-range channels get the same colour as a single-channel graph's first line.
-        If variableNo < 0 Or variableNo > VARIABLES_NUMBER Then Return Color.FromArgb(15593974)
+        If variableNo < 0 Or variableNo > VARIABLES_NUMBER Then Return ColorFromRgb(15593974)
         getColor = colors_(variableNo)
     End Function
     Public Sub setColor(ByVal variableNo As Integer, ByVal intColor As Integer)
-        colors_(variableNo) = Color.FromArgb(intColor)
+        colors_(variableNo) = ColorFromRgb(intColor)
     End Sub
     Public Function getMinValue(Optional ByVal variableNo As Integer = -1) As Integer
         ' Nothing becomes 0 in an Integer function, so callers cannot tell "no channel" from a

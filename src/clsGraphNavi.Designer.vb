@@ -23,7 +23,7 @@ Partial Public Class clsGraphNavi
         labAxe_0.Text = "0"
         labAxe_0.TextAlign = clsLabel2.TextAlignType.TopRight
         labAxe_0.BackColor = progressBar.ActiveColor
-        labAxe_0.ForeColor = Color.FromArgb(&HEDF1F6)
+        labAxe_0.ForeColor = ColorFromRgb(&HEDF1F6)
 
         labAxe_1 = New clsLabel2
         labAxe_1.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
@@ -32,7 +32,7 @@ Partial Public Class clsGraphNavi
         labAxe_1.Text = "5"
         labAxe_1.TextAlign = clsLabel2.TextAlignType.TopRight
         labAxe_1.BackColor = progressBar.ActiveColor
-        labAxe_1.ForeColor = Color.FromArgb(&HEDF1F6)
+        labAxe_1.ForeColor = ColorFromRgb(&HEDF1F6)
 
         labAxe_2 = New clsLabel2
         labAxe_2.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
@@ -41,7 +41,7 @@ Partial Public Class clsGraphNavi
         labAxe_2.Text = "10"
         labAxe_2.TextAlign = clsLabel2.TextAlignType.TopLeft
         labAxe_2.BackColor = progressBar.ActiveColor
-        labAxe_2.ForeColor = Color.FromArgb(&HEDF1F6)
+        labAxe_2.ForeColor = ColorFromRgb(&HEDF1F6)
 
         labAxe_3 = New clsLabel2
         labAxe_3.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
@@ -50,7 +50,7 @@ Partial Public Class clsGraphNavi
         labAxe_3.Text = "15"
         labAxe_3.TextAlign = clsLabel2.TextAlignType.TopLeft
         labAxe_3.BackColor = progressBar.ActiveColor
-        labAxe_3.ForeColor = Color.FromArgb(&HEDF1F6)
+        labAxe_3.ForeColor = ColorFromRgb(&HEDF1F6)
 
         'Bar ranges
         labRangeMin = New clsLabel2
@@ -59,7 +59,7 @@ Partial Public Class clsGraphNavi
         labRangeMin.Location = New Point(430, progressBar.Top + 7)
         labRangeMin.Text = "0h"
         labRangeMin.BackColor = Color.FromArgb(90, 101, 107)
-        labRangeMin.ForeColor = Color.FromArgb(&HEDF1F6)
+        labRangeMin.ForeColor = ColorFromRgb(&HEDF1F6)
 
         labRangeMax = New clsLabel2
         labRangeMax.Font = FontFromLogFont(GlobalVariables.Font_18px_normal)
@@ -67,7 +67,7 @@ Partial Public Class clsGraphNavi
         labRangeMax.Location = New Point(0, progressBar.Top + 7)
         labRangeMax.Text = "1h"
         labRangeMax.BackColor = Color.FromArgb(90, 101, 107)
-        labRangeMax.ForeColor = Color.FromArgb(&HEDF1F6)
+        labRangeMax.ForeColor = ColorFromRgb(&HEDF1F6)
 
         Size = New Size(450, 62)
         BackColor = Color.FromArgb(90, 101, 107)

@@ -184,9 +184,9 @@ Public Class clsGraphNavi
 
         Private Const ACTIVE_HEIGHT As Integer = 5
         'Colors
-        Public BarColor1 As Color = Color.FromArgb(4825329)
-        Public BarColor2 As Color = Color.FromArgb(13556719)
-        Public ActiveColor As Color = Color.FromArgb(9745094)
+        Public BarColor1 As Color = ColorFromRgb(4825329)
+        Public BarColor2 As Color = ColorFromRgb(13556719)
+        Public ActiveColor As Color = ColorFromRgb(9745094)
         'Values
         Public Minimum As Integer
         Public Maximum As Integer
@@ -284,7 +284,7 @@ Public Class clsGraphNavi
         'End of set/get prop
 
         Public Sub New()
-            MyBase.BackColor = Color.FromArgb(5924205)
+            MyBase.BackColor = ColorFromRgb(5924205)
             Maximum = 3600
             Minimum = 0
             ActiveSegment = 1

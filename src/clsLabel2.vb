@@ -19,7 +19,7 @@ Public Class clsLabel2
     Public BorderPen As New Pen(Color.Black, 1.0F)
     Public BorderPen_Brighter As New Pen(Color.AliceBlue, 1.0F)
 
-    Public DisabledColor As Color = Color.FromArgb(&H808080)
+    Public DisabledColor As Color = ColorFromRgb(&H808080)
 
     Enum TextAlignType
         ''' <summary>

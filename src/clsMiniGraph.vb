@@ -89,7 +89,7 @@ Public Class clsMiniGraph
         Me.graph_ = New clsGraphData(524, 132, &H5A656D, 3, False)
 
         gArea.Graph = Me.graph_
-        gArea.BackColor = Color.FromArgb(&H5A656D)
+        gArea.BackColor = ColorFromRgb(&H5A656D)
         gArea.Location = New Point(5, 5)
         gArea.Size = New Size(524, 132)
 
@@ -172,7 +172,7 @@ Public Class clsMiniGraph
         If bolArchiveSession Then
             ' In an archive session the legend column behind the four buttons is filled with a
             ' flat colour.
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(&H647C65)), 536, 5, 98, 132)
+            e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(&H647C65)), 536, 5, 98, 132)
         End If
     End Sub
 
@@ -251,8 +251,8 @@ Public Class clsMiniGraph
             TextLeftMargin = (20 + 2)
             Me.Active = False
             Me.Font = FontFromLogFont(Font_18px_bold)
-            Me.BackColor = Color.FromArgb(&H5A656D)
-            Me.ForeColor = Color.FromArgb(&HEDF1F6)
+            Me.BackColor = ColorFromRgb(&H5A656D)
+            Me.ForeColor = ColorFromRgb(&HEDF1F6)
             ' This runs after BackColor is set, because the off icon is filled with it.
             makeDefIcons()
 

@@ -26,8 +26,8 @@ Partial Class clsResDisplay
         '
         'labName
         '
-        Me.labName.BackColor = System.Drawing.Color.FromArgb((CType((5924205), Integer)))
-        Me.labName.ForeColor = System.Drawing.Color.FromArgb((CType((FORE_COLOR), Integer)))
+        Me.labName.BackColor = ColorFromRgb((CType((5924205), Integer)))
+        Me.labName.ForeColor = ColorFromRgb((CType((FORE_COLOR), Integer)))
         Me.labName.Location = New System.Drawing.Point(0, 0)
         Me.labName.Name = "labName"
         Me.labName.TabIndex = 0
@@ -35,8 +35,8 @@ Partial Class clsResDisplay
         '
         'labValue
         '
-        Me.labValue.BackColor = System.Drawing.Color.FromArgb((CType((BACK_COLOR), Integer)))
-        Me.labValue.ForeColor = System.Drawing.Color.FromArgb((CType((FORE_COLOR), Integer)))
+        Me.labValue.BackColor = ColorFromRgb((CType((BACK_COLOR), Integer)))
+        Me.labValue.ForeColor = ColorFromRgb((CType((FORE_COLOR), Integer)))
         Me.labValue.Location = New System.Drawing.Point(0, 0)
         Me.labValue.Name = "labValue"
         Me.labValue.TabIndex = 0
@@ -44,8 +44,8 @@ Partial Class clsResDisplay
         '
         'labMaxValue
         '
-        Me.labMaxValue.BackColor = System.Drawing.Color.FromArgb((CType((BACK_COLOR), Integer)))
-        Me.labMaxValue.ForeColor = System.Drawing.Color.FromArgb((CType((FORE_COLOR), Integer)))
+        Me.labMaxValue.BackColor = ColorFromRgb((CType((BACK_COLOR), Integer)))
+        Me.labMaxValue.ForeColor = ColorFromRgb((CType((FORE_COLOR), Integer)))
         Me.labMaxValue.Location = New System.Drawing.Point(0, 0)
         Me.labMaxValue.Name = "labMaxValue"
         Me.labMaxValue.TabIndex = 0
@@ -60,8 +60,8 @@ Partial Class clsResDisplay
         '
         'labMinValue
         '
-        Me.labMinValue.BackColor = System.Drawing.Color.FromArgb((CType((BACK_COLOR), Integer)))
-        Me.labMinValue.ForeColor = System.Drawing.Color.FromArgb((CType((FORE_COLOR), Integer)))
+        Me.labMinValue.BackColor = ColorFromRgb((CType((BACK_COLOR), Integer)))
+        Me.labMinValue.ForeColor = ColorFromRgb((CType((FORE_COLOR), Integer)))
         Me.labMinValue.Location = New System.Drawing.Point(0, 0)
         Me.labMinValue.Name = "labMinValue"
         Me.labMinValue.TabIndex = 0
@@ -69,8 +69,8 @@ Partial Class clsResDisplay
         '
         'clsResDisplay
         '
-        Me.BackColor = System.Drawing.Color.FromArgb((CType((BACK_COLOR), Integer)))
-        Me.ForeColor = System.Drawing.Color.FromArgb((CType((FORE_COLOR), Integer)))
+        Me.BackColor = ColorFromRgb((CType((BACK_COLOR), Integer)))
+        Me.ForeColor = ColorFromRgb((CType((FORE_COLOR), Integer)))
         Me.Controls.Add(Me.picTrend)
         Me.Controls.Add(Me.labValue)
         Me.Controls.Add(Me.labMaxValue)

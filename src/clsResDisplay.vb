@@ -38,8 +38,8 @@ Public Class clsResDisplay
     Private up As Boolean
     Private Shared _trendUp, _trendDown As Bitmap
 
-    Private _backColor As Color = Color.FromArgb(BACK_COLOR)
-    Private _foreColor As Color = Color.FromArgb(FORE_COLOR)
+    Private _backColor As Color = ColorFromRgb(BACK_COLOR)
+    Private _foreColor As Color = ColorFromRgb(FORE_COLOR)
 
     Public Property BlockNumber() As Int32
         Get
@@ -396,21 +396,21 @@ Public Class clsResDisplay
 
         Select Case scheme
             Case Colors_Scheme.RESULTS_DEFAULT
-                _foreColor = Color.FromArgb(FORE_COLOR)
-                _backColor = Color.FromArgb(BACK_COLOR)
+                _foreColor = ColorFromRgb(FORE_COLOR)
+                _backColor = ColorFromRgb(BACK_COLOR)
             Case Colors_Scheme.RESULTS_USELESS
-                _foreColor = Color.FromArgb(FC_USELESS)
-                _backColor = Color.FromArgb(BC_USELESS)
+                _foreColor = ColorFromRgb(FC_USELESS)
+                _backColor = ColorFromRgb(BC_USELESS)
             Case Colors_Scheme.RESULTS_UNSAFE
-                _foreColor = Color.FromArgb(FC_UNSAFE)
-                _backColor = Color.FromArgb(BC_UNSAFE)
+                _foreColor = ColorFromRgb(FC_UNSAFE)
+                _backColor = ColorFromRgb(BC_UNSAFE)
             Case Colors_Scheme.RESULTS_ERROR
-                _foreColor = Color.FromArgb(FC_ERROR)
-                _backColor = Color.FromArgb(BC_ERROR)
+                _foreColor = ColorFromRgb(FC_ERROR)
+                _backColor = ColorFromRgb(BC_ERROR)
 
             Case Colors_Scheme.RESULTS_ARCHIVE
-                _foreColor = Color.FromArgb(FC_ARCHIVE)
-                _backColor = Color.FromArgb(BC_ARCHIVE)
+                _foreColor = ColorFromRgb(FC_ARCHIVE)
+                _backColor = ColorFromRgb(BC_ARCHIVE)
 
         End Select
 
@@ -432,9 +432,9 @@ Public Class clsResDisplay
 
             labMinValue.ForeColor = _foreColor
         Else
-            labMaxValue.ForeColor = Color.FromArgb(FORE_COLOR)
+            labMaxValue.ForeColor = ColorFromRgb(FORE_COLOR)
 
-            labMinValue.ForeColor = Color.FromArgb(FORE_COLOR)
+            labMinValue.ForeColor = ColorFromRgb(FORE_COLOR)
         End If
 
     End Sub

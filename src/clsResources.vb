@@ -61,6 +61,7 @@ Public Class clsResources
         '   ２　ﾃﾞｰﾀベース用ﾌｫﾙﾀﾞｰ
         Constans.strDB_Path = Constans.strPhoton_Path & "database\"
         Constans.strDB_FilePath = Constans.strDB_Path & "mPhotonBase2.sdf"
+        Constans.strDBmirror_FilePath = Constans.strDB_Path & Constans.strDBmirror_File
 
         '   ２　ｱｯﾌﾟﾃﾞｰﾄ用ﾌｫﾙﾀﾞｰ
         Constans.strUpdate_Path = Constans.strPhoton_Path & "update\"
@@ -71,6 +72,7 @@ Public Class clsResources
         '   5  バックアップ用フォルダー
         '   ｾｯｼｮﾝごとのを加えて２種類
         Constans.strBackup_Path = Constans.strPhoton_Path & "backup\"
+        Constans.strDBAutoBackup_FilePath = Constans.strBackup_Path & Constans.strDBAutoBackup_File
         '      ｲﾝﾎﾟｰﾄ用フォルダー
         Constans.strImport_Path = Constans.strPhoton_Path & "import\"
 
@@ -90,6 +92,7 @@ Public Class clsResources
         Constans.strDrivers_FtdiDll = Constans.strPhoton_Path & "drivers\FTDI_SER.DLL"
 
         Constans.langIndexPath = Constans.strPhoton_Path & "langIndex.lng"
+        Constans.strFailurelogPath = Constans.strPhoton_Path & Constans.strFailureLog
 
         ' directories for factoty purposes (folder with programs used during manufacturing process)
         Constans.strFactory_Path = Constans.strHardDisk & "Tools\factory\"

@@ -129,6 +129,7 @@ Partial Public Class frmMain
 
     Private Sub showSplash()
         Me._splashScr = New frmSplashScr(21)
+        _dlgClose = New Dlg_NoArgs(AddressOf _splashScr.Close)
         ' Application.Run blocks this thread in the splash's own message loop until it closes, so
         ' closing it goes through _splashScr.Invoke.
         Application.Run(Me._splashScr)

@@ -85,8 +85,8 @@ Public Class mButtonLayout
         Me.TextTop = 0
         Me.Code = 0
         Me.Number = 0
-        ' OnPaint replaces Grph with the Graphics of each paint.
-        Grph = MyBase.CreateGraphics()
+        ' OnPaint sets Grph to the Graphics of each paint. (A handle made here, before the button
+        ' has a parent, is never shown again under Mono once the button was hidden.)
         Me.TextLocate()
 
         'Events

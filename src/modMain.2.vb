@@ -76,6 +76,14 @@ Partial Public Module modMain
     End Function
 
     ''' <summary>
+    ''' The opaque colour of a number &HRRGGBB. The panel's Color.FromArgb(Integer) drew such a
+    ''' number opaque; here its alpha byte 0 makes the colour transparent.
+    ''' </summary>
+    Public Function ColorFromRgb(ByVal intRgb As Integer) As Color
+        Return Color.FromArgb(255, Color.FromArgb(intRgb))
+    End Function
+
+    ''' <summary>
     ''' Breaks the text into lines no wider than intWidth pixels in the given font: at spaces, and
     ''' inside a word that alone is too wide. Existing line breaks stay.
     ''' </summary>

@@ -66,7 +66,7 @@ Namespace Microsoft.WindowsCE.Forms
 
         Public Sub New()
             window = New Receiver(Me)
-            window.CreateHandle(New System.Windows.Forms.CreateParams())
+            window.CreateHandle(New System.Windows.Forms.CreateParams() With {.Caption = ""})
         End Sub
 
         Public ReadOnly Property Hwnd As IntPtr

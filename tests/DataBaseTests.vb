@@ -4,55 +4,15 @@ Imports Xunit
 Imports mPhoton_S
 
 ''' <summary>
-''' A database made once by clsDataBase.InitBase on an empty device disk (a new database adds
-''' its ~780 columns at the code's 100 ms each); each test starts the program's database again
-''' on a copy of it.
+''' The database as the program's start makes and opens it; each test starts the program's
+''' database again on a copy of the one made once per test run.
 ''' </summary>
-Public Class NewDatabase
-    Public ReadOnly DbPath As String
-
-    Public Sub New()
-        TestDevice.NewDisk()
-        ' What InitBase's progress windows need: texts, fonts and a skin.
-        GlobalVariables.arrLang = New Hashtable
-        clsLang.FontCreate()
-        clsResources.obKeys = New Collection
-        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
-        clsDataBase.Dispose()
-        DbPath = Constans.strDB_Path
-    End Sub
-End Class
-
 Public Class DataBaseTests
-    Implements IClassFixture(Of NewDatabase), IDisposable
-
-    Private ReadOnly db As NewDatabase
-
-    Public Sub New(ByVal fixture As NewDatabase)
-        db = fixture
-    End Sub
-
-    ''' <summary>Runs act and fails, instead of hanging, when the program's error paths put up a modal dialog meanwhile.</summary>
-    Friend Shared Sub NoDialog(ByVal act As Action)
-        Dim strShown As String = Nothing
-        Using tmr As New System.Windows.Forms.Timer With {.Interval = 300}
-            AddHandler tmr.Tick, Sub()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                         If f.Modal Then strShown &= f.GetType().Name & " " & f.Text & "; " : f.Close()
-                                     Next
-                                 End Sub
-            tmr.Start()
-            act()
-        End Using
-        Assert.Null(strShown)
-    End Sub
+    Implements IDisposable
 
     ''' <summary>A second start: a fresh disk holding the made database and its mirror.</summary>
     Private Sub Reopen()
-        TestDevice.NewDisk()
-        Directory.CreateDirectory(Constans.strDB_Path)
-        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
-        File.Copy(db.DbPath & "BaseMirror.sdf", Constans.strDBmirror_FilePath)
+        NewDiskWithDatabase()
         NoDialog(AddressOf clsDataBase.InitBase)
     End Sub
 
@@ -62,8 +22,7 @@ Public Class DataBaseTests
 
     <Fact>
     Public Sub NewDatabaseHasEveryTableTheDefaultRowsAndAMirror()
-        Assert.True(File.Exists(db.DbPath & "mPhotonBase2.sdf"))
-        Assert.True(File.Exists(db.DbPath & "BaseMirror.sdf"))
+        ' The copy takes the made database and its mirror.
         Reopen()
         For Each t As clsDataBase.TableName In [Enum].GetValues(GetType(clsDataBase.TableName))
             Assert.True(clsDataBase.mCount(t) >= 0, t.ToString)

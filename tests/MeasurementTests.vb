@@ -10,13 +10,7 @@ Imports Xunit
 ''' blocks and buffers, the derived values, the units, and the loss of a sensor.
 ''' </summary>
 Public Class MeasurementTests
-    Implements IClassFixture(Of NewDatabase), IDisposable
-
-    Private ReadOnly db As NewDatabase
-
-    Public Sub New(ByVal fixture As NewDatabase)
-        db = fixture
-    End Sub
+    Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
         clsDataBase.Dispose()
@@ -29,10 +23,8 @@ Public Class MeasurementTests
     ''' not open: its orders queue up unsent.
     ''' </summary>
     Private Sub StartMeasuring()
-        TestDevice.NewDisk()
-        Directory.CreateDirectory(Constans.strDB_Path)
-        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
-        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+        NewDiskWithDatabase()
+        NoDialog(AddressOf clsDataBase.InitBase)
         LoadSettings()
         Fuel_CO2max = 15.4F ' F_CO2_MAX of fuel 1, the active fuel of a new database
         FuelIDOld = ActiveFuelID

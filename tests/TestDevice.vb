@@ -1,22 +1,153 @@
+Imports System.Diagnostics
 Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports mPhoton_S
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' A fresh device disk for a test: a temporary folder stands for "\Hard Disk\", and every path of
-''' Constans is rebuilt from it as the program's clsResources.InitFolders does.
+''' The device a test runs on. NewDisk: a fresh temporary device disk ("\Hard Disk\") with the
+''' folders the panel had and every Constans path rebuilt from it. NewDiskWithDatabase: the same
+''' with a copy of the database that the program's own start steps (frmMain.StartBase) made once
+''' per test run. NoDialog: runs code that must not put up a modal dialog. RunningProgram: the
+''' program started in-process as Sub Main starts it, with the analyser stand-in on COM2.
 ''' </summary>
 Public Module TestDevice
+    Private strDatabasePath As String
+
     Public Function NewDisk() As String
         Dim root As String = Path.Combine(Path.GetTempPath(), "mphoton-" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(root & "Tools")
-        mPhoton_S.Constans.strHardDisk = root
-        mPhoton_S.clsResources.InitFolders()
-        ' InitFolders leaves these three on the panel's root; they follow the test's disk.
-        mPhoton_S.Constans.strDBmirror_FilePath = mPhoton_S.Constans.strDB_Path & "BaseMirror.sdf"
-        mPhoton_S.Constans.strDBAutoBackup_FilePath = mPhoton_S.Constans.strBackup_Path & "mPhotonBase2_bkp_Auto.sdf"
-        mPhoton_S.Constans.strFailurelogPath = mPhoton_S.Constans.strPhoton_Path & "FailureLog.txt"
+        Directory.CreateDirectory(root & "mPhoton/data/language")
+        Directory.CreateDirectory(root & "mPhoton/data/ixralor")
+        Constans.strHardDisk = root
+        clsResources.InitFolders()
         Return root
     End Function
+
+    Public Function NewDiskWithDatabase() As String
+        If strDatabasePath Is Nothing Then
+            NewDisk()
+            NoDialog(AddressOf frmMain.StartBase)
+            clsDataBase.Dispose()
+            strDatabasePath = Constans.strDB_Path
+        End If
+        Dim root As String = NewDisk()
+        Directory.CreateDirectory(Constans.strDB_Path)
+        File.Copy(strDatabasePath & Constans.strDB_File, Constans.strDB_FilePath)
+        File.Copy(strDatabasePath & Constans.strDBmirror_File, Constans.strDBmirror_FilePath)
+        Return root
+    End Function
+
+    ''' <summary>Runs act and fails, instead of hanging, when the program's error paths put up a modal dialog meanwhile.</summary>
+    Public Sub NoDialog(ByVal act As Action)
+        Dim strShown As String = Nothing
+        Using tmr As New System.Windows.Forms.Timer With {.Interval = 300}
+            AddHandler tmr.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                         If f.Modal Then strShown &= f.GetType().Name & " " & f.Text & "; " : f.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            act()
+        End Using
+        Assert.Null(strShown)
+    End Sub
+
+    ''' <summary>Waits up to 20 s for condition, then asserts it.</summary>
+    Public Sub WaitFor(ByVal condition As Func(Of Boolean))
+        Dim dtEnd As DateTime = DateTime.Now.AddSeconds(20)
+        While Not condition() AndAlso DateTime.Now < dtEnd
+            Thread.Sleep(20)
+        End While
+        Assert.True(condition())
+    End Sub
+
+    ''' <summary>A tap: MouseDown, MouseUp and Click, as the control would get them.</summary>
+    Public Sub Tap(ByVal ctl As Control)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
+        For Each strName As String In {"OnMouseDown", "OnMouseUp", "OnClick"}
+            GetType(Control).GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {args})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The program as Sub Main runs it, on a thread of its own, in a disk with the shared database,
+    ''' with the registry keys the panel had, COM2 a pty pair in the disk's folder (the working
+    ''' directory meanwhile) and the analyser stand-in on its other end, reading the given input
+    ''' lines (input.txt; its log is orders.log). It returns once an operator, the first of the
+    ''' select form, is chosen and the main screen is up. Dispose stops the job loop, waits for the
+    ''' jobs that run, closes the program and its serial threads and ends the stand-ins.
+    ''' </summary>
+    Public Class RunningProgram
+        Implements IDisposable
+
+        Public ReadOnly Dir As String
+        Private ReadOnly strOldDir As String = Environment.CurrentDirectory
+        Private ReadOnly processes As New List(Of Process)
+        Private ReadOnly thProgram As Thread
+
+        Public Sub New(ByVal ParamArray inputLines As String())
+            Dir = NewDiskWithDatabase()
+            File.WriteAllLines(Dir & "input.txt", inputLines)
+            Start("socat", "pty,raw,echo=0,link=COM2 pty,raw,echo=0,link=COM2.analyser")
+            WaitFor(Function() File.Exists(Dir & "COM2.analyser"))
+            Start("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Analyser.exe") & " COM2.analyser input.txt orders.log")
+            WaitFor(Function() File.Exists(Dir & "orders.log") AndAlso Log.Contains("listening"))
+            Registry.LocalMachine.CreateSubKey("Drivers\Active\02").SetValue("Name", "COM2:")
+            Environment.CurrentDirectory = Dir
+            GlobalVariables.MainForm = Nothing
+            GlobalVariables.OperatorSelect = Nothing
+            thProgram = New Thread(AddressOf frmMain.Main)
+            thProgram.Start()
+            WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible)
+            GlobalVariables.OperatorSelect.Invoke(New MethodInvoker(
+                Sub()
+                    Tap(GlobalVariables.OperatorSelect.Controls("lblOperatorName_0"))
+                    Tap(GlobalVariables.OperatorSelect.Controls("btnClose"))
+                End Sub))
+            WaitFor(Function() GlobalVariables.ActiveUserID > 0 AndAlso GlobalVariables.bolTimerEnabled)
+        End Sub
+
+        ''' <summary>What the analyser stand-in logged so far.</summary>
+        Public ReadOnly Property Log As String
+            Get
+                Using r As New StreamReader(New FileStream(Dir & "orders.log", FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                    Return r.ReadToEnd()
+                End Using
+            End Get
+        End Property
+
+        Private Sub Start(ByVal strFile As String, ByVal strArgs As String)
+            processes.Add(Process.Start(New ProcessStartInfo(strFile, strArgs) With {.WorkingDirectory = Dir, .UseShellExecute = False}))
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            GlobalVariables.bolTimerEnabled = False
+            Dim f As FieldInfo = GetType(frmMain).GetField("thTimTick", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If GlobalVariables.MainForm IsNot Nothing AndAlso f.GetValue(GlobalVariables.MainForm) IsNot Nothing Then CType(f.GetValue(GlobalVariables.MainForm), Thread).Abort()
+            WaitFor(Function() GlobalVariables.intBusyThreads = 0)
+            If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then GlobalVariables.MainForm.Invoke(New MethodInvoker(AddressOf GlobalVariables.MainForm.Close))
+            thProgram.Join(10000)
+            If GlobalVariables.pCom IsNot Nothing Then
+                GlobalVariables.pCom.bolStopThreads = True
+                GlobalVariables.pCom.ClosePort()
+                ' The interrupt thread may still wait for a PC104 order that the stopped sending
+                ' thread never serves; as background threads they do not hold the runner.
+                For Each strField As String In {"sendingThread", "irqThread"}
+                    CType(GetType(clsCom).GetField(strField, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(GlobalVariables.pCom), Thread).IsBackground = True
+                Next
+            End If
+            clsDataBase.Dispose()
+            Environment.CurrentDirectory = strOldDir
+            For Each p As Process In processes
+                If Not p.HasExited Then p.Kill()
+                p.WaitForExit()
+            Next
+        End Sub
+    End Class
 End Module
