@@ -10,13 +10,7 @@ Imports Xunit
 ''' blocks and buffers, the derived values, the units, and the loss of a sensor.
 ''' </summary>
 Public Class MeasurementTests
-    Implements IClassFixture(Of NewDatabase), IDisposable
-
-    Private ReadOnly db As NewDatabase
-
-    Public Sub New(ByVal fixture As NewDatabase)
-        db = fixture
-    End Sub
+    Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
         clsDataBase.Dispose()
@@ -28,11 +22,9 @@ Public Class MeasurementTests
     ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line that is
     ''' not open: its orders queue up unsent.
     ''' </summary>
-    Friend Shared Sub StartMeasuring(ByVal db As NewDatabase)
-        TestDevice.NewDisk()
-        Directory.CreateDirectory(Constans.strDB_Path)
-        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
-        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+    Friend Shared Sub StartMeasuring()
+        NewDiskWithDatabase()
+        NoDialog(AddressOf clsDataBase.InitBase)
         LoadSettings()
         Fuel_CO2max = 15.4F ' F_CO2_MAX of fuel 1, the active fuel of a new database
         FuelIDOld = ActiveFuelID
@@ -85,7 +77,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub ReplyGivesBlocksAndDerivedValues()
-        StartMeasuring(db)
+        StartMeasuring()
         Pass(Reply(O2, CO))
 
         Assert.Equal("%", pMeasureBlocks(0).baseUnit.Name)
@@ -107,7 +99,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub UnitsConvert()
-        StartMeasuring(db)
+        StartMeasuring()
         Dim celsius As Unit = getUnit(Constans.UnitSS.stC, Nothing)
         celsius.DP = 1
         Dim fahrenheit As Unit = getUnit(Constans.UnitSS.stF, celsius)
@@ -121,7 +113,7 @@ Public Class MeasurementTests
 
     <Fact>
     Public Sub SensorMissingFromRepliesIsDropped()
-        StartMeasuring(db)
+        StartMeasuring()
         Pass(Reply(O2, CO))
 
         ' Five replies without CO repeat its last value and count the misses up to 5 (failed).

@@ -12,12 +12,9 @@ Imports Xunit
 ''' client on the panel's network reaches them, and the network settings screen.
 ''' </summary>
 Public Class NetworkTests
-    Implements IClassFixture(Of NewDatabase), IDisposable
+    Implements IDisposable
 
-    Private ReadOnly db As NewDatabase
-
-    Public Sub New(ByVal fixture As NewDatabase)
-        db = fixture
+    Public Sub New()
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("Comm\PCI\E100CE51\Parms\TCPIP")
             key.SetValue("EnableDHCP", 0)
             key.SetValue("IpAddress", New String() {"127.0.0.1"})
@@ -81,7 +78,7 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub ServiceServerTakesAndGivesFiles()
-        MeasurementTests.StartMeasuring(db)
+        MeasurementTests.StartMeasuring()
         IO.Directory.CreateDirectory(Constans.strData_Image_Path)
         Dim body As Byte() = {1, 2, 3, 4, 5}
         Serwerek = New MyTcpListener
@@ -110,7 +107,7 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub ModbusReadsBlocksAndWritesSettings()
-        MeasurementTests.StartMeasuring(db)
+        MeasurementTests.StartMeasuring()
         MeasurementTests.Pass(MeasurementTests.Reply(MeasurementTests.O2, MeasurementTests.CO))
         ActiveUserID = 1
         LoadOperatorSettings(ActiveUserID)
@@ -169,12 +166,8 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub NetworkFormSavesWhatIsTyped()
-        MeasurementTests.StartMeasuring(db)
-        IO.Directory.CreateDirectory(Constans.strData_Language_Path)
-        clsResources.Init()
-        clsLang.FontCreate()
-        arrLang = New Hashtable
-        clsLang.Language_LoadActive()
+        NewDiskWithDatabase()
+        NoDialog(AddressOf frmMain.StartBase)
         Clock = New cClock
         StatusBar = New clsStatusBar
         numKeybord = New frmKeybordNum
@@ -185,7 +178,7 @@ Public Class NetworkTests
                 TypeInto(CType(field("arrLabelIPtxt"), clsLabel2())(3), "5")
                 TypeInto(CType(field("arrLabelBUSPorttxt"), clsLabel2), "1502")
                 ScreenTests.WhenShown(Of mDecisionWindow)(Sub(dlg) dlg.Close())
-                ScreenTests.Tap(f.Controls("btnSave"))
+                Tap(f.Controls("btnSave"))
                 f.Close()
             End Sub)
 
@@ -209,10 +202,10 @@ Public Class NetworkTests
         ScreenTests.WhenShown(Of frmKeybordNum)(
             Sub(kbd)
                 For Each c As Char In strDigits
-                    ScreenTests.Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c))
+                    Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c))
                 Next
-                ScreenTests.Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Location = New Drawing.Point(411, 362)))
+                Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Location = New Drawing.Point(411, 362)))
             End Sub)
-        ScreenTests.Tap(ctl)
+        Tap(ctl)
     End Sub
 End Class
