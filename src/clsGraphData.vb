@@ -541,4 +541,63 @@ Public Class clsGraphData
 
 
     End Sub
+    ''' <summary>
+    ''' The points of variable j, which shows block blockNo: its averaged values from the buffers (the
+    ''' archived session's while one is shown), in the window the navigator is at or else the newest
+    ''' ones, one value per 1/avrFaktor_ pixel back from the right edge; or the caller's values in
+    ''' GraphPoints(j), spread over the width in stretch mode. Values of -32768 (no reading) get no
+    ''' point. It keeps what the displays show: the last value, the minimum, maximum and average of the
+    ''' values with the heights of the last and the average, and with autoscale the scale (the callers
+    ''' of GraphPoints set their own).
+    ''' </summary>
+    Private Function computePoints(ByVal blockNo As Integer, ByVal j As Integer) As Point()
+        Dim values() As Integer = Nothing
+        If GraphPoints IsNot Nothing Then
+            values = CType(GraphPoints(j), Integer())
+        ElseIf blockNo > -1 Then
+            Dim buf As clsBuffers = pBuffers
+            If bolArchiveSession Then buf = pBuffers_tmp
+            If navigator_ Is Nothing Then
+                values = CType(buf.getAvrValues(blockNo, 0, width_ * avrFaktor_), Integer())
+            Else
+                values = CType(buf.getAvrValues(blockNo, navigator_.DataShift, navigator_.DataLength), Integer())
+            End If
+            bufsize_ = buf.getSize_AvrValueBuf(blockNo)
+        End If
+        If values Is Nothing OrElse values.Length = 0 Then Return Nothing
+
+        Dim intMin As Integer = Integer.MaxValue
+        Dim intMax As Integer = Integer.MinValue
+        Dim dblSum As Double
+        Dim intCount As Integer
+        For Each v As Integer In values
+            If v = -32768 Then Continue For
+            intMin = Math.Min(intMin, v)
+            intMax = Math.Max(intMax, v)
+            dblSum += v
+            intCount += 1
+        Next
+        lastValues_(j) = values(values.Length - 1)
+        If intCount = 0 Then Return Nothing
+        avr_(j) = CInt(dblSum / intCount)
+        If autoScale_(j) AndAlso GraphPoints Is Nothing AndAlso minSpan_(j) > 0 Then
+            setScale(j, intMin, intMax)
+        Else
+            min_(j) = intMin
+            max_(j) = intMax
+        End If
+        lastValHeight_(j) = heightForValue(j)
+        lastAvrHeight_(j) = heightForValue(j, avr_(j))
+
+        Dim sngStep As Single = 1.0F / avrFaktor_
+        If Stretch Then sngStep = CSng(width_) / values.Length
+        Dim points As New List(Of Point)
+        For i As Integer = 0 To values.Length - 1
+            If values(i) = -32768 Then Continue For
+            Dim x As Integer = CInt(i * sngStep)
+            If Not Stretch Then x = width_ - 1 - CInt((values.Length - 1 - i) * sngStep)
+            points.Add(New Point(x, CInt(graphHeight_ - (values(i) - scaleMin_(j)) * valperpx_(j))))
+        Next
+        Return points.ToArray()
+    End Function
 End Class

@@ -905,7 +905,6 @@ Public Module modCalculations
             initUnits()
 
             Dim rec As Collection
-            Dim tmpUnit As Unit
             Dim sSQL As String = ""
 
             rec = clsDataBase.mGetRecord(clsDataBase.TableName.Settings, "*", "", "")
@@ -916,7 +915,7 @@ Public Module modCalculations
                 ' SET_BLOCK<n>_UNIT.
                 sSQL = "SET_BLOCK" & i & "_UNIT"
 
-                If Not rec Is Nothing AndAlso rec.Contains(sSQL) Then pMeasureBlocks(i).displayUnit = modMain.getUnit(CInt(rec.Item(sSQL)), tmpUnit)
+                If Not rec Is Nothing AndAlso rec.Contains(sSQL) Then pMeasureBlocks(i).displayUnit = modMain.getUnit(CInt(rec.Item(sSQL)), pMeasureBlocks(i).baseUnit)
             Next
 
             ' Array assignment shares the same array, so both names refer to one set of blocks.
@@ -1002,7 +1001,7 @@ Public Module modCalculations
 
                 sSQL = "SET_BLOCK" & i & "_UNIT"
 
-                If Not rec Is Nothing AndAlso rec.Contains(sSQL) Then pMeasureBlocks(i).displayUnit = modMain.getUnit(CInt(rec.Item(sSQL)), tmpUnit)
+                If Not rec Is Nothing AndAlso rec.Contains(sSQL) Then pMeasureBlocks(i).displayUnit = modMain.getUnit(CInt(rec.Item(sSQL)), pMeasureBlocks(i).baseUnit)
             Next
 
             ' 320 bytes hold the 30 ten-byte records that updateResults reads from offset 20 to
@@ -1665,7 +1664,6 @@ Public Module modCalculations
     Public Sub updateResults()
         Dim tmp_block As Integer = 0
         Dim tmp_value As Integer = 0
-        Dim tmpUnit As Unit
         Dim i As Integer
         Dim sAppErr As String = ""
 
@@ -1723,8 +1721,8 @@ Public Module modCalculations
 
                     If results(i) = 193 Then pMeasureBlocks(tmp_block).baseUnit.DP = results(i + 5)
 
-                    If pMeasureBlocks(tmp_block).baseUnit.PhotonCode <> results(i + 6) Then pMeasureBlocks(tmp_block).baseUnit = modMain.getUnit(results(i + 6), tmpUnit)
-                    If results(i) = 193 Then pMeasureBlocks(tmp_block).baseUnit = modMain.getUnit(results(i + 6), tmpUnit)
+                    If pMeasureBlocks(tmp_block).baseUnit.PhotonCode <> results(i + 6) Then pMeasureBlocks(tmp_block).baseUnit = modMain.getUnit(results(i + 6), pMeasureBlocks(tmp_block).baseUnit)
+                    If results(i) = 193 Then pMeasureBlocks(tmp_block).baseUnit = modMain.getUnit(results(i + 6), pMeasureBlocks(tmp_block).baseUnit)
 
                     updateDependsBlocks(tmp_block)
                 End If

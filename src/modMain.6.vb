@@ -71,4 +71,49 @@ Partial Public Module modMain
         If Modules(adrSMulti) IsNot Nothing Then RequestUpdateCRC(adrSMulti, FlashExclude.PDIF_ZEROING)
     End Sub
 
+    ''' <summary>
+    ''' Job 16: the modules whose flash areas changed (arrCRCToUpdate) get their current flash backup
+    ''' (data\flash\flash_&lt;serial&gt;_&lt;name&gt;.br, the image their memory is restored from, as
+    ''' the module information screens name it) read again from their 1024 pages of 4 bytes. A module
+    ''' that does not answer every page keeps its request for the next round.
+    ''' </summary>
+    Public Sub UpdateCRCinSensors()
+        bolCRCUpdatePending = True
+        For i As Integer = 1 To arrCRCToUpdate.Length - 1
+            Dim m As ModulInfo = Modules(i)
+            If arrCRCToUpdate(i) = 0 OrElse m Is Nothing Then Continue For
+            Dim image(4095) As Byte
+            Dim intPage As Integer
+            For intPage = 0 To 1023
+                Dim page() As Byte = CType(pCom.ReadMemory_EE(i, intPage, clsCom.Sensor_MemType.EEPROM), Byte())
+                If page Is Nothing Then Exit For
+                Array.Copy(page, 3, image, intPage * 4, 4)
+            Next
+            If intPage = 1024 Then
+                IO.File.WriteAllBytes(strData_Flash_Path & "flash_" & m.SerialNo & "_" & m.Name & ".br", image)
+                arrCRCToUpdate(i) = 0
+            Else
+                bolUpdateCRC = True
+            End If
+        Next
+        bolCRCUpdatePending = False
+    End Sub
+
+    ''' <summary>
+    ''' The active fuel's parameters (its Fuel row) for the values derived from the gases.
+    ''' </summary>
+    Public Sub loadFuelParams()
+        FuelIDOld = ActiveFuelID
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID=" & ActiveFuelID.ToString, "")
+        If rec Is Nothing Then Exit Sub
+        Fuel_CO2max = CSng(rec("F_CO2_MAX"))
+        Fuel_HV = CSng(rec("F_HV"))
+        Fuel_A1 = CSng(rec("F_A1"))
+        Fuel_B = CSng(rec("F_B"))
+        Fuel_Alpha = CSng(rec("F_ALPHA"))
+        Fuel_Vss = CSng(rec("F_VSS"))
+        Fuel_Vair = CSng(rec("F_VAIR"))
+        Fuel_TD = CSng(rec("F_TD"))
+    End Sub
+
 End Module

@@ -18,7 +18,7 @@ Public Class MeasurementTests
 
     ''' <summary>
     ''' What the program's start sets up before the first reply: the database, the global arrays,
-    ''' the settings (LoadSettings, and the active fuel's CO2max as loadFuelParams gives it) and the
+    ''' the settings (LoadSettings, and the active fuel's parameters, loadFuelParams) and the
     ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line that is
     ''' not open: its orders queue up unsent.
     ''' </summary>
@@ -26,8 +26,7 @@ Public Class MeasurementTests
         NewDiskWithDatabase()
         NoDialog(AddressOf clsDataBase.InitBase)
         LoadSettings()
-        Fuel_CO2max = 15.4F ' F_CO2_MAX of fuel 1, the active fuel of a new database
-        FuelIDOld = ActiveFuelID
+        loadFuelParams()
         pMeasureBlocks = New measurementBlock(119) {}
         pBuffers = New clsBuffers(100, pMeasureBlocks)
         Modules = New ModulInfo(12) {}

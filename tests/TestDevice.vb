@@ -58,9 +58,9 @@ Public Module TestDevice
         Assert.Null(strShown)
     End Sub
 
-    ''' <summary>Waits up to 20 s for condition, then asserts it.</summary>
-    Public Sub WaitFor(ByVal condition As Func(Of Boolean))
-        Dim dtEnd As DateTime = DateTime.Now.AddSeconds(20)
+    ''' <summary>Waits up to intSeconds for condition, then asserts it.</summary>
+    Public Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal intSeconds As Integer = 20)
+        Dim dtEnd As DateTime = DateTime.Now.AddSeconds(intSeconds)
         While Not condition() AndAlso DateTime.Now < dtEnd
             Thread.Sleep(20)
         End While
@@ -130,7 +130,8 @@ Public Module TestDevice
             GlobalVariables.bolTimerEnabled = False
             Dim f As FieldInfo = GetType(frmMain).GetField("thTimTick", BindingFlags.NonPublic Or BindingFlags.Instance)
             If GlobalVariables.MainForm IsNot Nothing AndAlso f.GetValue(GlobalVariables.MainForm) IsNot Nothing Then CType(f.GetValue(GlobalVariables.MainForm), Thread).Abort()
-            WaitFor(Function() GlobalVariables.intBusyThreads = 0)
+            ' The running jobs and a zeroing (its own pool thread) end with their serial orders.
+            WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
             If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then GlobalVariables.MainForm.Invoke(New MethodInvoker(AddressOf GlobalVariables.MainForm.Close))
             thProgram.Join(10000)
             If GlobalVariables.pCom IsNot Nothing Then
@@ -144,6 +145,7 @@ Public Module TestDevice
             End If
             clsDataBase.Dispose()
             Environment.CurrentDirectory = strOldDir
+            processes.Reverse()
             For Each p As Process In processes
                 If Not p.HasExited Then p.Kill()
                 p.WaitForExit()
