@@ -24,7 +24,8 @@ Partial Public Class frmMain
         OtherErrors = New Boolean(Constans.TotalErrors) {}
         AllErrors = New Colors_Scheme(AllErr.Others) {}
         pMeasureBlocks = New measurementBlock(119) {}
-        pBuffers = New clsBuffers(600, pMeasureBlocks)
+        ' An hour of values at one per 2 s, as far back as the graphs' navigator goes.
+        pBuffers = New clsBuffers(1800, pMeasureBlocks)
         mainCPUSettings = New Byte(19) {}
         mainCPUSettingsOrder = New Byte(19) {}
         arrCRCToUpdate = New FlashExclude(11) {}
