@@ -360,7 +360,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub DeleteRecordings(ByVal SessionID As Integer)
+    Friend Sub DeleteRecordings(ByVal SessionID As Integer)
 
         'Delete session
         If Not clsDataBase.mDeleteRecords(clsDataBase.TableName.Session, "S_ID = " & SessionID.ToString) Then

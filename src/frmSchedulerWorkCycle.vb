@@ -596,6 +596,20 @@ Public Class frmSchedulerWorkCycle
         FormReload(True)
     End Sub
 
+    ''' <summary>
+    ''' Reads the page back from the label texts into the arrays of the current memory, as
+    ''' frmWorkCycle's ValueUpdate does: the five start times shown (on today's date; only hour and
+    ''' minute are read) and the measuring and zeroing times.
+    ''' </summary>
+    Private Sub ValueUpdate()
+        For i As Integer = 0 To 4
+            arrTimeTable(intMemoryIndex, i + intPage * 5) = Date.Today.AddHours(Val(arrLabelH_value(i).Text)).AddMinutes(Val(arrLabelM_value(i).Text))
+        Next
+        arrCyclicMeasurmentTime(intMemoryIndex) = TimeToSecond(Val(arrLabelH_value(6).Text), Val(arrLabelM_value(6).Text), 0)
+        arrZeroingTime_cyclic(intMemoryIndex) = TimeToSecond(Val(arrLabelH_value(7).Text), Val(arrLabelM_value(7).Text), 0)
+        lblInfo.Text = ""
+    End Sub
+
     Private Sub timerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerDelay.Tick
         ' A one-shot timer. After intTimeSelectOff (5000 ms) without a new action, the pending
         ' selection is dropped with a beep.

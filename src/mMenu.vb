@@ -411,6 +411,45 @@ Public Class mMenu
         Me.ResumeLayout()
     End Sub
 
+    ''' <summary>
+    ''' Builds the bottom bar of the current level as mNavigationBar lays it out for that level
+    ''' number: back to the root (on the root: out of the menu), one level back, save (levels 1, 9
+    ''' and 10, whose back buttons ask about unsaved values), help, snapshot and page up/down.
+    ''' </summary>
+    Private Sub CreateNavigationBar()
+        If Not Me.NavigationBar Is Nothing Then
+            Me.Controls.Remove(Me.NavigationBar)
+            Me.NavigationBar.Dispose()
+        End If
+        Me.NavigationBar = New mNavigationBar(GlobalVariables.PhotonMenu.LevelNumber)
+        With Me.NavigationBar
+            Select Case GlobalVariables.PhotonMenu.LevelNumber
+                Case 0
+                    AddHandler .BtnTable(0).Click, AddressOf Me.CloseMenu
+                Case 1, 9, 10
+                    AddHandler .BtnTable(0).Click, AddressOf Me.MainMenuWithSave
+                    AddHandler .BtnTable(1).Click, AddressOf Me.PreviousLevelWithSave
+                Case Else
+                    AddHandler .BtnTable(0).Click, AddressOf Me.MainMenu
+                    AddHandler .BtnTable(1).Click, AddressOf Me.PreviousLevel
+            End Select
+            Select Case GlobalVariables.PhotonMenu.LevelNumber
+                Case 1
+                    AddHandler .BtnTable(2).Click, AddressOf Me.SaveSettingsToDataBase
+                Case 9
+                    AddHandler .BtnTable(2).Click, AddressOf Me.SaveServiceSettingsToDB
+                Case 10
+                    AddHandler .BtnTable(2).Click, AddressOf Me.SaveTempSensorsToDB
+            End Select
+            AddHandler .BtnTable(3).Click, AddressOf ShowScreenHelp
+            AddHandler .BtnTable(4).Click, AddressOf Me.SnapShotClick
+            AddHandler .BtnTable(5).Click, AddressOf GlobalVariables.PhotonMenu.PageUp
+            AddHandler .BtnTable(6).Click, AddressOf GlobalVariables.PhotonMenu.PageDown
+        End With
+        Me.Controls.Add(Me.NavigationBar)
+        Me.NavigationBar.BringToFront()
+    End Sub
+
 #End Region
 
 #Region " HIDE, SHOW "

@@ -89,7 +89,7 @@ Partial Public Class mMenuBar
                     Select Case ValueData
                         Case 2
                             AdditionalSelected = 0
-                        Case 16
+                        Case 6
                             AdditionalSelected = 1
                         Case 10
                             AdditionalSelected = 2
@@ -135,8 +135,8 @@ Partial Public Class mMenuBar
 
             Case 19 ' O2 reference level
 
-                ' From the analyser, a value of 3 selects 0 and anything else selects 1. User
-                ' selects 2, and any other source selects 3.
+                ' From the analyser, a value of 3 selects 0 and anything else selects 1. The fuel
+                ' selects 2 (its button) and a typed-in value 3 (the edit button).
                 Select Case O2LevelSource
 
                     Case O2LevelSrcType.Analyzer
@@ -146,9 +146,9 @@ Partial Public Class mMenuBar
                             AdditionalSelected = 1
                         End If
                     Case O2LevelSrcType.User
-                        AdditionalSelected = 2
-                    Case Else
                         AdditionalSelected = 3
+                    Case Else
+                        AdditionalSelected = 2
 
                 End Select
 

@@ -52,6 +52,17 @@ Public Class mMenuStructure
     Public LangsLevelLength As Int32
     Public ArchiveDBLevelStart As Int32
     Public ArchiveDBLevelLength As Int32
+    ''' <summary>
+    ''' Where the quick menu opens the menu: the start items of the fixed levels 1 (settings), 5
+    ''' (work modes), 2 (zeroing), 3 (analyser settings) and 4 (database editors), and the level
+    ''' number of the sessions list, which ReloadMenu takes.
+    ''' </summary>
+    Public ReadOnly ParametersTmp01 As Int32 = 16
+    Public ReadOnly ModesMode As Int32 = 42
+    Public ReadOnly ZeroSetLeftTopMenu As Int32 = 24
+    Public ReadOnly AnalyzerSettings As Int32 = 29
+    Public ReadOnly Database As Int32 = 36
+    Public ReadOnly Sessions As Int32 = 20
 
     ' Results of retrieving data for creating each level (used for minimal redrawing of menu)
     Public ClientsList As Collection() = Nothing

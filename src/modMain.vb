@@ -43,6 +43,7 @@ Partial Public Module modMain
     Public Enum O2LevelSrcType As Byte
         Analyzer
         User
+        Fuel
     End Enum
 
     ''' <summary>

@@ -1,0 +1,76 @@
+Partial Public Module modMain
+
+    ''' <summary>
+    ''' The operator login: the active operators (arrUser) in frmOperatorSelect, then the chosen
+    ''' one's settings. Called from the menu, the quick menu and the MODBUS server, whose thread
+    ''' hands it to the main form's.
+    ''' </summary>
+    Public Sub SelectOperator()
+        If MainForm IsNot Nothing AndAlso MainForm.InvokeRequired Then
+            MainForm.Invoke(New Dlg_NoArgs(AddressOf SelectOperator))
+            Exit Sub
+        End If
+        arrUser = clsDataBase.mGetRecords(clsDataBase.TableName.Person, "*", "P_TYPE = 0 AND P_ACTIVE = 1", "")
+        OperatorSelect = New frmOperatorSelect
+        OperatorSelect.ShowDialog(True)
+        OperatorSelect.Dispose()
+        LoadOperator(ActiveUserID)
+    End Sub
+
+    ''' <summary>
+    ''' Makes the active fuel take effect: an O2 reference that follows the fuel becomes the fuel's
+    ''' (F_FUEL_O2_REL, kept in the operator's settings), the fuel's constants go to the
+    ''' calculations and the buffers take both.
+    ''' </summary>
+    Public Sub Synchronize02Level()
+        If O2LevelSource = O2LevelSrcType.Fuel Then
+            O2Level = CByte(clsDataBase.mGetField(clsDataBase.TableName.Fuel, "F_FUEL_O2_REL", "F_ID = " & ActiveFuelID.ToString, ""))
+            clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_O2_REL", O2Level.ToString, _
+                "PS_ID = " & CInt(clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = " & ActiveUserID.ToString, "")).ToString)
+        End If
+        loadFuelParams()
+        If pBuffers IsNot Nothing Then pBuffers.SetParameters(255, 255.0!, 255, 255.0!, 255.0!, 255.0!)
+        If pBuffers_tmp IsNot Nothing Then pBuffers_tmp.SetParameters(255, 255.0!, 255, 255.0!, 255.0!, 255.0!)
+    End Sub
+
+    ''' <summary>
+    ''' With the client company following the object (ClientCompSrc 1), the active object's firm
+    ''' becomes the client company.
+    ''' </summary>
+    Public Sub SynchronizeClientCompany()
+        If ClientCompSrc = 1 Then
+            ClientCompanyID = CInt(clsDataBase.mGetField(clsDataBase.TableName.Object_tab, "O_FIRM", "O_ID = " & ActiveObjectID.ToString, ""))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The constants of the active fuel (Fuel row ActiveFuelID) for the calculations; FuelIDOld
+    ''' records which fuel they are from. A fuel that is not there leaves them as they are.
+    ''' </summary>
+    Public Sub loadFuelParams()
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID = " & ActiveFuelID.ToString, "")
+        FuelIDOld = ActiveFuelID
+        If rec Is Nothing Then Exit Sub
+        Fuel_CO2max = CSng(rec("F_CO2_MAX"))
+        Fuel_HV = CSng(rec("F_HV"))
+        Fuel_A1 = CSng(rec("F_A1"))
+        Fuel_B = CSng(rec("F_B"))
+        Fuel_Alpha = CSng(rec("F_ALPHA"))
+        Fuel_Vss = CSng(rec("F_VSS"))
+        Fuel_Vair = CSng(rec("F_VAIR"))
+        Fuel_TD = CSng(rec("F_TD"))
+    End Sub
+
+    ''' <summary>
+    ''' frmFuelParameters on fuel FuelID (0: a new fuel), editable or only shown. Changed constants
+    ''' of the active fuel go to the calculations.
+    ''' </summary>
+    Public Sub ShowFuelEditorViewer(ByVal FuelID As Integer, ByVal bolEdit As Boolean)
+        Dim frmFuel As New frmFuelParameters
+        frmFuel.intFuelId = FuelID
+        frmFuel.ShowDialog(bolEdit)
+        frmFuel.Dispose()
+        If bolEdit And FuelID = ActiveFuelID Then Synchronize02Level()
+    End Sub
+
+End Module
