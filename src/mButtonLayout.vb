@@ -493,8 +493,6 @@ Public Class mButtonLayout
             PictBoxResize()
         End If
 
-        Grph.Dispose()
-
     End Sub
 
 
