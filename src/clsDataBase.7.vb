@@ -74,6 +74,8 @@ Partial Friend Class clsDataBase
         For i = 0 To 13
             DodajPola(TableName.Settings, FieldType.f_integer, IIf(i <= 4, "1", "0").ToString, "BLOCK" & i & "_UNIT")
         Next
+        ' The gas list sets the unit of the computed CO2 (block 98) on the bar of measured CO2.
+        DodajPola(TableName.Settings, FieldType.f_integer, "1", "BLOCK98_UNIT")
 
         DodajTablice(TableName.Nation, "N")
         DodajPola(TableName.Nation, FieldType.f_text_50, "''", "NAME")
