@@ -125,11 +125,10 @@ Public Module GlobalVariables
     Public PeriodMeasurmentTime As Int32
     Public PeriodZeroingTime As Int32
     ''' <summary>
-    ''' Arrays declared without bounds stay Nothing until ReDim sizes them. Indexing one earlier
-    ''' throws NullReferenceException.
+    ''' The 25 timetable slots of the memory in use, as the timetable editor saved them.
     ''' </summary>
-    Public PeriodTimeOn() As Boolean
-    Public PeriodTimeTable() As DateTime
+    Public PeriodTimeOn(24) As Boolean
+    Public PeriodTimeTable(24) As DateTime
 
 
     ''' <summary>

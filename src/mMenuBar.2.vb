@@ -146,10 +146,10 @@ Partial Public Class mMenuBar
                 Me.LeftIcoFilePath = "btn_Status"
                 Me.IcoImage = clsResources.getBitmap("ico_46x46_right_plaski")
             Case 30
-                ' The temperature sensors level opens with the level 2 (service) password only.
-                Me.IniNextLevelBar()
+                ' No Ini* call comes before this bar, so it is disabled on top of its previous
+                ' kind.
                 Me.LeftIcoFilePath = "btn_m_glowne_PomiaryTemp"
-                If Not bolLevel2Pswd Then Me.DisableBar()
+                Me.DisableBar()
             Case 31
                 Me.IniMultiSelBar(31)
                 Me.LeftIcoFilePath = "btn_m_glowne_pump_1"

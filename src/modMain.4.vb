@@ -1,16 +1,16 @@
 Partial Public Module modMain
 
     ''' <summary>
-    ''' The operator login: the active operators (arrUser) in frmOperatorSelect, then the chosen
-    ''' one's settings. Called from the menu, the quick menu and the MODBUS server, whose thread
-    ''' hands it to the main form's.
+    ''' The operator login: the operators as they are now (LoadOperator(0) reads arrUser) in
+    ''' frmOperatorSelect, then the chosen one made active. Called from the menu, the quick menu
+    ''' and the MODBUS server, whose thread hands it to the main form's.
     ''' </summary>
     Public Sub SelectOperator()
         If MainForm IsNot Nothing AndAlso MainForm.InvokeRequired Then
             MainForm.Invoke(New Dlg_NoArgs(AddressOf SelectOperator))
             Exit Sub
         End If
-        arrUser = clsDataBase.mGetRecords(clsDataBase.TableName.Person, "*", "P_TYPE = 0 AND P_ACTIVE = 1", "")
+        LoadOperator(0)
         OperatorSelect = New frmOperatorSelect
         OperatorSelect.ShowDialog(True)
         OperatorSelect.Dispose()

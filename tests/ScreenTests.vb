@@ -21,26 +21,6 @@ Public Class ScreenTests
         clsLang.Language_LoadActive()
     End Sub
 
-    ''' <summary>A tap: MouseDown, MouseUp and Click, as the control would get them.</summary>
-    Private Shared Sub Tap(ctl As Control)
-        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
-        For Each strName As String In {"OnMouseDown", "OnMouseUp", "OnClick"}
-            GetType(Control).GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {args})
-        Next
-    End Sub
-
-    ''' <summary>Runs act once, on the UI thread, as soon as a form of type T is shown.</summary>
-    Private Shared Sub WhenShown(Of T As Form)(act As Action(Of T))
-        Dim tim As New Timer With {.Interval = 100}
-        AddHandler tim.Tick, Sub()
-                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
-                                 If frm Is Nothing Then Return
-                                 tim.Stop()
-                                 act(frm)
-                             End Sub
-        tim.Start()
-    End Sub
-
     <Fact>
     Public Sub QuestionBoxReturnsTheClickedAnswerWithItsTextFitted()
         Dim strFile As String = Constans.strData_Language_Path & "slang_xx.lng"

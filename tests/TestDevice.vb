@@ -13,7 +13,8 @@ Imports Xunit
 ''' The device a test runs on. NewDisk: a fresh temporary device disk ("\Hard Disk\") with the
 ''' folders the panel had and every Constans path rebuilt from it. NewDiskWithDatabase: the same
 ''' with a copy of the database that the program's own start steps (frmMain.StartBase) made once
-''' per test run. NoDialog: runs code that must not put up a modal dialog. RunningProgram: the
+''' per test run. NoDialog: runs code that must not put up a modal dialog. Tap and WhenShown: a
+''' finger's tap, and a form driven as soon as it is shown. RunningProgram: the
 ''' program started in-process as Sub Main starts it, with the analyser stand-in on COM2.
 ''' </summary>
 Public Module TestDevice
@@ -75,6 +76,18 @@ Public Module TestDevice
         Next
     End Sub
 
+    ''' <summary>Runs act once, on the UI thread, as soon as a form of type T is shown.</summary>
+    Public Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim tim As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler tim.Tick, Sub()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                 If frm Is Nothing Then Return
+                                 tim.Stop()
+                                 act(frm)
+                             End Sub
+        tim.Start()
+    End Sub
+
     ''' <summary>
     ''' The program as Sub Main runs it, on a thread of its own, in a disk with the shared database,
     ''' with the registry keys the panel had, COM2 a pty pair in the disk's folder (the working
@@ -104,7 +117,7 @@ Public Module TestDevice
             GlobalVariables.OperatorSelect = Nothing
             thProgram = New Thread(AddressOf frmMain.Main)
             thProgram.Start()
-            WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible)
+            WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible AndAlso GlobalVariables.OperatorSelect.IsHandleCreated)
             GlobalVariables.OperatorSelect.Invoke(New MethodInvoker(
                 Sub()
                     Tap(GlobalVariables.OperatorSelect.Controls("lblOperatorName_0"))
@@ -144,7 +157,7 @@ Public Module TestDevice
             End If
             clsDataBase.Dispose()
             Environment.CurrentDirectory = strOldDir
-            For Each p As Process In processes
+            For Each p As Process In Enumerable.Reverse(processes) ' the analyser before its pty, which it leaves when the pty goes
                 If Not p.HasExited Then p.Kill()
                 p.WaitForExit()
             Next

@@ -1,0 +1,192 @@
+Imports System.Windows.Forms
+Imports mPhoton_S
+Imports Xunit
+
+''' <summary>
+''' Driving the started program's screens: OnScreen runs on the program's UI thread, WhenShown
+''' drives a form that a tap opens modally, TypeOn types on the text or numeric keyboard.
+''' </summary>
+Public Module MenuScreens
+    ''' <summary>A warmed-up analyser of O2, gas temperature and CO2.</summary>
+    Public ReadOnly Analyser As String() = {"warmup 0", "sensor 1 0 O2_ELCH Procent 2 4.00", "sensor 1 1 TgasPhoton stC 1 180.5", "sensor 2 0 CO2_IR Procent 2 12.40"}
+
+    ''' <summary>Runs act on the program's UI thread; modal forms still open after 30 s are closed and fail it.</summary>
+    Public Sub OnScreen(ByVal act As Action)
+        Dim ar As IAsyncResult = MainForm.BeginInvoke(act)
+        Dim strOpen As String = Nothing
+        For i As Integer = 1 To 3
+            If ar.AsyncWaitHandle.WaitOne(30000) Then Exit For
+            MainForm.Invoke(New MethodInvoker(Sub()
+                                                  For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                                      If f.Modal Then strOpen &= f.GetType().Name & " " : f.Close()
+                                                  Next
+                                              End Sub))
+        Next
+        Assert.True(ar.IsCompleted)
+        MainForm.EndInvoke(ar)
+        Assert.Null(strOpen)
+    End Sub
+
+    ''' <summary>Answers the question box shown with code 90 (yes) or 254 (no).</summary>
+    Public Sub Answer(ByVal code As Integer)
+        WhenShown(Of mDecisionWindow)(Sub(dlg) Tap(dlg.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Code = code)))
+    End Sub
+
+    ''' <summary>Types text on the keyboard shown (frmKeybord or frmKeybordNum) and confirms it.</summary>
+    Public Sub TypeOn(ByVal kbd As Form, ByVal text As String)
+        For Each c As Char In text
+            Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c.ToString))
+        Next
+        If TypeOf kbd Is frmKeybord Then
+            Tap(kbd.Controls("kb_btn_large_r6_8"))
+        Else
+            Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = "" AndAlso b.Left = 411))
+        End If
+    End Sub
+
+    ''' <summary>The menu opened at the level that starts with item code.</summary>
+    Public Sub OpenMenu(ByVal code As Integer)
+        MainMenu.Show()
+        MainMenu.SetMenuOnPosition(code)
+    End Sub
+
+    ''' <summary>The bar of menu item code on the level shown.</summary>
+    Public Function Bar(ByVal code As Integer) As mMenuBar
+        Return MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.Code = code)
+    End Function
+
+    ''' <summary>A tap on the bar, then on its extra button number.</summary>
+    Public Sub TapExtra(ByVal bar As mMenuBar, ByVal number As Integer)
+        Tap(bar)
+        Tap(bar.AdditionalControls(number))
+    End Sub
+
+    Public Function Setting(ByVal strColumn As String) As Integer
+        Return CInt(clsDataBase.mGetField(clsDataBase.TableName.Settings, strColumn))
+    End Function
+End Module
+
+''' <summary>
+''' The menu of the started program: settings saved with the navigation bar or at once, a level
+''' left unsaved, device settings, the work modes and their editors, the quick menu.
+''' </summary>
+Public Class MenuTests
+    Implements IDisposable
+
+    Private ReadOnly program As New RunningProgram(Analyser)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        program.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub AUnitChosenOnItsBarAndSavedLandsInTheOperatorsSettings()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ParametersTmp01)
+                     TapExtra(Bar(20), 1) ' °F
+                     Assert.True(MainMenu.NavigationBar.BtnTable(2).Enabled)
+                     Tap(MainMenu.NavigationBar.BtnTable(2))
+                     Assert.False(MainMenu.NavigationBar.BtnTable(2).Enabled)
+                 End Sub)
+        Assert.Equal(Constans.UnitSS.stF, UnitTemp)
+        Dim psID As Object = clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = " & ActiveUserID)
+        Assert.Equal(3, CInt(clsDataBase.mGetField(clsDataBase.TableName.PersonSettings, "PS_TEMP_UNIT", "PS_ID = " & psID.ToString)))
+    End Sub
+
+    <Fact>
+    Public Sub ASettingLeftUnsavedIsAskedAboutAndDroppedOnNo()
+        Dim bytNOx As Byte = NOinNOx
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ParametersTmp01)
+                     TapExtra(Bar(18), CInt(IIf(bytNOx = 95, 1, 0)))
+                     Answer(254)
+                     Tap(MainMenu.NavigationBar.BtnTable(1))
+                 End Sub)
+        Assert.Equal(0, PhotonMenu.LevelNumber)
+        Assert.Equal(bytNOx, NOinNOx)
+    End Sub
+
+    <Fact>
+    Public Sub TheCO2UnitChosenOnLevel25IsStoredAndShown()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ParametersTmp01)
+                     Tap(Bar(23))
+                     TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = 98), 0) ' ppm
+                 End Sub)
+        Assert.Equal(0, Setting("SET_BLOCK98_UNIT"))
+        Assert.Equal(CInt(Constans.UnitSS.ppm), pMeasureBlocks(98).displayUnit.PhotonCode)
+    End Sub
+
+    <Fact>
+    Public Sub TheBacklightChosenIsStoredAndSentToThePC104Controller()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.AnalyzerSettings)
+                     TapExtra(Bar(32), 1)
+                 End Sub)
+        Assert.Equal(10, Setting("SET_BACKLIGHT"))
+        WaitFor(Function() program.Log.Contains("CS0 > 02 0A"))
+    End Sub
+
+    <Fact>
+    Public Sub TheThermocoupleTypeIsSavedOnLevel10AndSentToTheCPU()
+        WaitFor(Function() pMeasureBlocks(BLOCK_NUMBER.TgasPhoton) IsNot Nothing)
+        OnScreen(Sub()
+                     OpenMenu(93) ' level 10, whose bar on level 3 the code leaves disabled
+                     Tap(Bar(94))
+                     Tap(MainMenu.NavigationBar.BtnTable(2))
+                 End Sub)
+        Assert.Equal(CInt(AnalyserProbeType), Setting("SET_ANALYSER_PROBE_TYPE"))
+        WaitFor(Function() program.Log.Contains("CS3 > 0A 01 10 00 01 01 " & CInt(AnalyserProbeType).ToString("X2")))
+    End Sub
+
+    <Fact>
+    Public Sub TheLambdaFormulaIsSwitchedAndStored()
+        Dim eqBefore As Constans.LambdaCompute = LambdaEquationType
+        OnScreen(Sub()
+                     OpenMenu(48)
+                     Tap(Bar(54))
+                 End Sub)
+        Assert.NotEqual(eqBefore, LambdaEquationType)
+        Assert.Equal(CInt(LambdaEquationType), Setting("SET_LAMBDA_EQUATION"))
+    End Sub
+
+    <Fact>
+    Public Sub ACyclicModeStartedFromLevel5RunsItsPhases()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ModesMode)
+                     TapExtra(Bar(43), 0)
+                 End Sub)
+        Assert.Equal(Constans.Work_Mode.Cyclic, WorkMode)
+        Assert.False(bolMenuVisible)
+        WaitFor(Function() NaviBar.GetLeftButton(LeftBtn.Start))
+        OnScreen(Sub() Tap(NaviBar.BtnTable(LeftBtn.Start)))
+        Assert.Equal(Constans.Cyclic.Zeroing, CyclicPhase)
+    End Sub
+
+    <Fact>
+    Public Sub ATimetableTimeEditedIsSaved()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ModesMode)
+                     WhenShown(Of frmSchedulerWorkCycle)(Sub(f)
+                                                             WhenShown(Of frmKeybordNum)(Sub(k) TypeOn(k, "45"))
+                                                             Tap(f.Controls.Find("arrLabelM_value 6", True)(0))
+                                                             Tap(f.Controls.Find("btnSave", True)(0))
+                                                             Tap(f.Controls.Find("btnClose", True)(0))
+                                                         End Sub)
+                     TapExtra(Bar(44), 1)
+                 End Sub)
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.TimeCycle, "*", "T_ID=1")
+        Assert.Equal(45 * 60, CInt(rec("T_PERIOD_M" & rec("T_PERIOD_MEMORY_INDEX").ToString & "_MEASURMENT_TIME")) Mod 3600)
+    End Sub
+
+    <Fact>
+    Public Sub TheQuickMenuOpensTheWorkModes()
+        OnScreen(Sub()
+                     Tap(StatusBar)
+                     Tap(QuickMenu.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Number = 2))
+                 End Sub)
+        Assert.Equal(5, PhotonMenu.LevelNumber)
+        Assert.True(bolMenuVisible)
+    End Sub
+
+End Class

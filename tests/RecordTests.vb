@@ -1,0 +1,154 @@
+Imports System.Windows.Forms
+Imports mPhoton_S
+Imports mPhoton_S.clsDataBase
+Imports Xunit
+
+''' <summary>
+''' The records of the started program, reached through the menu's levels and extra buttons,
+''' changed through the forms' own save code and chosen through the select forms.
+''' </summary>
+Public Class RecordTests
+    Implements IDisposable
+
+    Private ReadOnly program As New RunningProgram(Analyser)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        program.Dispose()
+    End Sub
+
+    ''' <summary>An address with what the editors require of it.</summary>
+    Private Shared Function NewAddress() As String
+        Return mAddRecord(TableName.Address, "A_CITY, A_STREET, A_PHONE", "'Oslo', 'Main 1', '123'").ToString
+    End Function
+
+    ''' <summary>A bar of the level shown, by its text.</summary>
+    Private Shared Function BarNamed(ByVal text As String) As mMenuBar
+        Return MainMenu.Controls.OfType(Of mMenuBar)().FirstOrDefault(Function(b) b.Text = text)
+    End Function
+
+    ''' <summary>In the editor T: the field tapped, text typed on keyboard K, saved and closed.</summary>
+    Private Shared Sub EditField(Of T As Form, K As Form)(ByVal field As String, ByVal text As String)
+        WhenShown(Of T)(Sub(f)
+                            WhenShown(Of K)(Sub(kbd) TypeOn(kbd, text))
+                            Tap(f.Controls.Find(field, True)(0))
+                            Tap(f.Controls("btnSave"))
+                            Tap(f.Controls("btnClose"))
+                        End Sub)
+    End Sub
+
+    ''' <summary>In the select form T: the row that starts with text tapped and confirmed.</summary>
+    Private Shared Sub Choose(Of T As Form)(ByVal text As String)
+        WhenShown(Of T)(Sub(f)
+                            Tap(f.Controls.OfType(Of mFrameLabel)().First(Function(p) p.Text.StartsWith(text)))
+                            Tap(f.Controls("btnClose"))
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnOperatorIsEditedAndACustomerDeletedOnTheirLevels()
+        mSaveRecord(TableName.Person, "P_ADDRESS", NewAddress(), "P_ID = 2")
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(39))
+                     EditField(Of frmUserParameters, frmKeybord)("arrLabelValue 0", "s")
+                     TapExtra(BarNamed("Graham Chapman"), 0)
+                     Assert.NotNull(BarNamed("Graham Chapmans")) ' typed on after the name
+
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(37))
+                     Answer(90)
+                     TapExtra(BarNamed("Bruce Wayne"), 1)
+                     Assert.Null(BarNamed("Bruce Wayne"))
+                 End Sub)
+        Assert.Equal(0, CInt(mGetField(TableName.Person, "P_ACTIVE", "P_ID = 3")))
+    End Sub
+
+    <Fact>
+    Public Sub AFirmIsEditedAndChosenAsTheHomeCompany()
+        mAddRecord(TableName.Company, "C_NAME, C_PERSON, C_ADDRESS, C_MODE", "'acme', 2, " & NewAddress() & ", 1")
+        OnScreen(Sub()
+                     PhotonMenu.LoadMenu()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(41))
+                     EditField(Of frmFirmParameters, frmKeybord)("arrLabelValue 0", "x")
+                     TapExtra(BarNamed("acme"), 0)
+                     Assert.NotNull(BarNamed("acmex"))
+
+                     OpenMenu(107)
+                     Choose(Of frmFirmSelect)("acmex")
+                     Tap(Bar(108))
+                 End Sub)
+        Assert.Equal(CInt(mGetField(TableName.Company, "C_ID", "C_NAME = 'acmex'")), HomeCompanyID)
+        Assert.Equal(HomeCompanyID, Setting("SET_HOME_COMPANY"))
+    End Sub
+
+    ''' <summary>An object of firm 1 and person 2 burning fuel 3, editable, in the menu.</summary>
+    Private Shared Sub AddObject()
+        mAddRecord(TableName.Object_tab, "O_NAME, O_FIRM, O_PERSON, O_ADDRESS, O_FUEL_NAME, O_X, O_Y, O_MODE", "'boiler', 1, 2, " & NewAddress() & ", 3, '1', '1', 1")
+        OnScreen(Sub() PhotonMenu.LoadMenu())
+    End Sub
+
+    <Fact>
+    Public Sub AnObjectIsEditedOnItsLevel()
+        AddObject()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(36))
+                     EditField(Of frmObjectParameters, frmKeybord)("arrLabelValue 0", "s")
+                     TapExtra(BarNamed("boiler"), 0)
+                     Assert.NotNull(BarNamed("boilers"))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingAnObjectCanBringItsFuelToTheCalculations()
+        AddObject()
+        ClientCompSrc = 1
+        OnScreen(Sub()
+                     OpenMenu(107)
+                     Choose(Of frmObjectSelect)("boiler")
+                     Answer(90)
+                     Tap(Bar(110))
+                 End Sub)
+        Assert.Equal(ActiveObjectID, Setting("SET_ACTIVE_OBJECT"))
+        Assert.Equal(3, ActiveFuelID)
+        Assert.Equal(13.1F, Fuel_CO2max)
+        Assert.Equal(1, ClientCompanyID)
+    End Sub
+
+    <Fact>
+    Public Sub TheActiveFuelChosenOnLevel29ReachesTheCalculations()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ParametersTmp01)
+                     Tap(Bar(16))
+                     TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = 2), 0)
+                 End Sub)
+        Assert.Equal(2, ActiveFuelID)
+        Assert.Equal(2, Setting("SET_ACTIVE_FUEL"))
+        Assert.Equal(11.7F, Fuel_CO2max)
+    End Sub
+
+    <Fact>
+    Public Sub TheActiveFuelEditedInTheFuelEditorChangesItsConstants()
+        ActiveFuelID = 23
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(38))
+                     EditField(Of frmFuelParameters, frmKeybordNum)("arrLabelParameters_0", "18.5")
+                     TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = 23), 1)
+                 End Sub)
+        Assert.Equal(18.5, CDbl(mGetField(TableName.Fuel, "F_CO2_MAX", "F_ID = 23")), 3)
+        Assert.Equal(18.5F, Fuel_CO2max)
+    End Sub
+
+    <Fact>
+    Public Sub TheOperatorChosenFromTheQuickMenuIsLoggedIn()
+        OnScreen(Sub()
+                     Choose(Of frmOperatorSelect)("_GUEST")
+                     Tap(QuickMenu.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Number = 6))
+                 End Sub)
+        Assert.Equal(1, ActiveUserID)
+        Assert.Equal(1, Setting("SET_LAST_USER"))
+    End Sub
+
+End Class
