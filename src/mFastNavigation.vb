@@ -269,8 +269,9 @@ Public Class mFastNavigation
 
     Public Overloads Sub Show()
         Me.SuspendLayout()
-        Me.BringToFront()
         MyBase.Show()
+        ' Shown again, the form keeps its place under the main screen unless raised after showing.
+        Me.BringToFront()
         ' Hide disables the timer, so enabling it here starts a fresh six-second count.
         TimerHide.Enabled = True
         Me.ResumeLayout()

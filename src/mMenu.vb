@@ -474,6 +474,8 @@ Public Class mMenu
         GlobalVariables.StatusBar.Text = "Menu"
         GlobalVariables.StatusBar.HideQuickMenuIco()
         MyBase.Show()
+        ' Shown again, the form keeps its place under the main screen unless raised after showing.
+        Me.BringToFront()
         ' Bars are refreshed after the form is shown so they show current values.
         Call BarsRefresh()
     End Sub

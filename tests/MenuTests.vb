@@ -152,15 +152,25 @@ Public Class MenuTests
 
     <Fact>
     Public Sub ACyclicModeStartedFromLevel5RunsItsPhases()
+        ' The zeroing after the warm-up is brought to its end; the start buttons wait for it.
+        WaitFor(Function() ContinousPhase = Constans.Continous.Zeroing)
+        ContinousZeroingTimeEnd = Date.Now
+        WaitFor(Function() ContinousPhase = Constans.Continous.Measurements)
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.ModesMode)
-                     TapExtra(Bar(43), 0)
+                     Tap(Bar(43))
+                     Assert.True(Bar(43).AdditionalControls(0).Enabled)
+                     Tap(Bar(43).AdditionalControls(0))
                  End Sub)
         Assert.Equal(Constans.Work_Mode.Cyclic, WorkMode)
         Assert.False(bolMenuVisible)
         WaitFor(Function() NaviBar.GetLeftButton(LeftBtn.Start))
         OnScreen(Sub() Tap(NaviBar.BtnTable(LeftBtn.Start)))
         Assert.Equal(Constans.Cyclic.Zeroing, CyclicPhase)
+        CyclicBeforeMeasurementStart = Date.Now ' the zeroing's last step, brought forward
+        WaitFor(Function() program.Log.Contains("CS3 > 06"))
+        CyclicZeroingTimeEnd = Date.Now
+        WaitFor(Function() CyclicPhase = Constans.Cyclic.Measurements)
     End Sub
 
     <Fact>
