@@ -24,6 +24,7 @@ Public Class frmSessionHeader
         Me.BackColor = Color.FromArgb(113, 147, 174)
 
         Dim btnClose As New mGraphicButton
+        btnClose.Name = "btnClose"
         btnClose.Location = New Point(0, 380)
         btnClose.Size = New Size(50, 50)
         btnClose.PlacementType = PlacementType.ONLY_ICO
@@ -32,6 +33,7 @@ Public Class frmSessionHeader
         Me.Controls.Add(btnClose)
 
         btnSave = New mGraphicButton
+        btnSave.Name = "btnSave"
         btnSave.Location = New Point(50, 380)
         btnSave.Size = New Size(50, 50)
         btnSave.PlacementType = PlacementType.ONLY_ICO
@@ -41,6 +43,7 @@ Public Class frmSessionHeader
         Me.Controls.Add(btnSave)
 
         lblFuel = New clsLabel2
+        lblFuel.Name = "lblFuel"
         lblFuel.Font = FontFromLogFont(Font_24px_normal)
         lblFuel.TextAlign = clsLabel2.TextAlignType.MiddleLeft
         lblFuel.TransparentBackground = False

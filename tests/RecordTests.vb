@@ -142,6 +142,23 @@ Public Class RecordTests
     End Sub
 
     <Fact>
+    Public Sub ASessionsFuelIsChosenAgainInItsHeader()
+        Dim intSession As Integer = mAddRecord(TableName.Session, "S_DATE_CREATION, S_FUEL, S_NAME", "getdate(), 1, 'test'")
+        OnScreen(Sub()
+                     OpenMenu(0)
+                     Tap(Bar(8))
+                     WhenShown(Of frmSessionHeader)(Sub(f)
+                                                        Choose(Of frmFuelSelect)(FuelName("fuel_name_002"))
+                                                        Tap(f.Controls("lblFuel"))
+                                                        Tap(f.Controls("btnSave"))
+                                                        Tap(f.Controls("btnClose"))
+                                                    End Sub)
+                     TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = intSession), 2)
+                 End Sub)
+        Assert.Equal(2, CInt(mGetField(TableName.Session, "S_FUEL", "S_ID = " & intSession)))
+    End Sub
+
+    <Fact>
     Public Sub TheOperatorChosenFromTheQuickMenuIsLoggedIn()
         OnScreen(Sub()
                      Choose(Of frmOperatorSelect)("_GUEST")
