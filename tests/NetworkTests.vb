@@ -172,12 +172,12 @@ Public Class NetworkTests
         StatusBar = New clsStatusBar
         numKeybord = New frmKeybordNum
         Dim frm As New frmNetworkSettings
-        ScreenTests.WhenShown(Of frmNetworkSettings)(
+        WhenShown(Of frmNetworkSettings)(
             Sub(f)
                 Dim field = Function(strName As String) GetType(frmNetworkSettings).GetField(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
                 TypeInto(CType(field("arrLabelIPtxt"), clsLabel2())(3), "5")
                 TypeInto(CType(field("arrLabelBUSPorttxt"), clsLabel2), "1502")
-                ScreenTests.WhenShown(Of mDecisionWindow)(Sub(dlg) dlg.Close())
+                WhenShown(Of mDecisionWindow)(Sub(dlg) dlg.Close())
                 Tap(f.Controls("btnSave"))
                 f.Close()
             End Sub)
@@ -199,7 +199,7 @@ Public Class NetworkTests
 
     ''' <summary>Taps a field and types the digits on the numeric keyboard it opens, then OK.</summary>
     Private Shared Sub TypeInto(ByVal ctl As Control, ByVal strDigits As String)
-        ScreenTests.WhenShown(Of frmKeybordNum)(
+        WhenShown(Of frmKeybordNum)(
             Sub(kbd)
                 For Each c As Char In strDigits
                     Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c))
