@@ -112,7 +112,7 @@ Partial Public Class frmMain
                                     ' The name starts 3 * 4 = 12 bytes after LParam, as inline
                                     ' Unicode text right after the header.
                                     i = 3 * Marshal.SizeOf(GetType(Int32))
-                                    ptr = New IntPtr(msg.LParam.ToInt32() + i)
+                                    ptr = New IntPtr(msg.LParam.ToInt64() + i)
                                     devName = Marshal.PtrToStringUni(ptr)
                                     System.Diagnostics.Debug.WriteLine("DEVICE NAME: " & devName)
 
@@ -138,7 +138,7 @@ Partial Public Class frmMain
                             Select Case devType
                                 Case 3
                                     i = 3 * Marshal.SizeOf(GetType(Int32))
-                                    ptr = New IntPtr(msg.LParam.ToInt32() + i)
+                                    ptr = New IntPtr(msg.LParam.ToInt64() + i)
                                     devName = Marshal.PtrToStringUni(ptr)
                                     System.Diagnostics.Debug.WriteLine("DEVICE NAME: " & devName)
 
