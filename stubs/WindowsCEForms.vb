@@ -80,7 +80,7 @@ Namespace Microsoft.WindowsCE.Forms
 
         Public Sub New()
             window = New Receiver(Me)
-            window.CreateHandle(New System.Windows.Forms.CreateParams())
+            window.CreateHandle(New System.Windows.Forms.CreateParams() With {.Caption = ""})
             dicPresent = DevicesPresent()
             For Each kv As KeyValuePair(Of String, Boolean) In dicPresent
                 If kv.Key.StartsWith("COM") Then SetActiveDriver(kv.Key, kv.Value)
