@@ -17,13 +17,15 @@ mkdir -p run && cd run
 INPUT=${1:-$PWD/input.txt}
 
 # The panel's disk, with the folders the program expects to find; its registry: the storage
-# profile naming that disk and the active drivers frmMain_Load lists.
+# profiles naming that disk and the USB stick (run/usb/, plugged in while it exists) and the
+# active drivers frmMain_Load lists.
 mkdir -p disk/Tools disk/mPhoton/data/language disk/mPhoton/data/ixralor
 regvalue() {
     mkdir -p "registry/LocalMachine/$1"
     printf '<values>\n<value name="%s"\ntype="string">%s</value>\n</values>\n' "$2" "$3" > "registry/LocalMachine/$1/values.xml"
 }
 regvalue system/storagemanager/profiles/hdprofile Folder "$(echo "${PWD#/}/disk" | tr / '\\')"
+regvalue system/storagemanager/profiles/usbhdprofile Folder "$(echo "${PWD#/}/usb" | tr / '\\')"
 regvalue drivers/active/01 Name COM1:
 regvalue drivers/active/02 Name COM2:
 regvalue drivers/active/03 Name DSK1:

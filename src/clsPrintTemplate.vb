@@ -744,7 +744,7 @@ Partial Public Class clsPrintTemplate
                         End If
                         If Not strSrc.Equals("") Then
                             If IO.File.Exists(strSrc) Then
-                                bmp = New Bitmap(strSrc)
+                                bmp = BitmapFromFile(strSrc)
                             Else
                                 bmp = New Bitmap(clsResources.getBitmap("no_image"))
                             End If

@@ -1588,7 +1588,7 @@ Public Class frmExport
         Me.btnExport.Size = New System.Drawing.Size(120, 50)
         Me.btnExport.Location = New Point(260, 303)
         Me.Controls.Add(btnExport)
-        AddHandler btnExport.MouseUp, AddressOf Me.ExportStartStop
+        AddHandler btnExport.Click, AddressOf Me.ExportStartStop
 
 
         'select export group

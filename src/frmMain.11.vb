@@ -58,6 +58,8 @@ Partial Public Class frmMain
         OperatorSelect = New frmOperatorSelect
         ' The Win32 device-change events the message window tells apart.
         MsgWin = New WinMessage With {.DBT_DEVICEARRIVAL = New IntPtr(&H8000), .DBT_DEVICEREMOVECOMPLETE = New IntPtr(&H8004)}
+        ' A USB stick already in; later ones come with the message window's device messages.
+        checkUSBDevice(Nothing)
         CheckFirmwareVersion()
 
         ' arrTW(n) is the job of cycle n; cycle 0 never comes.

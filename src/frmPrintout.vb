@@ -136,6 +136,8 @@ Public Class frmPrintout
 	StatusBar.HideQuickMenuIco()
 
 	Me.TopMost = True
+	' Mono shows no disabled form modally (the panel did); FormReload disables it while no page is loaded.
+	Me.Enabled = True
 	MyBase.ShowDialog()
 	End Sub
 

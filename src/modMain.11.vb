@@ -33,14 +33,15 @@ Partial Public Module modMain
             rkey.Close()
         End If
 
-        bolPenDrive = Directory.Exists(strUSB)
-        If bolPenDrive Then
+        If Directory.Exists(strUSB) Then
             strActiveUSB = strUSB
             modSynchronize.mStructureDataCheck(strActiveUSB)
             modSynchronize.mSynchronize_Help()
         Else
             strActiveUSB = ""
         End If
+        ' Found once its folders are there; mStructureDataCheck drops a stick it cannot write on.
+        bolPenDrive = strActiveUSB <> ""
     End Sub
 
     ''' <summary>

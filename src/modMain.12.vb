@@ -61,8 +61,8 @@ Partial Public Module modMain
                 If pMeasureBlocks_tmp(n) Is Nothing Then Continue For
                 Dim strValue As String = "---"
                 With pMeasureBlocks_tmp(n)
-                    If buf.getLastAvrValue(n) <> -32768 Then strValue = ChangeUnit(buf.getLastAvrValue(n), .baseUnit, .displayUnit).ToString(.displayUnit.Format)
-                    lstLines.Add(getBlockName(n).PadRight(10) & strValue.PadLeft(9) & " " & .displayUnit.Name)
+                    If buf.getLastAvrValue(n) <> -32768 Then strValue = (buf.getLastAvrValue(n) / 10 ^ .baseUnit.DP).ToString(.baseUnit.Format)
+                    lstLines.Add(getBlockName(n).PadRight(10) & strValue.PadLeft(9) & " " & .baseUnit.Name)
                 End With
             Next
         Next

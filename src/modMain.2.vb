@@ -123,6 +123,16 @@ Partial Public Module modMain
         Dim dblScale As Double = Math.Min(1, Math.Min(sizeBox.Width / sizeImage.Width, sizeBox.Height / sizeImage.Height))
         Return New Size(CInt(sizeImage.Width * dblScale), CInt(sizeImage.Height * dblScale))
     End Function
+
+    ''' <summary>
+    ''' The picture in a file, as New Bitmap(path) gave it on the panel: Mono's System.Drawing opens
+    ''' the path itself, past MONO_IOMAP, so the program's "\Hard Disk\..." paths go through a stream.
+    ''' </summary>
+    Public Function BitmapFromFile(ByVal strPath As String) As Bitmap
+        Using fs As New FileStream(strPath, FileMode.Open, FileAccess.Read), bmpFile As New Bitmap(fs)
+            Return New Bitmap(bmpFile)
+        End Using
+    End Function
 #End Region
 
 #Region "Message boxes"
