@@ -72,9 +72,6 @@ Public Class clsCom
         CS5_GS_NDR
         CS6_GS_PDR
         CS7_GS_PVH
-        usb_mstp = 8
-        TR_ONLY_RS232 = 9
-        PARALLEL = 10
     End Enum
 
     Public Enum MemType As Byte
@@ -166,11 +163,6 @@ Public Class clsCom
         DTA
         SerialEE
         FlashRangesTable = 33
-        EE_MEM = 40
-        I2C = 41
-        Info = 42
-        SMCU = 43
-        CPU = 44
     End Enum
 
 #End Region

@@ -111,7 +111,7 @@ Public Class frmCalibrationElchem
         ' Each channel owns 16 pages from 256 + channel * 16. The offsets used here are 2 for gas
         ' value, 5 for signal, 9 for zero and 12 for date. The block at 512 uses the same layout
         ' for the factory data.
-        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 12, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 12, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
         If Not (rxBuf Is Nothing) Then
             ' The date is stored as a 16-bit day count and converted with FromOADate.
@@ -125,7 +125,7 @@ Public Class frmCalibrationElchem
             End If
         End If
 
-        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 2, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 2, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
         If Not (rxBuf Is Nothing) Then
             ' The gas value is 16-bit with an offset of 32768. With DP = 1, raw 33268 gives (33268
@@ -141,14 +141,14 @@ Public Class frmCalibrationElchem
             labPressNew_val.Text = sngPressSource.ToString(PRESS_FORMAT)
         End If
 
-        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 5, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
         If Not (rxBuf Is Nothing) Then
             dataInt = (CInt(rxBuf(5)) << 16 Or CInt(rxBuf(4)) << 8 Or rxBuf(3)) - 8388608
             labSignalCalib.Text = dataInt.ToString(SIGNAL_FORMAT)
         End If
 
-        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 9, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+        rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 9, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
         If Not (rxBuf Is Nothing) Then
             sngPressZero = (CInt(rxBuf(5)) << 16 Or CInt(rxBuf(4)) << 8 Or rxBuf(3)) - 8388608
@@ -158,7 +158,7 @@ Public Class frmCalibrationElchem
         ' The factory block is read only when this flag is set. Zeroing, calibration and restore
         ' set it again so their effect is shown.
         If bolRefreshFactory Then
-            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 2, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 2, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
             If Not (rxBuf Is Nothing) Then
                 dataInt = CType(CInt(rxBuf(4)) << 8 Or rxBuf(3), Integer)
@@ -177,7 +177,7 @@ Public Class frmCalibrationElchem
                 End If
             End If
 
-            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 5, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
             If Not (rxBuf Is Nothing) Then
                 dataInt = CType(CInt(rxBuf(5)) << 16 Or CInt(rxBuf(4)) << 8 Or rxBuf(3), Integer)
@@ -194,7 +194,7 @@ Public Class frmCalibrationElchem
                 End If
             End If
 
-            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 12, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+            rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + 12, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
             If Not (rxBuf Is Nothing) Then
                 dataInt = CType(CInt(rxBuf(6)) << 8 Or rxBuf(5), Integer)
@@ -298,7 +298,7 @@ Public Class frmCalibrationElchem
                 ' each reply are the four data bytes. On the first failed read the loop stops, and
                 ' pages already written stay written.
                 For iPage = 0 To 15 Step 1
-                    strpageTx = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + iPage, clsCom.Sensor_MemType.I2C, clsCom.TRANSMISSION_ROUTE.usb_mstp, True, Nothing)
+                    strpageTx = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + iPage, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
                     If Not (strpageTx Is Nothing) Then
                         GlobalVariables.pCom.SavePageEE(CType(intModule, Byte), 256 + (intCanal * 16) + iPage, strpageTx(3), strpageTx(4), strpageTx(5), strpageTx(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)

@@ -83,7 +83,7 @@ Public Class frmCalibrationFlow
 
             ' 1 Flow - Flow Value
             ' 2 Flow - Date calibration
-            Dim arrData As Byte() = pCom.ReadMemory_EE(adrSMulti, 388, clsCom.Sensor_MemType.SMCU, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            Dim arrData As Byte() = pCom.ReadMemory_EE(adrSMulti, 388, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             Dim sngTemp As Single
             Dim dateTemp As Date
             If Not arrData Is Nothing Then
@@ -110,7 +110,7 @@ Public Class frmCalibrationFlow
 
             End If
             'signal calibration
-            arrData = pCom.ReadMemory_EE(adrSMulti, 391, clsCom.Sensor_MemType.SMCU, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            arrData = pCom.ReadMemory_EE(adrSMulti, 391, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If Not arrData Is Nothing Then
                 ' 24-bit offset-binary value: raw 8388608 (2^23) reads as 0, and raw 8388708 with
                 ' intPflowDP = 100 reads as 1.00.
@@ -118,7 +118,7 @@ Public Class frmCalibrationFlow
                 labSignalCalib.Text = sngTemp.ToString(pMeasureBlocks(32).baseUnit.Format)
             End If
             ' Flow, Zero - Signal
-            arrData = pCom.ReadMemory_EE(adrSMulti, 392, clsCom.Sensor_MemType.SMCU, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            arrData = pCom.ReadMemory_EE(adrSMulti, 392, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If Not arrData Is Nothing Then
                 ' 16-bit offset-binary value: raw 32768 reads as 0.
                 sngSignalZero = ((CInt(arrData(4)) << 8 Or arrData(3)) - 32768) / intPflowDP

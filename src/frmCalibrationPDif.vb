@@ -94,7 +94,7 @@ Public Class frmCalibrationPDif
             End If
 
             'DateCalib
-            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 12, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 12, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             Dim dtCalib As DateTime
             If bytVBuff Is Nothing = False Then
                 ' The calibration date is stored as a two-byte day count in OLE Automation form.
@@ -109,7 +109,7 @@ Public Class frmCalibrationPDif
             End If
 
             'PressCalib
-            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 2, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 2, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If bytVBuff Is Nothing = False Then
                 ' The stored pressure is 16 bits offset by 32768 and scaled by intDP; with intDP =
                 ' 10, a raw 33768 gives 100.0.
@@ -125,14 +125,14 @@ Public Class frmCalibrationPDif
             End If
 
             'singnalCalib
-            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 5, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If bytVBuff Is Nothing = False Then
                 sngVBuff = (CInt(bytVBuff(5)) << 16 Or CInt(bytVBuff(4)) << 8 Or bytVBuff(3)) - 8388608
                 labSignalCalib.Text = sngVBuff.ToString(SIGNAL_FORMAT)
             End If
 
             'SignalZero
-            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 9, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            bytVBuff = pCom.ReadMemory_EE(intModule, 256 + intCanal * 16 + 9, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If bytVBuff Is Nothing = False Then
                 sngPressZero = (CInt(bytVBuff(5)) << 16 Or CInt(bytVBuff(4)) << 8 Or bytVBuff(3)) - 8388608
                 labSignalZero.Text = sngPressZero.ToString(SIGNAL_FORMAT)
@@ -143,7 +143,7 @@ Public Class frmCalibrationPDif
             '----------------------------------------------
             If bolRefreshFactory Then
                 'Press
-                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 2, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 2, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If bytVBuff Is Nothing = False Then
                     sngVBuff = (CInt(bytVBuff(4)) << 8 Or bytVBuff(3))
                     ' An all-ones value is treated as no factory data; restore is then refused
@@ -161,7 +161,7 @@ Public Class frmCalibrationPDif
                 End If
 
                 'Signal
-                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 5, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If bytVBuff Is Nothing = False Then
                     sngVBuff = (CInt(bytVBuff(5)) << 16 Or CInt(bytVBuff(4)) << 8 Or bytVBuff(3))
                     If sngVBuff = 16777215 Then
@@ -177,7 +177,7 @@ Public Class frmCalibrationPDif
                 End If
 
                 'DateFactory
-                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 12, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 12, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If bytVBuff Is Nothing = False Then
                     sngVBuff = CInt(bytVBuff(6)) << 8 Or bytVBuff(5)
                     Dim sngVBuff1 As DateTime = DateTime.FromOADate(sngVBuff)
@@ -284,7 +284,7 @@ Public Class frmCalibrationPDif
                 ' read. The loop stops at the first failed read, and offsets copied before that
                 ' stay written.
                 For i As Integer = 0 To 15
-                    bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + i, clsCom.Sensor_MemType.EE_MEM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                    bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + i, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                     If bytVBuff Is Nothing = False Then
                         pCom.SavePageEE(intModule, 256 + intCanal * 16 + i, bytVBuff(3), bytVBuff(4), bytVBuff(5), bytVBuff(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                     Else

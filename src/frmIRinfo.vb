@@ -89,7 +89,7 @@ Public Class frmIRinfo
         MemBackups.Text = arrLang("frmIRinfo_002") & vbCrLf & arrLang("frmIRinfo_003")
 
         If iCRCAviable < 1 Then
-            data = pCom.ReadMemory_EE(iModuleNo, &H100, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+            data = pCom.ReadMemory_EE(iModuleNo, &H100, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         Else
             data = pCom.Read4BFromSerEE(iModuleNo, 14, True, Nothing)
         End If
@@ -108,14 +108,14 @@ Public Class frmIRinfo
         arrResultsNames(3).Text = arrLang("frmIRinfo_016") & "[" & Unit_.Name & "]"
 
         If iCRCAviable < 1 Then
-            data = pCom.ReadMemory_EE(iModuleNo, 14, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+            data = pCom.ReadMemory_EE(iModuleNo, 14, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             'levelSTM32F107VC.sensor.gain
             If Not data Is Nothing Then
                 ' The 16-bit value is little-endian: data(3) is the low byte and data(4) the high
                 ' byte. Example: &H34 and &H12 give 4660, so the gain is 1165000.
                 iGain = ((data(3) + data(4) * 256) * 250)
             End If
-            data = pCom.ReadMemory_EE(iModuleNo, 15, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+            data = pCom.ReadMemory_EE(iModuleNo, 15, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             'levelSTM32F107VC.sensor.offset
             If Not data Is Nothing Then
                 iOffset = (data(3) + data(4) * 256)
@@ -133,7 +133,7 @@ Public Class frmIRinfo
         arrLabelInfoTxt(0).Text = (iGain / iOffset / 10 ^ DP).ToString(Unit_.Format)
 
         i = 0
-        data = pCom.ReadMemory_EE(iModuleNo, 268, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+        data = pCom.ReadMemory_EE(iModuleNo, 268, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         'levelSTM32F107VC.sensor.tsvcCalib !
         If Not data Is Nothing Then
             ' Both bytes equal to 255 (&HFFFF) mean no date is stored, so "---" is shown instead
@@ -149,7 +149,7 @@ Public Class frmIRinfo
             End If
         End If
 
-        data = pCom.ReadMemory_EE(iModuleNo, 1, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+        data = pCom.ReadMemory_EE(iModuleNo, 1, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         'levelSTM32F107VC.tsvc
         If Not data Is Nothing Then
             If data(3) = 255 And data(4) = 255 Then
@@ -160,7 +160,7 @@ Public Class frmIRinfo
         End If
 
         If iCRCAviable < 1 Then
-            data = pCom.ReadMemory_EE(iModuleNo, 264, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+            data = pCom.ReadMemory_EE(iModuleNo, 264, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If Not data Is Nothing Then
                 arrLabelInfoTxt(2).Text = (data(3) + data(4) * 256).ToString()
             End If
@@ -171,7 +171,7 @@ Public Class frmIRinfo
             End If
         End If
 
-        data = pCom.ReadMemory_EE(iModuleNo, 5, 0, TRANSMISSION_ROUTE.PARALLEL, True, Nothing)
+        data = pCom.ReadMemory_EE(iModuleNo, 5, 0, TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         'levelSTM32F107VC.header.defCal
         If Not data Is Nothing Then
             ' 85 (&H55) is shown as Auto and 170 (&HAA) as Factory. Any other byte value is shown

@@ -472,7 +472,7 @@ Public Class frmSensMultiInfo
         Me.lblResultsVal(0).Text = arrLang("frmIRinfo_018")
 
 
-        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModulNo, 5, clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModulNo, 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         If arrTemp IsNot Nothing Then
             ' Auto is tested first, so when byte 3 is 0x55 and byte 7 is 0xAA at once, "Auto" is
             ' shown. If the read returns Nothing, the label keeps whatever text it already had.
@@ -556,7 +556,7 @@ Public Class frmSensMultiInfo
         Dim uUnit As Unit
 
         'more info
-        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         ' Every decode in this form takes the data from index 3 onward in the returned array.
         If arrTemp IsNot Nothing Then
             ' A type byte of 0x00 or 0xFF marks the channel as empty. In that case every value row
@@ -566,7 +566,7 @@ Public Class frmSensMultiInfo
                 FLOAT_LOGGER = arrTemp(6)
                 Me.lblChannelName.Text = "#" & iChannel.ToString() & " " & getBlockName(getBlockNo(arrTemp(3)))
 
-                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 9 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 9 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If arrTemp IsNot Nothing Then
                     ' Bytes 3..5 form a little-endian 24-bit value stored offset by 2^23
                     ' (256*256*128 = 8388608), so subtracting it gives a signed result. Example:
@@ -577,7 +577,7 @@ Public Class frmSensMultiInfo
 
                 Me.lblResultsVal(3).Text = arrLang("frmIRinfo_019") & " [" & uUnit.Name & "]:"
 
-                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 2 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 2 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If arrTemp IsNot Nothing Then
                     ' Bytes 3..4 form a little-endian 16-bit value stored offset by 32768. It is
                     ' scaled by 10^FLOAT_LOGGER, where FLOAT_LOGGER is the channel header's byte
@@ -586,12 +586,12 @@ Public Class frmSensMultiInfo
                     Me.lblResultsValTxt(3).Text = ((CInt(arrTemp(3)) + (CLng(arrTemp(4)) * 256)) - (256 * 128)) / 10 ^ FLOAT_LOGGER
                 End If
 
-                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 5 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 5 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If arrTemp IsNot Nothing Then
                     Me.lblResultsValTxt(4).Text = ((CInt(arrTemp(5)) * 256 * 256) + (CInt(arrTemp(4)) * 256) + CInt(arrTemp(3))) - (256 * 256 * 128)
                 End If
 
-                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 12 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+                arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + 12 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If arrTemp IsNot Nothing Then
                     ' Bytes 5..6 hold a little-endian 16-bit count of days, read as an OLE
                     ' Automation date. The value can reach 65535 at most, so only dates within
@@ -618,7 +618,7 @@ Public Class frmSensMultiInfo
         Dim uUnit As Unit
 
         'more info
-        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + (iChannel * 16), clsCom.Sensor_MemType.Info, clsCom.TRANSMISSION_ROUTE.TR_ONLY_RS232, True, Nothing)
+        arrTemp = GlobalVariables.pCom.ReadMemory_EE(iModuleNumber, 256 + (iChannel * 16), clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
         If arrTemp IsNot Nothing Then
             ' For an empty channel nothing is refreshed here, so the "---" placed by FillResult
             ' stays on screen between ticks.

@@ -1093,7 +1093,7 @@ Public Class mMenu
             ' Example: &H23 gives slot 2, block 3 and read address 256 + 3 × 16 = 304.
             memSlot = GlobalVariables.pMeasureBlocks(31).address >> 4 'working value, so we need different memory area to get real value
             blockNo = GlobalVariables.pMeasureBlocks(31).address And &HF
-            receivedBytes = GlobalVariables.pCom.ReadMemory_EE(memSlot, 256 + blockNo * 16 + 0, clsCom.Sensor_MemType.CPU, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+            receivedBytes = GlobalVariables.pCom.ReadMemory_EE(memSlot, 256 + blockNo * 16 + 0, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
             If Not receivedBytes Is Nothing Then
                 ' Byte 4 of the record holds the probe code, mapped below for codes 0 to 3.
                 SensType = receivedBytes(4)

@@ -91,6 +91,7 @@ Public Module modWinAPI
     End Enum
     '--------------------------------------------------------------------------------------------------------------------
     Public Declare Function mouse_event Lib "coredll.dll" (ByVal dwFlags As Int32, ByVal dX As Int32, ByVal dY As Int32, ByVal cButtons As Int32, ByVal dwExtraInfo As Int32) As Boolean
+    Public Declare Function TouchCalibrate Lib "coredll.dll" () As Boolean
     ''' <summary>
     ''' POINTAPI must stay two 32-bit fields in X, Y order to match the native point layout.
     ''' </summary>

@@ -13,6 +13,7 @@
 #include <fcntl.h>
 #include <stdarg.h>
 #include <stdint.h>
+#include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <sys/ioctl.h>
@@ -141,6 +142,20 @@ int SetLocalTime(const SYSTEMTIME *st)
     if (wanted == (time_t)-1)
         return 0;
     clock_offset = wanted - time(NULL);
+    return 1;
+}
+
+/* ---- coredll: touch-screen calibration ----
+ * The X display here has a pointer and no touch panel to calibrate: each calibration is kept,
+ * with its time, in the file named by PANEL_TOUCH_FILE (default ./touch.cal). */
+int TouchCalibrate(void)
+{
+    const char *path = getenv("PANEL_TOUCH_FILE");
+    FILE *f = fopen(path ? path : "touch.cal", "a");
+    if (!f)
+        return 0;
+    fprintf(f, "calibrated %ld\n", (long)(time(NULL) + clock_offset));
+    fclose(f);
     return 1;
 }
 
