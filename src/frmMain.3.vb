@@ -486,13 +486,8 @@ Partial Public Class frmMain
             Case Work_Mode.Emergency
                 ServeEmergencyMode()
             Case Work_Mode.PLC
-                ' PLC is rewritten to Cyclic, so from the next call it is served as plain cyclic
-                ' mode.
-                WorkMode = Work_Mode.Cyclic
-                CyclicTime = Now
-                ActualTime = CyclicTime
-                ServeCyclicMeasurments()
-                FindCyclicPhaseColor()
+                ActualTime = Now
+                ServePLCMode()
 
         End Select
 

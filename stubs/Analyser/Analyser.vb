@@ -25,11 +25,16 @@
 '                                              0..15: one record of the 320-byte reply, and the value
 '                                              of the module's result orders. The module's first
 '                                              sensor fills its EEPROM page 0x100: code, 0, unit, decimals.
+'   crc <n> [<state>]                          module n keeps CRCs of its memory (it answers reads of
+'                                              its CRCs memory, which others refuse); state: status
+'                                              reply byte 7, 0 = memory checksum right
 '   board <DIO|NDR|PDR|PVH|ANO> [status] [errors]   a fitted board; the others answer with zeros
 '                                              (no module id), so the program finds them absent.
 '   mem <CPU|n|board> <memType> <address> <byte>...   memory contents. For a sensor module the
 '                                              address is a page of 4 bytes (EEPROM, SerialEE ...).
-' What the program writes to a memory is kept and read back before the input file's bytes.
+' What the program writes to a memory is kept and read back before the input file's bytes. A
+' channel's zeroing and one-point calibration are kept in the module's EEPROM pages 256 + 16 *
+' channel + 9 (zero: the signal then) and + 2, + 5 (the gas value given, the signal then).
 Imports System.Collections.Concurrent
 Imports System.Collections.Generic
 Imports System.Globalization
@@ -54,6 +59,7 @@ Module Analyser
     ''' <summary>Fitted CPU, modules ("1".."11") and boards, with their status bytes.</summary>
     Private dicFitted As New Dictionary(Of String, Integer())
     Private dicInputMem As New Dictionary(Of String, Byte)
+    Private dicCRC As New Dictionary(Of String, Integer)
     Private ReadOnly dicWrittenMem As New Dictionary(Of String, Byte)
     Private twLog As TextWriter
 
@@ -209,6 +215,7 @@ Module Analyser
                 r(p + 1) = s(0)
                 r(p + 2) = s(1)
                 r(p + 3) = s(2)
+                If dicCRC.ContainsKey(strModule) Then r(p + 5) = dicCRC(strModule)
             Case &HF ' 4 bytes to the serial EEPROM
                 For i As Integer = 0 To 3
                     WriteMem(strModule, clsCom.Sensor_MemType.SerialEE, intPage * 4 + i, r(p + 3 + i))
@@ -222,13 +229,29 @@ Module Analyser
                 For i As Integer = 0 To 3
                     WriteMem(strModule, 0, intPage * 4 + i, r(p + 3 + i))
                 Next
+            Case 5, 6 ' zeroing, one-point calibration of a channel: signal + 2^23, value + 32768
+                Dim s As SensorLine = lstSensors.Find(Function(x) x.intModule = n AndAlso x.intChannel = r(p + 1))
+                If s Is Nothing Then
+                    r(0) = &H3A
+                Else
+                    Dim intSignalPage As Integer = 256 + 16 * r(p + 1) + If(r(p) = 5, 9, 5)
+                    Dim v As Integer = Raw(s) + &H800000
+                    For i As Integer = 0 To 2
+                        WriteMem(strModule, 0, intSignalPage * 4 + i, (v >> (8 * i)) And 255)
+                    Next
+                    If r(p) = 6 Then
+                        WriteMem(strModule, 0, (intSignalPage - 3) * 4, r(p + 2))
+                        WriteMem(strModule, 0, (intSignalPage - 3) * 4 + 1, r(p + 3))
+                    End If
+                End If
             Case &H11 ' read a page: serial EEPROM data after the address, other memories over it
                 Dim intType As Integer = r(p + 3)
+                If intType = clsCom.Sensor_MemType.CRCs AndAlso Not dicCRC.ContainsKey(strModule) Then r(0) = &H3A
                 Dim intAt As Integer = If(intType = clsCom.Sensor_MemType.SerialEE, p + 3, p + 1)
                 For i As Integer = 0 To 3
                     r(intAt + i) = ReadMem(strModule, intType, intPage * 4 + i)
                 Next
-            Case 0, 4, 5, 6, 7, 8, &HE, &H14 ' restart, CIPA, zeroing, calibration, serial read, zero removal
+            Case 0, 4, 7, 8, &HE, &H14 ' restart, CIPA, two-point calibration, serial read, zero removal
             Case Else
                 r(0) = &H3A
         End Select
@@ -312,6 +335,7 @@ Module Analyser
             Dim sensors As New List(Of SensorLine)
             Dim fitted As New Dictionary(Of String, Integer())
             Dim mem As New Dictionary(Of String, Byte)
+            Dim crc As New Dictionary(Of String, Integer)
             Dim bolKey As Boolean
             Dim intNewWarmup As Integer
             For Each strLine As String In File.ReadAllLines(strInputPath)
@@ -332,6 +356,7 @@ Module Analyser
                             .intCode = Code(t(3), GetType(Constans.SENSOR_CODE)), .intUnit = Code(t(4), GetType(Constans.UnitSS)),
                             .intDP = Num(t(5)), .dblValue = Double.Parse(t(6), CultureInfo.InvariantCulture)})
                         If Not fitted.ContainsKey(t(1)) Then fitted(t(1)) = New Integer(2) {}
+                    Case "crc" : crc(t(1)) = If(t.Length > 2, Num(t(2)), 0)
                     Case "mem"
                         Dim intScale As Integer = If(Char.IsDigit(t(1)(0)), 4, 1)
                         For i As Integer = 4 To t.Length - 1
@@ -342,6 +367,7 @@ Module Analyser
             lstSensors = sensors
             dicFitted = fitted
             dicInputMem = mem
+            dicCRC = crc
             bolKeyPressed = bolKey
             If intNewWarmup <> intWarmup Then dtWarmupStart = DateTime.Now
             intWarmup = intNewWarmup
