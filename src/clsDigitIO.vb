@@ -47,6 +47,8 @@ Public Class clsDigitIO
             ' The last state starts equal to the current one.
             DigitLastInputsState = DigitInputsState
             Dim dword As UInteger
+            arrDigitInputs = New clsDigitIO(7) {}
+            arrDigitOutputs = New clsDigitIO(7) {}
             ' Eight inputs and eight outputs, where idx picks the column suffix, e.g.
             ' DIO_IN3_FUNC.
             For idx As Integer = 0 To 7

@@ -42,7 +42,7 @@ Partial Public Class frmAnaOuts
     Private strGasName As String
     Private strHint As String = ""
 
-    Private activeColor As Color = Color.FromArgb(&H800000)
+    Private activeColor As Color = ColorFromRgb(&H800000)
 
     Private hintTh As Threading.Thread
 

@@ -197,7 +197,7 @@ Partial Class frmCalibrationIR
         '
         Me.btnRestore.Font = Font1
         Me.btnRestore.Location = New Point(535, 4)
-        Me.btnRestore.ForeColor = System.Drawing.Color.FromArgb(&HA00000) 'red
+        Me.btnRestore.ForeColor = ColorFromRgb(&HA00000) 'red
         Me.btnRestore.Name = "btnFactoryCalib"
         Me.btnRestore.Size = New Size(95, 50)
         Me.btnRestore.Text = arrLang("frmCalibIR_013") 'Factory calib
@@ -326,8 +326,8 @@ Partial Class frmCalibrationIR
         '
         Me.labRange = New clsLabel2
         Me.labRange.Font = Font2
-        Me.labRange.ForeColor = Color.FromArgb(&HEDF1F6)
-        Me.labRange.BackColor = Color.FromArgb(&HB0B5B5) 'gray
+        Me.labRange.ForeColor = ColorFromRgb(&HEDF1F6)
+        Me.labRange.BackColor = ColorFromRgb(&HB0B5B5) 'gray
         Me.labRange.Location = New Point(467, 302)
         Me.labRange.Name = "labRange"
         Me.labRange.Size = New Size(60, 15)
@@ -338,8 +338,8 @@ Partial Class frmCalibrationIR
         'labLegendCr1
         '
         Me.labLegendCr1.Font = Font2
-        Me.labLegendCr1.ForeColor = Color.FromArgb(&HFF0000)
-        Me.labLegendCr1.BackColor = Color.FromArgb(&HB0B5B5) 'gray
+        Me.labLegendCr1.ForeColor = ColorFromRgb(&HFF0000)
+        Me.labLegendCr1.BackColor = ColorFromRgb(&HB0B5B5) 'gray
         Me.labLegendCr1.Location = New Point(17, 66)
         Me.labLegendCr1.Name = "labLegendCr1"
         Me.labLegendCr1.Size = New Size(100, 15)
@@ -350,8 +350,8 @@ Partial Class frmCalibrationIR
         'labLegendCr2
         '
         Me.labLegendCr2.Font = Font2
-        Me.labLegendCr2.ForeColor = System.Drawing.Color.FromArgb(&HFFFF)
-        Me.labLegendCr2.BackColor = Color.FromArgb(&HB0B5B5) 'gray
+        Me.labLegendCr2.ForeColor = ColorFromRgb(&HFFFF)
+        Me.labLegendCr2.BackColor = ColorFromRgb(&HB0B5B5) 'gray
         Me.labLegendCr2.Location = New Point(17, 83)
         Me.labLegendCr2.Name = "labLegendCr2"
         Me.labLegendCr2.Size = New Size(100, 15)
@@ -362,8 +362,8 @@ Partial Class frmCalibrationIR
         'labLegendCr3
         '
         Me.labLegendCr3.Font = Font2
-        Me.labLegendCr3.ForeColor = System.Drawing.Color.FromArgb(&HFF)
-        Me.labLegendCr3.BackColor = Color.FromArgb(&HB0B5B5) 'gray
+        Me.labLegendCr3.ForeColor = ColorFromRgb(&HFF)
+        Me.labLegendCr3.BackColor = ColorFromRgb(&HB0B5B5) 'gray
         Me.labLegendCr3.Location = New Point(17, 100)
         Me.labLegendCr3.Name = "labLegendCr3"
         Me.labLegendCr3.Size = New Size(100, 15)

@@ -138,7 +138,7 @@ Public Class frmCalibrationIR
         MyBase.New()
 
         gArea.Graph = graphCalib
-        gArea.BackColor = Color.FromArgb(&HB0B5B5)
+        gArea.BackColor = ColorFromRgb(&HB0B5B5)
         gArea.Location = New Point(15, 63)
         gArea.Size = New Size(512, 254)
         gArea.ShowMarker = True
