@@ -482,6 +482,8 @@ Public Class frmCalibrationIR
         StatusBar.Text = strGasName & " " & arrLang("frmCalibElchem_001")
         Me.Text = StatusBar.Text
 
+        ' The curve reader started by FormShow calls back through Invoke, which needs the handle.
+        CreateHandle()
         FormShow()
 
         Me.TopMost = True

@@ -10,11 +10,11 @@ Partial Class frmDigitIO
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         
+        MyBase.Dispose(disposing)
         fntHeader.Dispose()
         fntContent.Dispose()
         fntInfo.Dispose()
 
-        MyBase.Dispose(disposing)
     End Sub
     Friend lblIOtype As mPhoton_S.clsLabel2
     Friend cbIOtype As System.Windows.Forms.ComboBox

@@ -14,6 +14,15 @@ Public Module Screens
         Return Shown(Of T)()
     End Function
 
+    ''' <summary>Makes the screen and shows it, then disposes of it, as its menu bar does.</summary>
+    Public Function Open(Of T As Form)(ByVal make As Func(Of T), ByVal show As Action(Of T)) As T
+        Return Open(Of T)(Sub()
+                              Using frm As T = make()
+                                  show(frm)
+                              End Using
+                          End Sub)
+    End Function
+
     Public Function Shown(Of T As Form)() As T
         Dim frm As T = Nothing
         WaitFor(Function()
@@ -30,6 +39,18 @@ Public Module Screens
 
     Public Sub TapOn(ByVal ctl As Control)
         ctl.BeginInvoke(New MethodInvoker(Sub() Tap(ctl)))
+    End Sub
+
+    ''' <summary>
+    ''' A finger's short press, each event from the message loop in the panel's order: down, click,
+    ''' up; a button that repeats while held sees the click and the release in its down handler.
+    ''' </summary>
+    Public Sub Press(ByVal ctl As Control)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
+        For Each strName As String In {"OnMouseDown", "OnClick", "OnMouseUp"}
+            Dim strEvent As String = strName
+            ctl.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, New Object() {args})))
+        Next
     End Sub
 
     ''' <summary>Answers the question box that comes up with Yes.</summary>
@@ -69,7 +90,7 @@ Public Class CalibrationTests
         ' The sensor's present calibration: 50 ppm (+ 32768) at EEPROM page 256 + 2.
         Using p As New RunningProgram(CO, "mem 3 0 258 0x32 0x80")
             Try
-                Dim frm As frmCalibrationElchem = Open(Of frmCalibrationElchem)(Sub() Call New frmCalibrationElchem With {.BlockNo = BLOCK_NUMBER.CO}.ShowDialog())
+                Dim frm As frmCalibrationElchem = Open(Function() New frmCalibrationElchem With {.BlockNo = BLOCK_NUMBER.CO}, Sub(f) f.ShowDialog())
                 TapOn(frm, "btnZeroing")
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 03 05 00 00 80"))
                 TapOn(frm, "btnCalib")
@@ -79,6 +100,141 @@ Public Class CalibrationTests
                 WaitFor(Function() TextOf(frm, "labSignalZero").Trim() = "35" AndAlso TextOf(frm, "labSignalCalib").Trim() = "35")
                 Assert.Equal("50", TextOf(frm, "labPressCalib").Trim())
                 Assert.Equal(Date.Today.ToString("dd-MM-yyyy"), TextOf(frm, "labDateCalib"))
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+    Private Const IR As String = "sensor 2 0 CO2_IR Procent 2 3.10"
+
+    <Fact>
+    Public Sub IrZeroingIsSentAndTheSensorRestarted()
+        ' Its range (4 ppm a step, divider 1) and three factory points: gas 0, 500, 1000 ppm,
+        ' measuring signal 100000, 80000, 65000, reference signal 50000 (+ 2^23); no more points.
+        Using p As New RunningProgram("module 2 0x10 1 5", IR, "mem 2 0 14 4 0 0 0 1",
+                                      "mem 2 0 100 0 0 0x80 0 0xF4 1 0x80 0 0xE8 3 0x80 0" & String.Concat(Enumerable.Repeat(" 0 0 0 0xFF", 8)),
+                                      "mem 2 0 120 0xA0 0x86 0x81 0 0x80 0x38 0x81 0 0xE8 0xFD 0x80 0",
+                                      "mem 2 0 140 0x50 0xC3 0x80 0 0x50 0xC3 0x80 0 0x50 0xC3 0x80 0")
+            Try
+                Dim frm As frmCalibrationIR = Open(Function() New frmCalibrationIR(BLOCK_NUMBER.CO2_Photon), Sub(f) f.ShowDialog())
+                ' The curves are read on a thread of the form's own, which frees the buttons after.
+                Dim btn As Control = frm.Controls.Find("btnZeroing", True).First()
+                WaitFor(Function() btn.Enabled)
+                TapOn(btn)
+                AnswerYes()
+                WaitFor(Function() p.Log.Contains("CS3 > 0A 02 05 00 00 80") AndAlso p.Log.Contains("CS3 > 0A 02 00 00 00"))
+                ' The zero signal of channel 0 (310 = 3.10 %) is kept by the sensor.
+                Assert.Equal(New Byte() {&H36, 1, &H80}, CType(pCom.ReadMemory_EE(2, 256 + 9, clsCom.Sensor_MemType.EEPROM), Byte()).Skip(3).Take(3).ToArray())
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PdifFactoryCalibrationIsRestored()
+        ' Pdif on channel 3 of the multi module; its factory pages 512 + 48 + 2, 5 and 12: 10.00 hPa,
+        ' signal 16, made 2012-03-08.
+        Using p As New RunningProgram("module 1 0x70 2 1", "sensor 1 3 Pdif hPa 2 1.25", "mem 1 0 562 0xE8 0x83", "mem 1 0 565 0x10 0 0x80", "mem 1 0 572 0 0 0x10 0xA0")
+            Try
+                WaitFor(Function() pMeasureBlocks(BLOCK_NUMBER.Pdif) IsNot Nothing)
+                Dim frm As frmCalibrationPDif = Open(Function() New frmCalibrationPDif(), Sub(f) f.ShowDialog())
+                WaitFor(Function() TextOf(frm, "labDateFactory") = "08-03-2012")
+                TapOn(frm, "btnFactoryCalib")
+                AnswerYes()
+                WaitFor(Function() TextOf(frm, "labDateCalib") = "08-03-2012" AndAlso TextOf(frm, "labSignalCalib").Trim() = "16" AndAlso
+                            TextOf(frm, "labPressCalib") = TextOf(frm, "labPressFactory"))
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FlowCalibrationIsKeptByTheMultiModule()
+        ' Flow 600 l/h (code 133) and its pressure signal 3.50 hPa (PFlow); the flow calibrated
+        ' before: 550 l/h at page 388.
+        Using p As New RunningProgram("module 1 0x70 2 1", "sensor 1 0 O2_ELCH Procent 2 20.90", "sensor 1 8 PFlow hPa 2 3.50", "sensor 1 9 133 l_h 0 600", "mem 1 0 388 0x26 0x02")
+            Try
+                WaitFor(Function() pMeasureBlocks(33) IsNot Nothing AndAlso GasFlow = 600)
+                Dim frm As frmCalibrationFlow = Open(Function() New frmCalibrationFlow(), Sub(f) f.ShowDialog())
+                TapOn(frm, "btnCalib")
+                AnswerYes()
+                ' 550 and today's date at page 388; the signal 350 (+ 2^23) at page 391.
+                Dim intToday As Integer = CInt(Fix(Date.Today.ToOADate))
+                WaitFor(Function() p.Log.Contains("CS3 > 0A 01 13 84 01 26 02 " & (intToday And 255).ToString("X2") & " " & (intToday >> 8).ToString("X2")))
+                WaitFor(Function() p.Log.Contains("CS3 > 0A 01 13 87 01 5E 01 80 00"))
+                WaitFor(Function() TextOf(frm, "labDateCalib") = Date.Today.ToString("dd-MM-yyyy"))
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TouchScreenCalibrationCallsThePanelSystem()
+        Dim strOldDir As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = NewDisk()
+        Try
+            ScreenCalibration()
+            Assert.StartsWith("calibrated ", File.ReadAllText("touch.cal"))
+        Finally
+            Environment.CurrentDirectory = strOldDir
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ModuleScreenShowsTheModuleAndWritesTheStatusLog()
+        ' An IR module keeping CRCs whose memory checksum is wrong (status byte 7 = 1).
+        Using p As New RunningProgram("module 2 0x10 1 5", IR, "crc 2 1")
+            Try
+                bolPenDrive = True
+                strActiveUSB = p.Dir
+                Dim status As frmStatus = Open(Function() New frmStatus(), Sub(f) f.ShowDialog())
+                TapOn(status, "tblModules2")
+                Dim frm As frmIRinfo = Shown(Of frmIRinfo)()
+                Assert.Equal("%", TextOf(frm, "arrLabelInfoTxt1"))
+                WaitFor(Function() TextOf(frm, "lblCheckSumTxt") = CStr(arrLang("mDecision_016")))
+                TapOn(frm, "SaveOnPen")
+                Dim strLog As String = ""
+                WaitFor(Function()
+                            If File.Exists(p.Dir & "StatusLog.txt") Then strLog = File.ReadAllText(p.Dir & "StatusLog.txt")
+                            Return strLog.Contains("Error: ")
+                        End Function)
+                Assert.Contains("#2 SensIR0 1.5 ", strLog)
+                Assert.Contains("status: 0A 02 09 10 01 05 00 01 00  checksum: " & CStr(arrLang("mDecision_016")), strLog)
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ModuleMemoryIsRestoredFromItsCurrentBackup()
+        Using p As New RunningProgram("module 2 0x10 1 5", IR, "crc 2")
+            Try
+                ' The module's 1024 pages of 4 bytes and their CRC-16/CCITT.
+                Dim image(4097) As Byte
+                For i As Integer = 0 To 4095
+                    image(i) = CByte(i And 255)
+                Next
+                Dim crc As Integer = &HFFFF
+                For i As Integer = 0 To 4095
+                    crc = crc Xor (CInt(image(i)) << 8)
+                    For b As Integer = 0 To 7
+                        crc = If((crc And &H8000) <> 0, (crc << 1) Xor &H1021, crc << 1) And &HFFFF
+                    Next
+                Next
+                image(4096) = CByte(crc And 255) : image(4097) = CByte(crc >> 8)
+                Directory.CreateDirectory(Constans.strData_Flash_Path)
+                File.WriteAllBytes(Constans.strData_Flash_Path & "flash_" & Modules(2).SerialNo & "_" & Modules(2).Name & ".br", image)
+                Dim frm As frmIRinfo = Open(Function() New frmIRinfo(), Sub(f) f.ShowDialog(2))
+                WaitFor(Function() frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).Any(Function(c) c.Text.StartsWith("Current")))
+                TapOn(frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).First(Function(c) c.Text.StartsWith("Current")))
+                AnswerYes()
+                WaitFor(Function() p.Log.Contains("CS3 > 0A 02 13 FF 03 FC FD FE FF"), 60)
+                WaitFor(Function() p.Log.Contains("CS3 > 0A 02 00 00 00"))
+                Assert.Contains("CS3 > 0A 02 13 00 01 00 01 02 03", p.Log)
             Finally
                 CloseAll()
             End Try

@@ -58,9 +58,9 @@ Public Module TestDevice
         Assert.Null(strShown)
     End Sub
 
-    ''' <summary>Waits up to 20 s for condition, then asserts it.</summary>
-    Public Sub WaitFor(ByVal condition As Func(Of Boolean))
-        Dim dtEnd As DateTime = DateTime.Now.AddSeconds(20)
+    ''' <summary>Waits up to 20 s (or the seconds given) for condition, then asserts it.</summary>
+    Public Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal intSeconds As Integer = 20)
+        Dim dtEnd As DateTime = DateTime.Now.AddSeconds(intSeconds)
         While Not condition() AndAlso DateTime.Now < dtEnd
             Thread.Sleep(20)
         End While

@@ -23,8 +23,8 @@
 '   sensor <n> <channel> <code> <unit> <decimals> <value>
 '                                              a sensor of module n (fitted by this line), channel
 '                                              0..15: one record of the 320-byte reply, and the value
-'                                              of the module's result orders. The module's first
-'                                              sensor fills its EEPROM page 0x100: code, 0, unit, decimals.
+'                                              of the module's result orders. It fills the module's
+'                                              EEPROM page 0x100 + 16 * channel: code, 0, unit, decimals.
 '   crc <n> [<state>]                          module n keeps CRCs of its memory (it answers reads of
 '                                              its CRCs memory, which others refuse); state: status
 '                                              reply byte 7, 0 = memory checksum right
@@ -312,15 +312,15 @@ Module Analyser
     End Sub
 
     ''' <summary>
-    ''' What the program wrote, else the input file's bytes, else for EEPROM page 0x100 of a
-    ''' module its first sensor (code, 0, unit, decimals), else 0.
+    ''' What the program wrote, else the input file's bytes, else for EEPROM page 0x100 + 16 *
+    ''' channel of a module its sensor of that channel (code, 0, unit, decimals), else 0.
     ''' </summary>
     Private Function ReadMem(ByVal strTarget As String, ByVal intType As Integer, ByVal intAddress As Integer) As Byte
         Dim strKey As String = strTarget & ":" & intType & ":" & intAddress
         If dicWrittenMem.ContainsKey(strKey) Then Return dicWrittenMem(strKey)
         If dicInputMem.ContainsKey(strKey) Then Return dicInputMem(strKey)
-        Dim s As SensorLine = lstSensors.Find(Function(x) x.intModule.ToString() = strTarget)
-        If s IsNot Nothing AndAlso intType = 0 AndAlso intAddress \ 4 = &H100 Then
+        Dim s As SensorLine = lstSensors.Find(Function(x) x.intModule.ToString() = strTarget AndAlso intAddress \ 4 = &H100 + 16 * x.intChannel)
+        If s IsNot Nothing AndAlso intType = 0 Then
             Return {s.intCode, 0, s.intUnit, s.intDP}(intAddress Mod 4)
         End If
         Return 0
