@@ -82,7 +82,8 @@ Public Module GlobalVariables
 
     Public LastWorkMode As Work_Log_Type
     Public prnSource As clsPrintTemplate    '--- Modif BA-11
-    Public WriteToWorkLog As Boolean
+    ''' <summary>The run is logged from its start until SaveWorkLogToDB writes its FINISH or RESTART.</summary>
+    Public WriteToWorkLog As Boolean = True
     Public bolIsServicePenDrive As Boolean   '--- Modif BA-11
     Public bolTimerEnabled As Boolean
     Public BacklightLevel As Integer   '--- Modif BA-4

@@ -612,7 +612,8 @@ Public Class clsCom
             order.doAfterReception = dlgAnswer
             bufOrders.Enqueue(order)
         End SyncLock
-        Do While Not order.orderServed
+        ' Once the threads stop, ServeOrders serves no more orders, so the interrupt thread stops waiting.
+        Do While Not order.orderServed And Not bolStopThreads
             Thread.Sleep(5)
             Application.DoEvents()
         Loop

@@ -586,6 +586,8 @@ Partial Public Class frmMain
         ' The START row is written before the disk check, so it is logged even if the low-space
         ' warning appears.
         SaveWorkLogToDB(Constans.Work_Log_Type.START)
+        ' The automatic backup, when Settings.SET_DB_AUTO_BACKUP says it is due.
+        AutomaticDataBaseBackup(True)
 
         Dim freeBytesAvailable As ULong, totalNumberOfBytes As ULong, totalNumberOfFreeBytes As ULong
         Dim retvals As Boolean = GetDiskFreeSpaceEx(strHardDisk, freeBytesAvailable, totalNumberOfBytes, totalNumberOfFreeBytes)

@@ -370,12 +370,15 @@ Partial Public Class frmMain
                     With shtdwnSplsh
                         .showInfo(CStr(arrLang.Item("frmMain_018")))
                         Thread.Sleep(250)
+                        ' The database refuses all work while bolWylaczProgram is set; the
+                        ' closing work log row is let through before clsDataBase.Dispose below.
+                        bolWylaczProgram = False
                         If bolRestart Then
-                            ' The work log must be written before clsDataBase.Dispose below.
                             SaveWorkLogToDB(Constans.Work_Log_Type.RESTART)
                         Else
                             SaveWorkLogToDB(Constans.Work_Log_Type.FINISH)
                         End If
+                        bolWylaczProgram = True
                         .ProgressBar1.Value += 1 '1
 
                         Thread.Sleep(100)

@@ -360,10 +360,10 @@ Public Class frmTimeCalendar
     Private Sub SaveDateTime(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim bolAns As Boolean
         Dim intID As Integer = clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = " & GlobalVariables.ActiveUserID.ToString, "")
-        ' The format index is written first, and PS_TIME_FORMAT is always stored as 1. The clock
-        ' is set only after that, so a failing SetLocalTime leaves the new format in the table
-        ' while the globals keep the old one.
-        bolAns = clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_DATA_FORMAT,PS_TIME_FORMAT", intDateFormat & ",1", "PS_ID=" & intID.ToString)
+        ' The format index is written first, and PS_TIME_FORMAT as the 24-hour format the globals
+        ' take below. The clock is set only after that, so a failing SetLocalTime leaves the new
+        ' format in the table while the globals keep the old one.
+        bolAns = clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_DATA_FORMAT,PS_TIME_FORMAT", intDateFormat & "," & CInt(Constans.Time_Format.Format24H), "PS_ID=" & intID.ToString)
         ' SetLocalTime returns nonzero on success. The globals are updated only when both the
         ' record and the clock were written.
         If bolAns And SetLocalTime(stDateTime) > 0 Then
@@ -440,11 +440,10 @@ Public Class frmTimeCalendar
         GetLocalTime(stDateTime)
         stDateTimeStart = stDateTime
         ' intDateFormat indexes this array, and the same number is saved as PS_DATA_FORMAT and
-        ' passed to GetDateFormatString. The entry order therefore ties the shown text to the
-        ' saved value.
-        arrDateFormat(0) = "DD-MM-YYYY"
+        ' passed to GetDateFormatString, so the entries follow Constans.Date_Format's order.
+        arrDateFormat(0) = "YYYY-MM-DD"
         arrDateFormat(1) = "MM-DD-YYYY"
-        arrDateFormat(2) = "YYYY-MM-DD"
+        arrDateFormat(2) = "DD-MM-YYYY"
         ' The start format comes from the global setting, not from the table. After a save it is
         ' reloaded from the table.
         intDateFormat = GlobalVariables.DateFormat

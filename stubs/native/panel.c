@@ -18,6 +18,7 @@
 #include <sys/ioctl.h>
 #include <sys/statvfs.h>
 #include <sys/sysinfo.h>
+#include <sys/time.h>
 #include <termios.h>
 #include <time.h>
 #include <unistd.h>
@@ -142,6 +143,19 @@ int SetLocalTime(const SYSTEMTIME *st)
         return 0;
     clock_offset = wanted - time(NULL);
     return 1;
+}
+
+/* On the panel SetLocalTime sets the clock the program reads as DateTime.Now (Mono: gettimeofday).
+ * Preloaded, the process reads the panel's clock here, offset and all; the machine's stays. */
+int gettimeofday(struct timeval *restrict tv, void *restrict tz)
+{
+    static int (*real_gettimeofday)(struct timeval *, void *);
+    if (!real_gettimeofday)
+        real_gettimeofday = (int (*)(struct timeval *, void *))dlsym(RTLD_NEXT, "gettimeofday");
+    int r = real_gettimeofday(tv, tz);
+    if (r == 0)
+        tv->tv_sec += clock_offset;
+    return r;
 }
 
 /* ---- coredll: memory and disk ---- */

@@ -1,0 +1,154 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+Imports mPhoton_S
+
+''' <summary>
+''' Maintenance through the program's screens: a database backup recovered, a language imported
+''' from the stick and chosen, the clock set.
+''' </summary>
+Public Class MaintenanceTests
+    Implements IClassFixture(Of NewDatabase), IDisposable
+
+    Private ReadOnly db As NewDatabase
+
+    ''' <summary>A start on a copy of the made database, with the texts, fonts and screens the forms use.</summary>
+    Public Sub New(ByVal fixture As NewDatabase)
+        db = fixture
+        TestDevice.NewDisk()
+        Directory.CreateDirectory(Constans.strDB_Path)
+        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
+        Directory.CreateDirectory(Constans.strData_Language_Path)
+        clsResources.Init()
+        clsLang.FontCreate()
+        GlobalVariables.arrLang = New Hashtable
+        clsLang.Language_LoadActive()
+        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+        LoadSettings()
+        GlobalVariables.Clock = New cClock
+        GlobalVariables.StatusBar = New clsStatusBar
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsDataBase.Dispose()
+    End Sub
+
+    Private Shared Function Field(Of T)(obj As Object, strName As String) As T
+        Return CType(obj.GetType().GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), T)
+    End Function
+
+    ''' <summary>
+    ''' Runs act on the UI thread once a form of type T is shown. The polling runs on the steady
+    ''' clock, not on the WinForms timers that follow the panel's clock; after 30 s every form is
+    ''' closed, so a test fails instead of hanging.
+    ''' </summary>
+    Private Shared Sub WhenShown(Of T As Form)(act As Action(Of T))
+        Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        Dim tmr As Threading.Timer = Nothing
+        tmr = New Threading.Timer(Sub()
+                                      Dim frms As Form() = Application.OpenForms.Cast(Of Form).ToArray()
+                                      Dim frm As T = frms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
+                                      If frm IsNot Nothing Then
+                                          tmr.Dispose()
+                                          frm.BeginInvoke(New Action(Sub() act(frm)))
+                                      ElseIf sw.Elapsed.TotalSeconds > 30 Then
+                                          tmr.Dispose()
+                                          For Each f As Form In frms : f.BeginInvoke(New Action(AddressOf f.Close)) : Next
+                                      End If
+                                  End Sub, Nothing, 100, 100)
+    End Sub
+
+    ''' <summary>The YES or OK of a question or message box.</summary>
+    Private Shared Sub TapOk(dlg As mDecisionWindow)
+        ScreenTests.Tap(dlg.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Code = 90))
+    End Sub
+
+    <Fact>
+    Public Sub BackupIsRecoveredAndTheChangeIsGone()
+        Dim intTavr As Integer = GlobalVariables.AVRtime
+        Assert.True(AutomaticDataBaseBackup(False))
+        Dim strBackup As String = Path.GetFileName(Directory.GetFiles(Constans.strBackup_Path, "mPhotonBase2_bkp*.sdf").Single())
+        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_TAVR", (intTavr + 10).ToString, "SET_ID=1")
+        LoadSettings()
+        Assert.Equal(intTavr + 10, GlobalVariables.AVRtime)
+
+        WhenShown(Of frmRestore)(Sub(frm)
+                                     ScreenTests.Tap(frm.Controls.OfType(Of mFrameLabel)().First(Function(l) l.Text = strBackup))
+                                     WhenShown(Of mDecisionWindow)(AddressOf TapOk)
+                                     ScreenTests.Tap(frm.Controls("btnRecover"))
+                                 End Sub)
+        Dim frmRes As New frmRestore(True) With {.FileType_ = Constans.FileType.DataBaseBackup}
+        frmRes.ShowDialog()
+
+        Assert.Equal(intTavr, GlobalVariables.AVRtime)
+        Assert.Equal(intTavr, CInt(clsDataBase.mGetField(clsDataBase.TableName.Settings, "SET_TAVR", "SET_ID=1")))
+        ' The automatic backup is not due again within its weeks.
+        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_DB_AUTO_BACKUP", "1", "SET_ID=1")
+        Assert.False(AutomaticDataBaseBackup(True))
+    End Sub
+
+    <Fact>
+    Public Sub LanguageImportedFromTheStickAndChosenChangesTheTexts()
+        Dim strStick As String = Path.Combine(Path.GetTempPath(), "stick-" & Guid.NewGuid().ToString("N")) & "/"
+        Directory.CreateDirectory(strStick & "mPhoton/import")
+        File.WriteAllText(strStick & "mPhoton/import/slang_xx.lng", "txtLanguage||Xx" & vbCrLf & "frmMain_018||Aus" & vbCrLf)
+        GlobalVariables.bolPenDrive = True
+        GlobalVariables.strActiveUSB = strStick
+        Try
+            WhenShown(Of frmImageSelect2)(Sub(frm)
+                                              ScreenTests.Tap(frm.Controls("lblOperatorName_0"))
+                                              WhenShown(Of mDecisionWindow)(Sub(dlg)
+                                                                                TapOk(dlg)
+                                                                                WhenShown(Of frmImageSelect2)(Sub(f) f.Close())
+                                                                            End Sub)
+                                              ScreenTests.Tap(frm.Controls("btnClose"))
+                                          End Sub)
+            Dim frmSelect As New frmImageSelect2 With {.FileType_ = Constans.FileType.LangFile}
+            frmSelect.ShowDialog()
+            clsLang.Language_ReadAvailable()
+            Assert.Contains(clsLang.arrLangAvailable, Function(l) l.marker = "xx" AndAlso l.name = "Xx")
+
+            Assert.True(clsLang.Language_SetActive("xx"))
+            clsLang.Language_LoadActive()
+            Assert.Equal("Aus", GlobalVariables.arrLang("frmMain_018"))
+            Assert.Equal("Yes", GlobalVariables.arrLang("txtYes"))
+        Finally
+            GlobalVariables.bolPenDrive = False
+            clsLang.Language_SetActive("gb")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TimeSetOnTheCalendarShowsOnTheClockAndLeavesTheMachinesClock()
+        GlobalVariables.ActiveUserID = 2
+        LoadOperatorSettings(2)
+        Dim strProbe As String = Constans.strHardDisk & "probe"
+        Try
+            WhenShown(Of frmTimeCalendar)(Sub(frm)
+                                              ScreenTests.Tap(frm.Controls("LabelHour"))
+                                              ScreenTests.Tap(Field(Of Control)(frm, "btnValueUp"))
+                                              WhenShown(Of mDecisionWindow)(Sub(dlg)
+                                                                                TapOk(dlg)
+                                                                                WhenShown(Of frmTimeCalendar)(Sub(f) ScreenTests.Tap(f.Controls("btnClose")))
+                                                                            End Sub)
+                                              ScreenTests.Tap(frm.Controls("btnSave"))
+                                          End Sub)
+            Dim frmClock As New frmTimeCalendar
+            frmClock.ShowDialog(True)
+            frmClock.Dispose()
+
+            GlobalVariables.Clock.RefreshTime()
+            File.WriteAllText(strProbe, "")
+            Dim dtMachine As Date = File.GetLastWriteTime(strProbe)
+            Assert.Equal(dtMachine.AddHours(1).ToString("HH"), GlobalVariables.Clock.Text.Substring(0, 2))
+            Assert.True(Math.Abs((Date.Now - dtMachine).TotalMinutes) > 50)
+        Finally
+            ' The panel's clock back on the machine's.
+            File.WriteAllText(strProbe, "")
+            Dim dt As Date = File.GetLastWriteTime(strProbe)
+            Dim st As New SYSTEMTIME With {.Year = dt.Year, .Month = dt.Month, .Day = dt.Day, .Hour = dt.Hour, .Minute = dt.Minute, .Second = dt.Second}
+            SetLocalTime(st)
+        End Try
+    End Sub
+End Class
