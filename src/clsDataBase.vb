@@ -243,7 +243,9 @@ Partial Friend Class clsDataBase
                 .CommandType = CommandType.Text
                 intReturn = .ExecuteNonQuery()
                 .Connection = connectionMirror
-                .ExecuteNonQuery()
+                ' While the mirror is the main connection (ReduceDataBase at start) the row is
+                ' added once.
+                If connectionMirror IsNot connection Then .ExecuteNonQuery()
             End With
 
             If intReturn = 1 Then

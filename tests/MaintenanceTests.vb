@@ -12,6 +12,7 @@ Public Class MaintenanceTests
     Implements IClassFixture(Of NewDatabase), IDisposable
 
     Private ReadOnly db As NewDatabase
+    Private ReadOnly watchdog As Threading.Timer
 
     ''' <summary>A start on a copy of the made database, with the texts, fonts and screens the forms use.</summary>
     Public Sub New(ByVal fixture As NewDatabase)
@@ -28,9 +29,12 @@ Public Class MaintenanceTests
         LoadSettings()
         GlobalVariables.Clock = New cClock
         GlobalVariables.StatusBar = New clsStatusBar
+        ' A test fails instead of hanging: after a minute every form is closed.
+        watchdog = New Threading.Timer(Sub() Array.ForEach(Application.OpenForms.Cast(Of Form).ToArray(), Sub(f) f.BeginInvoke(New Action(AddressOf f.Close))), Nothing, 60000, 1000)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        watchdog.Dispose()
         clsDataBase.Dispose()
     End Sub
 
@@ -40,22 +44,15 @@ Public Class MaintenanceTests
 
     ''' <summary>
     ''' Runs act on the UI thread once a form of type T is shown. The polling runs on the steady
-    ''' clock, not on the WinForms timers that follow the panel's clock; after 30 s every form is
-    ''' closed, so a test fails instead of hanging.
+    ''' clock, not on the WinForms timers, which follow the panel's clock.
     ''' </summary>
     Private Shared Sub WhenShown(Of T As Form)(act As Action(Of T))
         Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
         Dim tmr As Threading.Timer = Nothing
         tmr = New Threading.Timer(Sub()
-                                      Dim frms As Form() = Application.OpenForms.Cast(Of Form).ToArray()
-                                      Dim frm As T = frms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
-                                      If frm IsNot Nothing Then
-                                          tmr.Dispose()
-                                          frm.BeginInvoke(New Action(Sub() act(frm)))
-                                      ElseIf sw.Elapsed.TotalSeconds > 30 Then
-                                          tmr.Dispose()
-                                          For Each f As Form In frms : f.BeginInvoke(New Action(AddressOf f.Close)) : Next
-                                      End If
+                                      Dim frm As T = Application.OpenForms.Cast(Of Form).ToArray().OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated)
+                                      If frm IsNot Nothing Then frm.BeginInvoke(New Action(Sub() act(frm)))
+                                      If frm IsNot Nothing OrElse sw.Elapsed.TotalSeconds > 60 Then tmr.Dispose()
                                   End Sub, Nothing, 100, 100)
     End Sub
 
@@ -86,6 +83,25 @@ Public Class MaintenanceTests
         ' The automatic backup is not due again within its weeks.
         clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_DB_AUTO_BACKUP", "1", "SET_ID=1")
         Assert.False(AutomaticDataBaseBackup(True))
+    End Sub
+
+    <Fact>
+    Public Sub StartWithTooManyResultsArchivesTheDatabaseAndPrunesTheOldestSessions()
+        For i As Integer = 1 To 5
+            Dim intSession As Integer = clsDataBase.mAddRecord(clsDataBase.TableName.Session, "S_DATE_CREATION, S_COUNT", "getdate(), 9000")
+            clsDataBase.mExecuteQuery("INSERT INTO Result (R_DATETIME, R_SESSION_1) VALUES (getdate(), " & intSession & ")")
+        Next
+        Dim intArchives As Integer = clsDataBase.mCount(clsDataBase.TableName.IndexFile, "I_TYPE = 3")
+        clsDataBase.Dispose()
+        Directory.CreateDirectory(Constans.strBackup_Path)
+        ' Past 43200 results the archive is not optional; any answer archives.
+        WhenShown(Of frmDecisionAdvanced)(Sub(dlg) ScreenTests.Tap(dlg.Controls.OfType(Of mGraphicButton)().First()))
+        clsDataBase.InitBase()
+
+        Assert.Single(Directory.GetFiles(Constans.strBackup_Path, "mPhotonBase2_archive_*.sdf"))
+        Assert.Equal(intArchives + 1, clsDataBase.mCount(clsDataBase.TableName.IndexFile, "I_TYPE = 3"))
+        Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.Session))
+        Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.Result))
     End Sub
 
     <Fact>
