@@ -86,8 +86,7 @@ Public Module GlobalVariables
 
     Public LastWorkMode As Work_Log_Type
     Public prnSource As clsPrintTemplate    '--- Modif BA-11
-    ''' <summary>The run is logged from its start until SaveWorkLogToDB writes its FINISH or RESTART.</summary>
-    Public WriteToWorkLog As Boolean = True
+    Public WriteToWorkLog As Boolean
     Public bolIsServicePenDrive As Boolean   '--- Modif BA-11
     Public bolTimerEnabled As Boolean
     Public BacklightLevel As Integer   '--- Modif BA-4

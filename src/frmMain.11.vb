@@ -97,6 +97,7 @@ Partial Public Class frmMain
     ''' </summary>
     Friend Shared Sub StartBase()
         clsResources.InitFolders()
+        mStructureDataCheck()
         clsResources.Init()
         clsLang.FontCreate()
         arrLang = New Hashtable

@@ -24,7 +24,6 @@ Partial Public Module modMain
             End If
         End If
         Dim strBackup As String = Constans.strBackup_Path & "mPhotonBase2_bkp" & Date.Now.ToString("yyyyMMddHHmmss") & ".sdf"
-        Directory.CreateDirectory(Constans.strBackup_Path)
         clsDataBase.mBackupDatabase(strBackup)
         Return File.Exists(strBackup)
     End Function

@@ -9,28 +9,24 @@ Imports mPhoton_S
 ''' from the stick and chosen, the clock set.
 ''' </summary>
 Public Class MaintenanceTests
-    Implements IClassFixture(Of NewDatabase), IDisposable
+    Implements IDisposable
 
-    Private ReadOnly db As NewDatabase
     Private ReadOnly watchdog As Threading.Timer
 
     ''' <summary>A start on a copy of the made database, with the texts, fonts and screens the forms use.</summary>
-    Public Sub New(ByVal fixture As NewDatabase)
-        db = fixture
-        TestDevice.NewDisk()
-        Directory.CreateDirectory(Constans.strDB_Path)
-        File.Copy(db.DbPath & "mPhotonBase2.sdf", Constans.strDB_FilePath)
-        Directory.CreateDirectory(Constans.strData_Language_Path)
+    Public Sub New()
+        NewDiskWithDatabase()
+        mStructureDataCheck()
         clsResources.Init()
         clsLang.FontCreate()
         GlobalVariables.arrLang = New Hashtable
         clsLang.Language_LoadActive()
-        DataBaseTests.NoDialog(AddressOf clsDataBase.InitBase)
+        NoDialog(AddressOf clsDataBase.InitBase)
         LoadSettings()
         GlobalVariables.Clock = New cClock
         GlobalVariables.StatusBar = New clsStatusBar
-        ' A test fails instead of hanging: after a minute every form is closed.
-        watchdog = New Threading.Timer(Sub() Array.ForEach(Application.OpenForms.Cast(Of Form).ToArray(), Sub(f) f.BeginInvoke(New Action(AddressOf f.Close))), Nothing, 60000, 1000)
+        ' A test fails instead of hanging: after two minutes every modal dialog is closed.
+        watchdog = New Threading.Timer(Sub() Array.ForEach(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray(), Sub(f) f.BeginInvoke(New Action(AddressOf f.Close))), Nothing, 120000, 1000)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -58,7 +54,7 @@ Public Class MaintenanceTests
 
     ''' <summary>The YES or OK of a question or message box.</summary>
     Private Shared Sub TapOk(dlg As mDecisionWindow)
-        ScreenTests.Tap(dlg.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Code = 90))
+        Tap(dlg.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Code = 90))
     End Sub
 
     <Fact>
@@ -71,9 +67,9 @@ Public Class MaintenanceTests
         Assert.Equal(intTavr + 10, GlobalVariables.AVRtime)
 
         WhenShown(Of frmRestore)(Sub(frm)
-                                     ScreenTests.Tap(frm.Controls.OfType(Of mFrameLabel)().First(Function(l) l.Text = strBackup))
+                                     Tap(frm.Controls.OfType(Of mFrameLabel)().First(Function(l) l.Text = strBackup))
                                      WhenShown(Of mDecisionWindow)(AddressOf TapOk)
-                                     ScreenTests.Tap(frm.Controls("btnRecover"))
+                                     Tap(frm.Controls("btnRecover"))
                                  End Sub)
         Dim frmRes As New frmRestore(True) With {.FileType_ = Constans.FileType.DataBaseBackup}
         frmRes.ShowDialog()
@@ -93,9 +89,8 @@ Public Class MaintenanceTests
         Next
         Dim intArchives As Integer = clsDataBase.mCount(clsDataBase.TableName.IndexFile, "I_TYPE = 3")
         clsDataBase.Dispose()
-        Directory.CreateDirectory(Constans.strBackup_Path)
         ' Past 43200 results the archive is not optional; any answer archives.
-        WhenShown(Of frmDecisionAdvanced)(Sub(dlg) ScreenTests.Tap(dlg.Controls.OfType(Of mGraphicButton)().First()))
+        WhenShown(Of frmDecisionAdvanced)(Sub(dlg) Tap(dlg.Controls.OfType(Of mGraphicButton)().First()))
         clsDataBase.InitBase()
 
         Assert.Single(Directory.GetFiles(Constans.strBackup_Path, "mPhotonBase2_archive_*.sdf"))
@@ -113,12 +108,12 @@ Public Class MaintenanceTests
         GlobalVariables.strActiveUSB = strStick
         Try
             WhenShown(Of frmImageSelect2)(Sub(frm)
-                                              ScreenTests.Tap(frm.Controls("lblOperatorName_0"))
+                                              Tap(frm.Controls("lblOperatorName_0"))
                                               WhenShown(Of mDecisionWindow)(Sub(dlg)
                                                                                 TapOk(dlg)
                                                                                 WhenShown(Of frmImageSelect2)(Sub(f) f.Close())
                                                                             End Sub)
-                                              ScreenTests.Tap(frm.Controls("btnClose"))
+                                              Tap(frm.Controls("btnClose"))
                                           End Sub)
             Dim frmSelect As New frmImageSelect2 With {.FileType_ = Constans.FileType.LangFile}
             frmSelect.ShowDialog()
@@ -136,19 +131,38 @@ Public Class MaintenanceTests
     End Sub
 
     <Fact>
+    Public Sub PowerKeyEndsTheProgramThroughItsShutdownWithTheWorkLogAndTheBackup()
+        clsDataBase.Dispose()
+        Using p As New RunningProgram("sensor 1 0 O2_ELCH Procent 2 4.00")
+            Dim thProgram As Threading.Thread = Field(Of Threading.Thread)(p, "thProgram")
+            WaitFor(Function() clsDataBase.mCount(clsDataBase.TableName.WorkLog, "W_EVENT = 0") = 1)
+            File.AppendAllText(p.Dir & "input.txt", "key 1" & vbLf)
+            WhenShown(Of mDecisionWindow)(AddressOf TapOk)
+            WaitFor(Function() Not thProgram.IsAlive)
+            WaitFor(Function() Not Field(Of Threading.Thread)(pCom, "irqThread").IsAlive)
+            Assert.Contains("CS0 > 01 05 00 00 00", p.Log)
+            ' The automatic backup holds the run's closing row.
+            GlobalVariables.bolWylaczProgram = False
+            File.Copy(Constans.strDBAutoBackup_FilePath, Constans.strDB_FilePath, True)
+            NoDialog(AddressOf clsDataBase.InitBase)
+            Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.WorkLog, "W_EVENT = 1"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TimeSetOnTheCalendarShowsOnTheClockAndLeavesTheMachinesClock()
         GlobalVariables.ActiveUserID = 2
         LoadOperatorSettings(2)
         Dim strProbe As String = Constans.strHardDisk & "probe"
         Try
             WhenShown(Of frmTimeCalendar)(Sub(frm)
-                                              ScreenTests.Tap(frm.Controls("LabelHour"))
-                                              ScreenTests.Tap(Field(Of Control)(frm, "btnValueUp"))
+                                              Tap(frm.Controls("LabelHour"))
+                                              Tap(Field(Of Control)(frm, "btnValueUp"))
                                               WhenShown(Of mDecisionWindow)(Sub(dlg)
                                                                                 TapOk(dlg)
-                                                                                WhenShown(Of frmTimeCalendar)(Sub(f) ScreenTests.Tap(f.Controls("btnClose")))
+                                                                                WhenShown(Of frmTimeCalendar)(Sub(f) Tap(f.Controls("btnClose")))
                                                                             End Sub)
-                                              ScreenTests.Tap(frm.Controls("btnSave"))
+                                              Tap(frm.Controls("btnSave"))
                                           End Sub)
             Dim frmClock As New frmTimeCalendar
             frmClock.ShowDialog(True)

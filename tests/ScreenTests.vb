@@ -22,7 +22,7 @@ Public Class ScreenTests
     End Sub
 
     ''' <summary>A tap: MouseDown, MouseUp and Click, as the control would get them.</summary>
-    Friend Shared Sub Tap(ctl As Control)
+    Private Shared Sub Tap(ctl As Control)
         Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
         For Each strName As String In {"OnMouseDown", "OnMouseUp", "OnClick"}
             GetType(Control).GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {args})

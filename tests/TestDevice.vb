@@ -136,11 +136,6 @@ Public Module TestDevice
             If GlobalVariables.pCom IsNot Nothing Then
                 GlobalVariables.pCom.bolStopThreads = True
                 GlobalVariables.pCom.ClosePort()
-                ' The interrupt thread may still wait for a PC104 order that the stopped sending
-                ' thread never serves; as background threads they do not hold the runner.
-                For Each strField As String In {"sendingThread", "irqThread"}
-                    CType(GetType(clsCom).GetField(strField, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(GlobalVariables.pCom), Thread).IsBackground = True
-                Next
             End If
             clsDataBase.Dispose()
             Environment.CurrentDirectory = strOldDir
