@@ -44,24 +44,6 @@ Partial Public Module modMain
     End Sub
 
     ''' <summary>
-    ''' The constants of the active fuel (Fuel row ActiveFuelID) for the calculations; FuelIDOld
-    ''' records which fuel they are from. A fuel that is not there leaves them as they are.
-    ''' </summary>
-    Public Sub loadFuelParams()
-        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID = " & ActiveFuelID.ToString, "")
-        FuelIDOld = ActiveFuelID
-        If rec Is Nothing Then Exit Sub
-        Fuel_CO2max = CSng(rec("F_CO2_MAX"))
-        Fuel_HV = CSng(rec("F_HV"))
-        Fuel_A1 = CSng(rec("F_A1"))
-        Fuel_B = CSng(rec("F_B"))
-        Fuel_Alpha = CSng(rec("F_ALPHA"))
-        Fuel_Vss = CSng(rec("F_VSS"))
-        Fuel_Vair = CSng(rec("F_VAIR"))
-        Fuel_TD = CSng(rec("F_TD"))
-    End Sub
-
-    ''' <summary>
     ''' frmFuelParameters on fuel FuelID (0: a new fuel), editable or only shown. Changed constants
     ''' of the active fuel go to the calculations.
     ''' </summary>

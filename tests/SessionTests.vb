@@ -106,10 +106,6 @@ Public Class SessionTests
 
             MainForm.Invoke(New MethodInvoker(Sub() Tap(NaviBar.BtnTable(LeftBtn.ExitOffline))))
             Assert.False(bolArchiveSession)
-            For i = 1 To 10
-                Threading.Thread.Sleep(1000)
-                Console.WriteLine("DBG " & String.Join("|", disp11.Controls.OfType(Of clsLabel2)().Select(Function(l) l.Text)) & " glast " & mGraph.graph_.getLastValue(0) & " avr " & pBuffers.getLastAvrValue(0) & " raw " & pBuffers.getLastValue(0) & " tmpIsLive " & (pMeasureBlocks_tmp Is pMeasureBlocks) & " scr " & activeResScr & " AVR " & AVRtime)
-            Next
         End Using
     End Sub
 
