@@ -159,7 +159,7 @@ Public Class MyTcpListener
             If iFileIDinDataBase = 0 Then 'open Data Base file
                 FilePath = strDB_Path & "BaseSnapShot.sdf"
                 System.IO.File.Copy(strDB_FilePath, FilePath, True)
-                Application.DoEvents()
+                DoEvents()
             ElseIf iFileIDinDataBase = -1 Then ' open remote display file on Data Card
                 FilePath = "RemoteSnapShot.jpg"
                 MainForm.makeRemoteSnapShot(Nothing)

@@ -364,7 +364,7 @@ Public Class clsCom
                     ' on it always return. After a failure arrReply stays Nothing.
                     activeOrder.orderServed = True
                     activeOrder = Nothing
-                    Application.DoEvents()
+                    DoEvents()
                     Continue Do
                 Catch ex As Exception
                     ' After an exception the order is still marked served so its caller stops
@@ -379,7 +379,7 @@ Public Class clsCom
                 End Try
             Else
             End If
-            Application.DoEvents()
+            DoEvents()
             Thread.Sleep(10)
         Loop Until bolStopThreads
     End Sub
@@ -534,7 +534,7 @@ Public Class clsCom
         ' loop ends only when ServeOrders marks the order served.
         Do While Not order.orderServed
             Thread.Sleep(5)
-            Application.DoEvents()
+            DoEvents()
         Loop
         If Not order.arrReply Is Nothing Then
             Return (order.arrReply)
@@ -607,7 +607,7 @@ Public Class clsCom
         ' Once the threads stop, ServeOrders serves no more orders, so the interrupt thread stops waiting.
         Do While Not order.orderServed And Not bolStopThreads
             Thread.Sleep(5)
-            Application.DoEvents()
+            DoEvents()
         Loop
         If Not order.arrReply Is Nothing Then
             Return (order.arrReply)
@@ -635,7 +635,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -660,7 +660,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -688,7 +688,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -730,7 +730,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -765,7 +765,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -804,7 +804,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(10)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -835,7 +835,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -872,7 +872,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -906,7 +906,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -939,7 +939,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -976,7 +976,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -1003,7 +1003,7 @@ Public Class clsCom
             Do While Not localOrder.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -1037,7 +1037,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -1067,7 +1067,7 @@ Public Class clsCom
             Do While Not order.orderServed
                 Thread.Sleep(5)
                 Try
-                    Application.DoEvents()
+                    DoEvents()
                 Catch ex As Exception
 
                 End Try
@@ -1110,7 +1110,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 Return True
@@ -1141,7 +1141,7 @@ Public Class clsCom
 
         Do While Not order.orderServed
             Thread.Sleep(5)
-            Application.DoEvents()
+            DoEvents()
         Loop
         If Not order.arrReply Is Nothing Then
             If order.arrReply(0) = &HE5 Then Return True
@@ -1167,7 +1167,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -1198,7 +1198,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return order.arrReply
         End If
@@ -1225,7 +1225,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return order.arrReply
         End If
@@ -1263,7 +1263,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) = &HE5 Then
@@ -1302,7 +1302,7 @@ Public Class clsCom
                 If waitForResponse Then
                     Do While Not order.orderServed
                         Thread.Sleep(5)
-                        Application.DoEvents()
+                        DoEvents()
                     Loop
                     If Not order.arrReply Is Nothing Then
                         If order.arrReply(0) = &HE5 Then
@@ -1343,7 +1343,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) = &HE5 Then
@@ -1423,7 +1423,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -1446,7 +1446,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -1471,7 +1471,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) = &HE5 Then
@@ -1503,7 +1503,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) = &HE5 Then
@@ -1538,7 +1538,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) = &HE5 Then
@@ -1570,7 +1570,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             Return (order.arrReply)
         End If
@@ -1683,7 +1683,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -1727,7 +1727,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -1778,7 +1778,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -1830,7 +1830,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -1887,7 +1887,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -1947,7 +1947,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2019,7 +2019,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2087,7 +2087,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2137,7 +2137,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2179,7 +2179,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2236,7 +2236,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2295,7 +2295,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2349,7 +2349,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2399,7 +2399,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2446,7 +2446,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2499,7 +2499,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2559,7 +2559,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2619,7 +2619,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then
@@ -2679,7 +2679,7 @@ Public Class clsCom
         If waitForResponse Then
             Do While Not order.orderServed
                 Thread.Sleep(5)
-                Application.DoEvents()
+                DoEvents()
             Loop
             If Not order.arrReply Is Nothing Then
                 If order.arrReply(0) <> &H3A Then

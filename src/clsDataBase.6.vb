@@ -453,7 +453,7 @@ Partial Class clsDataBase
 
                                 ' Execute Query - wait for the end
                                 Do
-                                    Application.DoEvents()
+                                    DoEvents()
 
                                     ' watek nowa baza jest krotka nie ma czasu na refresh okienka percent, thread result
                                     If bolNewDataBase Then : Threading.Thread.Sleep(100)

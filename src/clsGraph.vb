@@ -588,7 +588,7 @@ Public Class clsGraph
     ' This is long-press detection, about 0.5 s. DoEvents lets mouse_Up run and set up; a release
     ' in that time is a tap, which the Click handler deals with.
     For i As Integer = 0 To 100
-      Application.DoEvents()
+      DoEvents()
       Threading.Thread.Sleep(5)
       If up Then Return
     Next

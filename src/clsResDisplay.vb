@@ -468,7 +468,7 @@ Public Class clsResDisplay
         ' 101 passes of about 5 ms each make a long press of roughly half a second. DoEvents lets
         ' MouseUp set up, which turns the press into a plain tap.
         For i As Integer = 0 To 5 * 20
-            Application.DoEvents()
+            DoEvents()
             Thread.Sleep(5)
             If up Then Exit Sub
         Next

@@ -270,14 +270,14 @@ Public Class frmCalibrationFlow
         bolAutoReg = True
         For i As Integer = 1 To 10
             System.Threading.Thread.Sleep(50)
-            Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next
 
         Do While bolAutoReg
             pumpValue(False)
             System.Threading.Thread.Sleep(50)
-            Application.DoEvents()
+            DoEvents()
         Loop
 
     End Sub
@@ -293,13 +293,13 @@ Public Class frmCalibrationFlow
         bolAutoReg = True
         For i As Integer = 1 To 10
             System.Threading.Thread.Sleep(50)
-            Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next
         Do While bolAutoReg
             pumpValue(True)
             System.Threading.Thread.Sleep(50)
-            Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
     Private Sub btnMinus_Pomp_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMinus_Pump.Click

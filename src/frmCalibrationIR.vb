@@ -398,7 +398,7 @@ Public Class frmCalibrationIR
 
                     pCom.SavePageEE(intModule, 20 + I_, CByte(intValue Mod 256), CByte((intValue >> 8) And &HFF), CByte((intValue >> 16) And &HFF), 0, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                     pCom.SavePageEE(intModule, 40 + I_, CByte(intSignal Mod 256), CByte((intSignal >> 8) And &HFF), CByte((intSignal >> 16) And &HFF), 0, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
-                    Application.DoEvents()
+                    DoEvents()
 
                 Next
                 lblInfo.Text = textPart(arrLang("frmCalibPdif_014"), lblInfo.Font, 382)

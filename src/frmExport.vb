@@ -147,13 +147,13 @@ Public Class frmExport
 
         Try
             Me.bolProcedureExport = True
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
 
             If Not bolPenDrive Then
                 ' Podłożenie dysku nie zostało zarejestrowane 
                 Exit Sub
             End If
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
 
             If Me.bolExitExport Then
                 Exit Sub
@@ -177,7 +177,7 @@ Public Class frmExport
                         ProgressBar1.Maximum = ProgressBar1.Value + i + 1
 
                         ProgressBar1.Value += 1
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
@@ -564,7 +564,7 @@ Public Class frmExport
                                 bw.Write(CByte(0))
                             Next i
 
-                            System.Windows.Forms.Application.DoEvents()
+                            DoEvents()
                             If Me.bolExitExport Then
                                 Exit Sub
                             End If
@@ -579,13 +579,13 @@ Public Class frmExport
                         ms.Close()
                         ms = Nothing
 
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
                         ProgressBar1.Maximum += 2
                         ProgressBar1.Value += 1
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
@@ -596,14 +596,14 @@ Public Class frmExport
                         File.Copy(TempFile, strActiveUSB & "mPhoton\results\" & FileName, True)
                         For i = 1 To 20
                             System.Threading.Thread.Sleep(50)
-                            System.Windows.Forms.Application.DoEvents()
+                            DoEvents()
                         Next
 
                         System.IO.File.Delete(TempFile)
                     Else
                         ' A session without result rows gets no file; the two-second pause is all
                         ' that happens for it.
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         System.Threading.Thread.Sleep(2000)
 
                     End If
@@ -708,13 +708,13 @@ Public Class frmExport
 
         Try
             Me.bolProcedureExport = True
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
 
             If Not bolPenDrive Then
                 ' Podłożenie dysku nie zostało zarejestrowane 
                 Exit Sub
             End If
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
 
             If Me.bolExitExport Then
                 Exit Sub
@@ -767,7 +767,7 @@ Public Class frmExport
                         ' ends the loop at exactly 18 of 18.
                         ProgressBar1.Maximum = ProgressBar1.Value + MeasureresultsNr + 2
                         ProgressBar1.Value += 1
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
@@ -824,7 +824,7 @@ Public Class frmExport
                         strValue &= """" & arrLang("frmExport_009") & """" & strTxtDelimiter
 
                         Do While drResults.Read
-                            System.Windows.Forms.Application.DoEvents()
+                            DoEvents()
                             If Me.bolExitExport Then
                                 Exit Sub
                             End If
@@ -843,7 +843,7 @@ Public Class frmExport
                                 CurrentAnaInResults.Read()
                             End If
                             For intZakress = 0 To Me.arrExportMeasureBlocks.Length - 1
-                                System.Windows.Forms.Application.DoEvents()
+                                DoEvents()
                                 If Me.bolExitExport Then
                                     Exit Sub
                                 End If
@@ -950,7 +950,7 @@ Public Class frmExport
                                 strExportBuffer &= """" & drResults(3) & """" & strTxtDelimiter
 
                                 For intZakress = 0 To MeasureStart.Length - 1
-                                    System.Windows.Forms.Application.DoEvents()
+                                    DoEvents()
                                     If Me.bolExitExport Then
                                         Exit Sub
                                     End If
@@ -1029,13 +1029,13 @@ Public Class frmExport
                         ' Closed before the copy so the buffered text reaches the temp file.
                         SWRITE.Close()
                         SWRITE = Nothing
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
                         ProgressBar1.Maximum += 2
                         ProgressBar1.Value += 1
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         If Me.bolExitExport Then
                             Exit Sub
                         End If
@@ -1045,12 +1045,12 @@ Public Class frmExport
 
                         For j = 1 To 20
                             System.Threading.Thread.Sleep(50)
-                            System.Windows.Forms.Application.DoEvents()
+                            DoEvents()
                         Next
 
                         System.IO.File.Delete(TempFile)
                     Else
-                        System.Windows.Forms.Application.DoEvents()
+                        DoEvents()
                         System.Threading.Thread.Sleep(2000)
                     End If
                 End If

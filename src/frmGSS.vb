@@ -354,13 +354,13 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
         Do While bolAutoReg = True
             PumpValue(False)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -371,13 +371,13 @@ Public Class frmGSS
         bolAutoReg = False
         For i = 1 To 10
             System.Threading.Thread.Sleep(500)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
         Do While bolAutoReg = True
             Pump2Value(False)
             System.Threading.Thread.Sleep(500)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -395,14 +395,14 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             Call PumpValue(True)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -413,14 +413,14 @@ Public Class frmGSS
         bolAutoReg = False
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             Call Pump2Value(True)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -506,14 +506,14 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             DryerTempValue(False)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -527,14 +527,14 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             DryerTempValue(True)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -578,14 +578,14 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             HoseTempValue(False)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 
@@ -599,14 +599,14 @@ Public Class frmGSS
         bolAutoReg = True
         For i = 1 To 10
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next i
 
         Do While bolAutoReg = True
             HoseTempValue(True)
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
 

@@ -361,7 +361,7 @@ Partial Public Class frmMain
                     End With
 
                     For i As Integer = 1 To 5
-                        Application.DoEvents()
+                        DoEvents()
                         Thread.Sleep(60)
                     Next
 
@@ -464,7 +464,7 @@ Partial Public Class frmMain
                             pCom.bolStopThreads = True
                             pCom.ClosePort()
                             For i As Integer = 1 To 15
-                                Application.DoEvents()
+                                DoEvents()
                                 Thread.Sleep(100)
                             Next
                         Else
@@ -541,7 +541,7 @@ Partial Public Class frmMain
             ' while the progress window runs.
             BeginInvoke(New Dlg_NoArgs(AddressOf prgrsOBJ.ShowProgress))
             Do
-                Application.DoEvents()
+                DoEvents()
                 Thread.Sleep(100)
             Loop Until bolCRCUpdatePending = False
             ' Progress is shown only for the first update; later ones run without a window.

@@ -96,14 +96,14 @@ Public Class frmPreview
 
         For i As Integer = 1 To 10 Step 1
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next
 
         Do While bolAutoReg = True
             zoomOut()
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
     Private Sub zoomOut_click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -119,14 +119,14 @@ Public Class frmPreview
 
         For i As Integer = 1 To 10 Step 1
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
             If bolAutoReg = False Then Exit Sub
         Next
 
         Do While bolAutoReg = True
             zoomIn()
             System.Threading.Thread.Sleep(50)
-            System.Windows.Forms.Application.DoEvents()
+            DoEvents()
         Loop
     End Sub
     Private Sub zoomIn_click(ByVal sender As Object, ByVal e As System.EventArgs)

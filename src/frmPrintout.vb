@@ -464,7 +464,7 @@ Public Class frmPrintout
 		Me.BeginInvoke(New Dlg_NoArgs(AddressOf po.ShowProgress))
 
 		While bolPrinting
-			System.Windows.Forms.Application.DoEvents()
+			DoEvents()
 			Threading.Thread.Sleep(100)
 		End While
 
@@ -499,7 +499,7 @@ Public Class frmPrintout
 	End Sub
 
 	Private Sub Print_th()
-		System.Windows.Forms.Application.DoEvents()
+		DoEvents()
 		bolPrintSuccessed = prnSource.Print
 		bolPrinting = False
 	End Sub

@@ -1115,7 +1115,7 @@ Public Class mMenu
     End Sub
 
     Public Sub NextLevel(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Application.DoEvents()
+        DoEvents()
         LoadLevel(sender)
     End Sub
 
@@ -1314,7 +1314,7 @@ Public Class mMenu
             While bolCopying
                 ' The loop pumps messages every 100 ms so the screen stays live until
                 ' CopyCurrentDB_th clears bolCopying.
-                Application.DoEvents()
+                DoEvents()
                 System.Threading.Thread.Sleep(100)
             End While
             If bolSuccess Then
@@ -1609,7 +1609,7 @@ Public Class mMenu
         Dim frmPDiffCal As frmCalibrationPDif
         frmPDiffCal = New frmCalibrationPDif
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '
@@ -1627,7 +1627,7 @@ Public Class mMenu
         Dim frmCal As frmCalibrationFlow
         frmCal = New frmCalibrationFlow
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '
@@ -1645,7 +1645,7 @@ Public Class mMenu
         Dim frmStat As frmStatus
         frmStat = New frmStatus
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '
@@ -1663,7 +1663,7 @@ Public Class mMenu
         Dim frmElChCal As frmCalibrationElchem
         frmElChCal = New frmCalibrationElchem
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '
@@ -1681,7 +1681,7 @@ Public Class mMenu
         Dim ClickedBar As mMenuBar
         Dim frmIRCal As frmCalibrationIR
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '
@@ -1696,12 +1696,12 @@ Public Class mMenu
 
 #Region " AnaOut form show "
     Private Sub ShowAnaOutsFormI(ByVal sender As Object, ByVal e As EventArgs)
-        Call Application.DoEvents()
+        Call DoEvents()
         frmAnaOuts.ShowForm(40, frmAnaOuts.ANAOUT_TYPE.Current)
     End Sub
 
     Private Sub ShowAnaOutsFormU(ByVal sender As Object, ByVal e As EventArgs)
-        Call Application.DoEvents()
+        Call DoEvents()
         frmAnaOuts.ShowForm(40, frmAnaOuts.ANAOUT_TYPE.Voltage)
     End Sub
 
@@ -1711,7 +1711,7 @@ Public Class mMenu
     Private Sub ShowAnaInList(ByVal sender As Object, ByVal e As EventArgs)
         Dim frmAnaIn As frmAnaInList
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         frmAnaIn = New frmAnaInList()
         frmAnaIn.ShowDialog()
         frmAnaIn.Dispose()
@@ -1723,7 +1723,7 @@ Public Class mMenu
     Private Sub ShowDigitIO(ByVal sender As Object, ByVal e As EventArgs)
         Dim frmDiIo As frmDigitIO
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         frmDiIo = New frmDigitIO()
         frmDiIo.ShowDialog()
         frmDiIo.Dispose()
@@ -1737,7 +1737,7 @@ Public Class mMenu
         Dim frmDryer As frmGSS
         frmDryer = New frmGSS
         '
-        Call Application.DoEvents()
+        Call DoEvents()
         ClickedBar = CType(sender, mMenuBar)
         Call DeselectLastBar(ClickedBar.Number)
         '

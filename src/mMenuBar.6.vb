@@ -55,7 +55,7 @@ Partial Public Class mMenuBar
             ' Pumps messages every 100 ms with no timeout; the loop ends only when
             ' CopyFileNoParams reaches its Finally.
             Do
-                Application.DoEvents()
+                DoEvents()
                 Thread.Sleep(100)
             Loop Until bolCopyFileFinished
 

@@ -44,7 +44,7 @@ Partial Public Module modMain
             ' The bar moves one step every 200 ms while the messages of this thread are pumped.
             Do Until bolStop OrElse (thWork IsNot Nothing AndAlso Not thWork.IsAlive)
                 frmProgress.IncrementProgress()
-                Application.DoEvents()
+                DoEvents()
                 Thread.Sleep(200)
             Loop
             frmProgress.Close()
@@ -133,6 +133,15 @@ Partial Public Module modMain
             Return New Bitmap(bmpFile)
         End Using
     End Function
+
+    ''' <summary>
+    ''' Application.DoEvents on a thread that runs a message loop. On the panel a worker thread's
+    ''' DoEvents pumped its own empty queue; Mono's pumps the one X connection of every window,
+    ''' racing the form's thread (its invalid areas changed under it end the program).
+    ''' </summary>
+    Public Sub DoEvents()
+        If Application.MessageLoop Then Application.DoEvents()
+    End Sub
 #End Region
 
 #Region "Message boxes"
