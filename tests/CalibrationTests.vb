@@ -125,6 +125,9 @@ Public Class CalibrationTests
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 05 00 00 80") AndAlso p.Log.Contains("CS3 > 0A 02 00 00 00"))
                 ' The zero signal of channel 0 (310 = 3.10 %) is kept by the sensor.
                 Assert.Equal(New Byte() {&H36, 1, &H80}, CType(MainForm.Invoke(New Func(Of Object)(Function() pCom.ReadMemory_EE(2, 256 + 9, clsCom.Sensor_MemType.EEPROM))), Byte()).Skip(3).Take(3).ToArray())
+                ' Closed with its button, which stops its reading timer.
+                TapOn(frm, "btnClose")
+                WaitFor(Function() Not frm.Visible)
             Finally
                 CloseAll()
             End Try
