@@ -494,7 +494,9 @@ Partial Public Class frmMain
             End If
             Thread.Sleep(125)
         End While
-        Application.Exit()
+        ' Mono's Application.Exit disposes the forms on the calling thread, under a paint of the
+        ' form's thread, so it runs there while the form stands.
+        If IsHandleCreated Then Invoke(New Dlg_NoArgs(AddressOf Application.Exit)) Else Application.Exit()
     End Sub
 
     Private Sub ConfirmShutingDown(ByVal state As Object)
