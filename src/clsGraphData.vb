@@ -598,6 +598,8 @@ Public Class clsGraphData
             If Not Stretch Then x = width_ - 1 - CInt((values.Length - 1 - i) * sngStep)
             points.Add(New Point(x, CInt(graphHeight_ - (values(i) - scaleMin_(j)) * valperpx_(j))))
         Next
+        ' A line needs two points (Mono's DrawLines throws on fewer).
+        If points.Count < 2 Then Return Nothing
         Return points.ToArray()
     End Function
 End Class
