@@ -101,7 +101,7 @@ Public Class SessionTests
             OnProgram(Sub() clsGraph.loadSession(SID))
             WaitFor(Function() bolArchiveSession)
             Assert.Equal(2090, pBuffers_tmp.getSessionAVR(0))
-            WaitFor(Function() disp11.Controls.OfType(Of clsLabel2)().Any(Function(l) l.Text = "21"))
+            WaitFor(Function() disp11.Controls.OfType(Of clsLabel2)().Any(Function(l) l.Text = "20.90"))
             WaitFor(Function() mGraph.graph_.LinesPoints(0) IsNot Nothing)
 
             MainForm.Invoke(New MethodInvoker(Sub() Tap(NaviBar.BtnTable(LeftBtn.ExitOffline))))
