@@ -115,6 +115,7 @@ Public Module TestDevice
             Environment.CurrentDirectory = Dir
             GlobalVariables.MainForm = Nothing
             GlobalVariables.OperatorSelect = Nothing
+            GlobalVariables.ContinousPhase = Nothing ' as a new process has it, before the continuous mode's warm-up
             thProgram = New Thread(AddressOf frmMain.Main)
             thProgram.Start()
             WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible AndAlso GlobalVariables.OperatorSelect.IsHandleCreated)
