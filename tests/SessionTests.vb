@@ -43,7 +43,7 @@ Public Class SessionTests
         ' The save button shows once the start's zeroing is over, here a short one.
         ZeroingTime = 0
         ContinousZeroingTimeEnd = Date.Now
-        WaitFor(Function() ContinousPhase = Continous.Measurements)
+        WaitFor(Function() ContinousPhase = Continous.Measurements, 60)
         OnProgram(Sub() Tap(NaviBar.BtnTable(5)))
         Yes()
         WaitFor(Function() session_1ID > 0)

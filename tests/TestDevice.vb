@@ -115,7 +115,9 @@ Public Module TestDevice
             Environment.CurrentDirectory = Dir
             GlobalVariables.MainForm = Nothing
             GlobalVariables.OperatorSelect = Nothing
-            GlobalVariables.ContinousPhase = Nothing ' as a new process has it, before the continuous mode's warm-up
+            ' The work mode as a new process has it: the first job pass starts the continuous mode.
+            GlobalVariables.WorkMode = Nothing
+            GlobalVariables.ContinousPhase = Nothing
             thProgram = New Thread(AddressOf frmMain.Main)
             thProgram.Start()
             WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible AndAlso GlobalVariables.OperatorSelect.IsHandleCreated)
