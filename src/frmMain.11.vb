@@ -121,9 +121,11 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Jobs 1 and 9: the clock's blink and the status bar, on the form's thread.
+    ''' Jobs 1 and 9: the clock's blink and the status bar, on the form's thread (none once the
+    ''' shutdown has closed the form; a job queued before it may still come).
     ''' </summary>
     Private Sub refreshClock(ByVal state As Object)
+        If Not MainForm.IsHandleCreated Then Exit Sub
         MainForm.Invoke(New Dlg_NoArgs(Sub()
                                            Clock.RefreshTime()
                                            StatusBar.RefreshStatusBar()
@@ -131,9 +133,10 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Jobs 6 and 14: one step of the work mode's phases, on the form's thread.
+    ''' Jobs 6 and 14: one step of the work mode's phases, on the form's thread (none once it is closed).
     ''' </summary>
     Private Sub refreshMeasurements(ByVal state As Object)
+        If Not MainForm.IsHandleCreated Then Exit Sub
         MainForm.Invoke(New Dlg_NoArgs(AddressOf DoMeasurments))
     End Sub
 
