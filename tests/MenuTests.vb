@@ -153,9 +153,7 @@ Public Class MenuTests
     <Fact>
     Public Sub ACyclicModeStartedFromLevel5RunsItsPhases()
         ' The zeroing after the warm-up is brought to its end; the start buttons wait for it.
-        WaitFor(Function() ContinousPhase = Constans.Continous.Zeroing, 60)
-        ContinousZeroingTimeEnd = Date.Now
-        WaitFor(Function() ContinousPhase = Constans.Continous.Measurements)
+        Measuring()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.ModesMode)
                      Tap(Bar(43))

@@ -53,6 +53,7 @@ Public Class ModuleTests
         ' set to 0-5 V.
         Using p As RunningProgram = Started("board ANO", "sensor 1 0 O2_ELCH Procent 2 20.90")
             Try
+                Measuring() ' outputs follow their gases outside the zeroing
                 WaitFor(Function() p.Log.Contains("CS2 > 0A 08 00 10 27 00 00"))
                 Dim frm As frmAnaOuts = Open(Of frmAnaOuts)(Sub() frmAnaOuts.ShowForm(40, frmAnaOuts.ANAOUT_TYPE.Voltage))
                 TapOn(frm, "btnRange2")

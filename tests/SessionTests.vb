@@ -40,10 +40,8 @@ Public Class SessionTests
 
     ''' <summary>A session recorded with the save button of the main screen, over intResults rows.</summary>
     Friend Shared Function RecordSession(ByVal intResults As Integer) As Integer
-        ' The save button shows once the start's zeroing is over, here a short one.
-        ZeroingTime = 0
-        ContinousZeroingTimeEnd = Date.Now
-        WaitFor(Function() ContinousPhase = Continous.Measurements, 60)
+        ' The save button shows once the start's zeroing is over.
+        Measuring()
         OnProgram(Sub() Tap(NaviBar.BtnTable(5)))
         Yes()
         WaitFor(Function() session_1ID > 0)

@@ -88,6 +88,13 @@ Public Module TestDevice
         tim.Start()
     End Sub
 
+    ''' <summary>The continuous mode's zeroing after the warm-up brought to its end: it measures.</summary>
+    Public Sub Measuring()
+        GlobalVariables.ZeroingTime = 0
+        GlobalVariables.ContinousZeroingTimeEnd = Date.Now
+        WaitFor(Function() GlobalVariables.ContinousPhase = Constans.Continous.Measurements, 60)
+    End Sub
+
     ''' <summary>
     ''' The program as Sub Main runs it, on a thread of its own, in a disk with the shared database,
     ''' with the registry keys the panel had, COM2 a pty pair in the disk's folder (the working
@@ -127,7 +134,10 @@ Public Module TestDevice
                     Tap(GlobalVariables.OperatorSelect.Controls("btnClose"))
                 End Sub))
             WaitFor(Function() GlobalVariables.ActiveUserID > 0 AndAlso GlobalVariables.bolTimerEnabled)
+            ' The first job pass has started the continuous mode (and logged the start).
+            WaitFor(Function() GlobalVariables.WorkMode <> Constans.Work_Mode.Idle)
         End Sub
+
 
         ''' <summary>What the analyser stand-in logged so far.</summary>
         Public ReadOnly Property Log As String
