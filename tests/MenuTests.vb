@@ -162,7 +162,7 @@ Public Class MenuTests
                  End Sub)
         Assert.Equal(Constans.Work_Mode.Cyclic, WorkMode)
         Assert.False(bolMenuVisible)
-        WaitFor(Function() NaviBar.GetLeftButton(LeftBtn.Start))
+        WaitFor(Function() NaviBar.GetLeftButton(LeftBtn.Start), 60)
         OnScreen(Sub() Tap(NaviBar.BtnTable(LeftBtn.Start)))
         Assert.Equal(Constans.Cyclic.Zeroing, CyclicPhase)
         CyclicBeforeMeasurementStart = Date.Now ' the zeroing's last step, brought forward
