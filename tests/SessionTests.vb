@@ -19,7 +19,7 @@ Public Class SessionTests
     Friend Shared Function OnForm(Of T As Form)(ByVal act As Action(Of T)) As T
         Dim frm As T = Nothing
         WaitFor(Function()
-                    frm = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso Not handled.Contains(f))
+                    frm = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.IsHandleCreated AndAlso Not handled.Contains(f))
                     Return frm IsNot Nothing
                 End Function)
         ' As a finger would, only once the window's modal loop runs.

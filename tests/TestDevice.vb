@@ -62,11 +62,20 @@ Public Module TestDevice
     ''' <summary>Waits up to intSeconds for condition, then asserts it.</summary>
     Public Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal intSeconds As Integer = 20)
         Dim dtEnd As DateTime = DateTime.Now.AddSeconds(intSeconds)
-        While Not condition() AndAlso DateTime.Now < dtEnd
+        While Not Holds(condition) AndAlso DateTime.Now < dtEnd
             Thread.Sleep(20)
         End While
         Assert.True(condition())
     End Sub
+
+    ''' <summary>The condition; not yet while the program's thread changes the forms it looks through.</summary>
+    Private Function Holds(ByVal condition As Func(Of Boolean)) As Boolean
+        Try
+            Return condition()
+        Catch ex As InvalidOperationException
+            Return False
+        End Try
+    End Function
 
     ''' <summary>A tap: MouseDown, MouseUp and Click, as the control would get them.</summary>
     Public Sub Tap(ByVal ctl As Control)
