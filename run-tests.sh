@@ -1,8 +1,14 @@
 #!/bin/bash
 # Builds the stand-ins, the program and the tests, then runs the test suite under Mono with Xvfb
-# (the native stand-in preloaded, so COM2 can be a pty).
+# (the native stand-in preloaded, so COM2 can be a pty): one process a test class, so that each
+# class starts the program as a new process does; the database the first one makes is shared.
 set -e
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q
-export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d)
-xvfb-run -a -s "-screen 0 800x600x24" env LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow "$@"
+export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d) TESTS_DATABASE=$(mktemp -d)/
+xvfb-run -a -s "-screen 0 800x600x24" bash -c '
+status=0
+for class in $(ls tests/*Tests.vb | xargs -n1 basename | sed "s/\.vb$//"); do
+    LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow -class "mPhoton_S.Tests.$class" "$@" || status=1
+done
+exit $status' run-tests "$@"

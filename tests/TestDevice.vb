@@ -31,11 +31,18 @@ Public Module TestDevice
     End Function
 
     Public Function NewDiskWithDatabase() As String
+        ' Made once a run: run-tests.sh names a folder (TESTS_DATABASE) that its test processes share.
+        Dim strShared As String = Environment.GetEnvironmentVariable("TESTS_DATABASE")
+        If strDatabasePath Is Nothing AndAlso strShared <> "" AndAlso File.Exists(strShared & Constans.strDBmirror_File) Then strDatabasePath = strShared
         If strDatabasePath Is Nothing Then
             NewDisk()
             NoDialog(AddressOf frmMain.StartBase)
             clsDataBase.Dispose()
             strDatabasePath = Constans.strDB_Path
+            If strShared <> "" Then
+                File.Copy(strDatabasePath & Constans.strDB_File, strShared & Constans.strDB_File)
+                File.Copy(strDatabasePath & Constans.strDBmirror_File, strShared & Constans.strDBmirror_File)
+            End If
         End If
         Dim root As String = NewDisk()
         Directory.CreateDirectory(Constans.strDB_Path)
