@@ -6,7 +6,7 @@ set -e
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q
 export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d) TESTS_DATABASE=$(mktemp -d)/
-xvfb-run -a -s "-screen 0 800x600x24" bash -c '
+xvfb-run -a -s "-screen 0 800x600x24 -noreset" bash -c '
 status=0
 for class in $(ls tests/*Tests.vb | xargs -n1 basename | sed "s/\.vb$//"); do
     LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow -class "mPhoton_S.Tests.$class" "$@" || status=1

@@ -107,13 +107,14 @@ Public Class MenuTests
     End Sub
 
     <Fact>
-    Public Sub TheCO2UnitChosenOnLevel25IsStoredAndShown()
+    Public Sub TheCO2UnitChosenOnLevel25IsStoredAndShownAfterARestart()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.ParametersTmp01)
                      Tap(Bar(23))
                      TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = 98), 0) ' ppm
                  End Sub)
         Assert.Equal(0, Setting("SET_BLOCK98_UNIT"))
+        program.Restart()
         Assert.Equal(CInt(Constans.UnitSS.ppm), pMeasureBlocks(98).displayUnit.PhotonCode)
     End Sub
 

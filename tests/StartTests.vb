@@ -25,4 +25,16 @@ Public Class StartTests
             WaitFor(Function() p.Log.Contains("CS3 > 08") AndAlso Clock.Text <> "")
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WithNothingAnsweringOnCOM2TheCPUErrorIsShownAndTheProgramGoesOn()
+        Using p As New RunningProgram("sensor 1 0 O2_ELCH Procent 2 4.00")
+            p.StopAnalyser()
+            WaitFor(Function() OtherErrors(Constans.Error_.CPUError) AndAlso MainForm.FindHiError() = Colors_Scheme.RESULTS_ERROR, 60)
+            Assert.Null(Modules(0))
+            Dim strTime As String = Clock.Text
+            WaitFor(Function() Clock.Text <> strTime)
+            Assert.True(MainForm.Visible)
+        End Using
+    End Sub
 End Class

@@ -125,11 +125,31 @@ Public Module TestDevice
         Public ReadOnly Dir As String
         Private ReadOnly strOldDir As String = Environment.CurrentDirectory
         Private ReadOnly processes As New List(Of Process)
-        Private ReadOnly thProgram As Thread
+        Private thProgram As Thread
 
         Public Sub New(ByVal ParamArray inputLines As String())
             Dir = NewDiskWithDatabase()
             File.WriteAllLines(Dir & "input.txt", inputLines)
+            Launch()
+        End Sub
+
+        ''' <summary>The program closed and started again on the same disk, as after switching the device off and on.</summary>
+        Public Sub Restart()
+            Dispose()
+            Launch()
+        End Sub
+
+        ''' <summary>The analyser stand-in ended: nothing answers on COM2 any more.</summary>
+        Public Sub StopAnalyser()
+            processes(1).Kill()
+            processes(1).WaitForExit()
+        End Sub
+
+        Private Sub Launch()
+            processes.Clear()
+            For Each strFile As String In {"COM2", "COM2.analyser", "orders.log"}
+                File.Delete(Dir & strFile)
+            Next
             Start("socat", "pty,raw,echo=0,link=COM2 pty,raw,echo=0,link=COM2.analyser")
             WaitFor(Function() File.Exists(Dir & "COM2.analyser"))
             Start("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Analyser.exe") & " COM2.analyser input.txt orders.log")
@@ -176,7 +196,7 @@ Public Module TestDevice
             WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
             If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then GlobalVariables.MainForm.Invoke(New MethodInvoker(AddressOf GlobalVariables.MainForm.Close))
             thProgram.Join(10000)
-            ' The servers, as the job loop's shutdown stops them.
+            ' The servers, the database and the skin, as the job loop's shutdown closes them.
             If GlobalVariables.Serwerek IsNot Nothing Then GlobalVariables.Serwerek.stopThreade()
             If GlobalVariables.SerwerUDP IsNot Nothing Then GlobalVariables.SerwerUDP.stopThreade()
             If GlobalVariables.SerwMODBUS IsNot Nothing Then GlobalVariables.SerwMODBUS.stopThreade()
@@ -185,6 +205,7 @@ Public Module TestDevice
                 GlobalVariables.pCom.ClosePort()
             End If
             clsDataBase.Dispose()
+            clsResources.Dispose()
             Environment.CurrentDirectory = strOldDir
             For Each p As Process In Enumerable.Reverse(processes) ' the analyser before its pty, which it leaves when the pty goes
                 If Not p.HasExited Then p.Kill()
