@@ -243,4 +243,42 @@ Public Class CalibrationTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TheModulesFlashBackupIsReadAgainAfterAZeroing()
+        Using p As New RunningProgram("warmup 0", "module 2 0x10 1 5", IR)
+            Try
+                Measuring()
+                Dim strBackup As String = Constans.strData_Flash_Path & "flash_" & Modules(2).SerialNo & "_" & Modules(2).Name & ".br"
+                WaitFor(Function() File.Exists(strBackup) AndAlso arrCRCToUpdate(2) = 0, 120)
+                Assert.Equal(4096, File.ReadAllBytes(strBackup).Length)
+            Finally
+                CloseAll()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DemoModeSavedOnTheServiceLevelShowsSimulatedValuesWithoutTheAnalyser()
+        Using p As New RunningProgram(MenuScreens.Analyser)
+            Measuring()
+            ' Behind the service password, as after it was given.
+            bolLevel2Pswd = True
+            bolLevel1Pswd = False
+            OnScreen(Sub()
+                         OpenMenu(72)
+                         Tap(Bar(86))
+                         Tap(MainMenu.NavigationBar.BtnTable(2))
+                     End Sub)
+            Assert.Equal(1, Setting("SET_DEMO_MODE"))
+            p.StopAnalyser()
+            ' The simulated CO2, a new value each pass (O2 comes from the heated probe's module then).
+            Dim intValue As Integer = 0
+            WaitFor(Function() pBuffers.getLastValue(BLOCK_NUMBER.CO2_Photon) > 0)
+            intValue = pBuffers.getLastValue(BLOCK_NUMBER.CO2_Photon)
+            WaitFor(Function() pBuffers.getLastValue(BLOCK_NUMBER.CO2_Photon) <> intValue)
+            Assert.True(TestMode)
+            Assert.False(OtherErrors(Constans.Error_.CPUError))
+        End Using
+    End Sub
 End Class

@@ -44,6 +44,144 @@ Public Class RecordTests
                         End Sub)
     End Sub
 
+    ''' <summary>In the form f: the field tapped and text typed on the keyboard K it opens.</summary>
+    Private Shared Sub TypeIn(Of K As Form)(ByVal f As Form, ByVal field As String, ByVal text As String)
+        WhenShown(Of K)(Sub(kbd) TypeOn(kbd, text))
+        Tap(f.Controls.Find(field, True)(0))
+    End Sub
+
+    ''' <summary>In the form f: the address field tapped, and city, street and phone typed in the address form.</summary>
+    Private Shared Sub TypeAddress(ByVal f As Form, ByVal field As String)
+        WhenShown(Of frmAddress)(Sub(a)
+                                     TypeIn(Of frmKeybord)(a, "arrLabelParameters 1", "oslo")
+                                     TypeIn(Of frmKeybord)(a, "arrLabelParameters 3", "main")
+                                     TypeIn(Of frmKeybord)(a, "arrLabelParameters 5", "123")
+                                     Tap(a.Controls("btnClose"))
+                                 End Sub)
+        Tap(f.Controls.Find(field, True)(0))
+    End Sub
+
+    ''' <summary>In the select form T opened by the field of form f: the row that starts with text chosen.</summary>
+    Private Shared Sub ChooseIn(Of T As Form)(ByVal f As Form, ByVal field As String, ByVal text As String)
+        Choose(Of T)(text)
+        Tap(f.Controls.Find(field, True)(0))
+    End Sub
+
+    ''' <summary>The editor T filled by fill, saved and closed, as the add bar of the level shown opens it.</summary>
+    Private Shared Sub AddOnLevel(Of T As Form)(ByVal fill As Action(Of T))
+        WhenShown(Of T)(Sub(f)
+                            fill(f)
+                            Tap(f.Controls("btnSave"))
+                            Tap(f.Controls("btnClose"))
+                        End Sub)
+        Tap(MainMenu.Controls.OfType(Of mMenuBar)().OrderBy(Function(b) b.Number).Last())
+    End Sub
+
+    ''' <summary>A person added on the level shown: last and first name typed, and an address.</summary>
+    Private Shared Sub AddPerson(ByVal strLast As String, ByVal strFirst As String)
+        AddOnLevel(Of frmUserParameters)(Sub(f)
+                                             TypeIn(Of frmKeybord)(f, "arrLabelValue 0", strLast)
+                                             TypeIn(Of frmKeybord)(f, "arrLabelValue 1", strFirst)
+                                             TypeAddress(f, "arrLabelValue 2")
+                                         End Sub)
+    End Sub
+
+    ''' <summary>The bar's extra button Delete tapped and the question answered Yes.</summary>
+    Private Shared Sub Delete(ByVal bar As mMenuBar)
+        Answer(90)
+        Tap(bar)
+        Tap(bar.AdditionalControls.First(Function(b) b IsNot Nothing AndAlso b.Code = 1))
+    End Sub
+
+    ''' <summary>The bar named text deleted: it leaves the level.</summary>
+    Private Shared Sub DeleteNamed(ByVal text As String)
+        Delete(BarNamed(text))
+        Assert.Null(BarNamed(text))
+    End Sub
+
+    <Fact>
+    Public Sub AnOperatorIsAddedAndDeletedOnItsLevel()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(39))
+                     AddPerson("lee", "ann")
+                     Assert.NotNull(BarNamed("ann lee"))
+                     DeleteNamed("ann lee")
+                 End Sub)
+        Assert.Equal(CInt(Constans.UserType.User), CInt(mGetField(TableName.Person, "P_TYPE", "P_LAST_NAME = 'lee'")))
+        Assert.Equal(0, CInt(mGetField(TableName.Person, "P_ACTIVE", "P_LAST_NAME = 'lee'")))
+    End Sub
+
+    <Fact>
+    Public Sub ACustomerIsAddedAndEditedOnItsLevel()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(37))
+                     AddPerson("roe", "joe")
+                     EditField(Of frmUserParameters, frmKeybord)("arrLabelValue 0", "s")
+                     TapExtra(BarNamed("joe roe"), 0)
+                     Assert.NotNull(BarNamed("joe roes"))
+                 End Sub)
+        Assert.Equal(CInt(Constans.UserType.Customer), CInt(mGetField(TableName.Person, "P_TYPE", "P_LAST_NAME = 'roes'")))
+    End Sub
+
+    <Fact>
+    Public Sub AFirmIsAddedAndDeletedOnItsLevel()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(41))
+                     AddOnLevel(Of frmFirmParameters)(Sub(f)
+                                                          TypeIn(Of frmKeybord)(f, "arrLabelValue 0", "zeta")
+                                                          ChooseIn(Of frmUserSelect)(f, "arrLabelValue 1", "Bruce")
+                                                          TypeAddress(f, "arrLabelValue 4")
+                                                      End Sub)
+                     Assert.NotNull(BarNamed("zeta"))
+                     DeleteNamed("zeta")
+                 End Sub)
+        Assert.Equal(0, CInt(mGetField(TableName.Company, "C_ACTIVE", "C_NAME = 'zeta'")))
+    End Sub
+
+    <Fact>
+    Public Sub AnObjectIsAddedAndDeletedOnItsLevel()
+        Dim strFirm As String = CStr(mGetField(TableName.Company, "C_NAME", "C_ID = 1"))
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(36))
+                     AddOnLevel(Of frmObjectParameters)(Sub(f)
+                                                            TypeIn(Of frmKeybord)(f, "arrLabelValue 0", "kiln")
+                                                            ChooseIn(Of frmFirmSelect)(f, "arrLabelValue 1", strFirm)
+                                                            ChooseIn(Of frmUserSelect)(f, "arrLabelValue 2", "Bruce")
+                                                            TypeAddress(f, "arrLabelValue 3")
+                                                            ChooseIn(Of frmFuelSelect)(f, "arrLabelValue 7", FuelName("fuel_name_002"))
+                                                            TypeIn(Of frmKeybordNum)(f, "arrLabelValue 9", "300")
+                                                            TypeIn(Of frmKeybordNum)(f, "arrLabelValue 10", "200")
+                                                        End Sub)
+                     Assert.NotNull(BarNamed("kiln"))
+                     DeleteNamed("kiln")
+                 End Sub)
+        Assert.Equal(2, CInt(mGetField(TableName.Object_tab, "O_FUEL_NAME", "O_NAME = 'kiln'")))
+        Assert.Equal(0, CInt(mGetField(TableName.Object_tab, "O_ACTIVE", "O_NAME = 'kiln'")))
+    End Sub
+
+    <Fact>
+    Public Sub AFuelIsAddedAndDeletedOnItsLevel()
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(38))
+                     AddOnLevel(Of frmFuelParameters)(Sub(f)
+                                                          TypeIn(Of frmKeybord)(f, "lblFuelName", "peat")
+                                                          For i As Integer = 0 To 8
+                                                              TypeIn(Of frmKeybordNum)(f, "arrLabelParameters_" & i, If(i = 2 OrElse i = 3, "0.5", "5"))
+                                                          Next
+                                                      End Sub)
+                     Dim intFuel As Integer = CInt(mGetField(TableName.Fuel, "F_ID", "F_NAME = 'peat'"))
+                     Delete(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = intFuel))
+                     Assert.False(MainMenu.Controls.OfType(Of mMenuBar)().Any(Function(b) b.ValueData = intFuel))
+                 End Sub)
+        Assert.Equal(5.0, CDbl(mGetField(TableName.Fuel, "F_CO2_MAX", "F_NAME = 'peat'")), 3)
+        Assert.Equal(0, CInt(mGetField(TableName.Fuel, "F_ACTIVE", "F_NAME = 'peat'")))
+    End Sub
+
     <Fact>
     Public Sub AnOperatorIsEditedAndACustomerDeletedOnTheirLevels()
         mSaveRecord(TableName.Person, "P_ADDRESS", NewAddress(), "P_ID = 2")
@@ -56,9 +194,7 @@ Public Class RecordTests
 
                      OpenMenu(PhotonMenu.Database)
                      Tap(Bar(37))
-                     Answer(90)
-                     TapExtra(BarNamed("Bruce Wayne"), 1)
-                     Assert.Null(BarNamed("Bruce Wayne"))
+                     DeleteNamed("Bruce Wayne")
                  End Sub)
         Assert.Equal(0, CInt(mGetField(TableName.Person, "P_ACTIVE", "P_ID = 3")))
     End Sub
@@ -126,6 +262,8 @@ Public Class RecordTests
         Assert.Equal(2, ActiveFuelID)
         Assert.Equal(2, Setting("SET_ACTIVE_FUEL"))
         Assert.Equal(11.7F, Fuel_CO2max)
+        ' Lambda by the measured CO2 (12.40 %) on the result screens: 11.7 / 12.40 = 0.94.
+        WaitFor(Function() pBuffers.getLastValue(93) = 94)
     End Sub
 
     <Fact>

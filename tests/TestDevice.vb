@@ -161,6 +161,7 @@ Public Module TestDevice
             ' The work mode as a new process has it: the first job pass starts the continuous mode.
             GlobalVariables.WorkMode = Nothing
             GlobalVariables.ContinousPhase = Nothing
+            GlobalVariables.TestMode = False
             thProgram = New Thread(AddressOf frmMain.Main)
             thProgram.Start()
             WaitFor(Function() GlobalVariables.OperatorSelect IsNot Nothing AndAlso GlobalVariables.OperatorSelect.Visible AndAlso GlobalVariables.OperatorSelect.IsHandleCreated)
