@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Windows.Forms
 Imports mPhoton_S
+Imports mPhoton_S.Tests.SessionTests
 Imports Xunit
 
 ''' <summary>
@@ -53,13 +54,6 @@ Public Module Screens
         Next
     End Sub
 
-    ''' <summary>Answers the question box that comes up with Yes.</summary>
-    Public Sub AnswerYes()
-        Dim dlg As mDecisionWindow = Shown(Of mDecisionWindow)()
-        TapOn(dlg.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Code = 90))
-        WaitFor(Function() Not dlg.Visible)
-    End Sub
-
     Public Function TextOf(ByVal frm As Form, ByVal strName As String) As String
         Return CStr(frm.Invoke(New Func(Of String)(Function() frm.Controls.Find(strName, True).First().Text)))
     End Function
@@ -94,7 +88,7 @@ Public Class CalibrationTests
                 TapOn(frm, "btnZeroing")
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 03 05 00 00 80"))
                 TapOn(frm, "btnCalib")
-                AnswerYes()
+                Yes()
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 03 06 00 32 80"))
                 ' The sensor now holds the signal of both (35) and the calibration date.
                 WaitFor(Function() TextOf(frm, "labSignalZero").Trim() = "35" AndAlso TextOf(frm, "labSignalCalib").Trim() = "35")
@@ -121,7 +115,7 @@ Public Class CalibrationTests
                 Dim btn As Control = frm.Controls.Find("btnZeroing", True).First()
                 WaitFor(Function() btn.Enabled)
                 TapOn(btn)
-                AnswerYes()
+                Yes()
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 05 00 00 80") AndAlso p.Log.Contains("CS3 > 0A 02 00 00 00"))
                 ' The zero signal of channel 0 (310 = 3.10 %) is kept by the sensor.
                 Assert.Equal(New Byte() {&H36, 1, &H80}, CType(MainForm.Invoke(New Func(Of Object)(Function() pCom.ReadMemory_EE(2, 256 + 9, clsCom.Sensor_MemType.EEPROM))), Byte()).Skip(3).Take(3).ToArray())
@@ -144,7 +138,7 @@ Public Class CalibrationTests
                 Dim frm As frmCalibrationPDif = Open(Function() New frmCalibrationPDif(), Sub(f) f.ShowDialog())
                 WaitFor(Function() TextOf(frm, "labDateFactory") = "08-03-2012")
                 TapOn(frm, "btnFactoryCalib")
-                AnswerYes()
+                Yes()
                 WaitFor(Function() TextOf(frm, "labDateCalib") = "08-03-2012" AndAlso TextOf(frm, "labSignalCalib").Trim() = "16" AndAlso
                             TextOf(frm, "labPressCalib") = TextOf(frm, "labPressFactory"))
             Finally
@@ -162,7 +156,7 @@ Public Class CalibrationTests
                 WaitFor(Function() pMeasureBlocks(33) IsNot Nothing AndAlso GasFlow = 600)
                 Dim frm As frmCalibrationFlow = Open(Function() New frmCalibrationFlow(), Sub(f) f.ShowDialog())
                 TapOn(frm, "btnCalib")
-                AnswerYes()
+                Yes()
                 ' 550 and today's date at page 388; the signal 350 (+ 2^23) at page 391.
                 Dim intToday As Integer = CInt(Fix(Date.Today.ToOADate))
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 01 13 84 01 26 02 " & (intToday And 255).ToString("X2") & " " & (intToday >> 8).ToString("X2")))
@@ -234,7 +228,7 @@ Public Class CalibrationTests
                 Dim frm As frmIRinfo = Open(Function() New frmIRinfo(), Sub(f) f.ShowDialog(2))
                 WaitFor(Function() frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).Any(Function(c) c.Text.StartsWith("Current")))
                 TapOn(frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).First(Function(c) c.Text.StartsWith("Current")))
-                AnswerYes()
+                Yes()
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 13 FF 03 FC FD FE FF"), 60)
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 00 00 00"))
                 Assert.Contains("CS3 > 0A 02 13 00 01 00 01 02 03", p.Log)

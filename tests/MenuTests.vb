@@ -44,6 +44,26 @@ Public Module MenuScreens
         End If
     End Sub
 
+    ''' <summary>In the form f: the field tapped and text typed on the keyboard K it opens.</summary>
+    Public Sub TypeIn(Of K As Form)(ByVal f As Form, ByVal field As String, ByVal text As String)
+        TypeIn(Of K)(f.Controls.Find(field, True)(0), text)
+    End Sub
+
+    ''' <summary>The control tapped and text typed on the keyboard K it opens.</summary>
+    Public Sub TypeIn(Of K As Form)(ByVal ctl As Control, ByVal text As String)
+        WhenShown(Of K)(Sub(kbd) TypeOn(kbd, text))
+        Tap(ctl)
+    End Sub
+
+    ''' <summary>The editor T, once shown, filled by fill, then saved and closed with its buttons.</summary>
+    Public Sub FillAndSave(Of T As Form)(ByVal fill As Action(Of T))
+        WhenShown(Of T)(Sub(f)
+                            fill(f)
+                            Tap(f.Controls.Find("btnSave", True)(0))
+                            Tap(f.Controls.Find("btnClose", True)(0))
+                        End Sub)
+    End Sub
+
     ''' <summary>The menu opened at the level that starts with item code.</summary>
     Public Sub OpenMenu(ByVal code As Integer)
         MainMenu.Show()
@@ -176,12 +196,7 @@ Public Class MenuTests
     Public Sub ATimetableTimeEditedIsSaved()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.ModesMode)
-                     WhenShown(Of frmSchedulerWorkCycle)(Sub(f)
-                                                             WhenShown(Of frmKeybordNum)(Sub(k) TypeOn(k, "45"))
-                                                             Tap(f.Controls.Find("arrLabelM_value 6", True)(0))
-                                                             Tap(f.Controls.Find("btnSave", True)(0))
-                                                             Tap(f.Controls.Find("btnClose", True)(0))
-                                                         End Sub)
+                     FillAndSave(Of frmSchedulerWorkCycle)(Sub(f) TypeIn(Of frmKeybordNum)(f, "arrLabelM_value 6", "45"))
                      TapExtra(Bar(44), 1)
                  End Sub)
         Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.TimeCycle, "*", "T_ID=1")

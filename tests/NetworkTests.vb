@@ -175,8 +175,8 @@ Public Class NetworkTests
         WhenShown(Of frmNetworkSettings)(
             Sub(f)
                 Dim field = Function(strName As String) GetType(frmNetworkSettings).GetField(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-                TypeInto(CType(field("arrLabelIPtxt"), clsLabel2())(3), "5")
-                TypeInto(CType(field("arrLabelBUSPorttxt"), clsLabel2), "1502")
+                TypeIn(Of frmKeybordNum)(CType(field("arrLabelIPtxt"), clsLabel2())(3), "5")
+                TypeIn(Of frmKeybordNum)(CType(field("arrLabelBUSPorttxt"), clsLabel2), "1502")
                 WhenShown(Of mDecisionWindow)(Sub(dlg) dlg.Close())
                 Tap(f.Controls("btnSave"))
                 f.Close()
@@ -195,17 +195,5 @@ Public Class NetworkTests
         End Using
         Assert.Equal(1502, intTCPModbusPort)
         Assert.Equal(1502, CInt(clsDataBase.mGetField(clsDataBase.TableName.Settings, "SET_MODBUS_PORT", "SET_ID=1", "")))
-    End Sub
-
-    ''' <summary>Taps a field and types the digits on the numeric keyboard it opens, then OK.</summary>
-    Private Shared Sub TypeInto(ByVal ctl As Control, ByVal strDigits As String)
-        WhenShown(Of frmKeybordNum)(
-            Sub(kbd)
-                For Each c As Char In strDigits
-                    Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Text = c))
-                Next
-                Tap(kbd.Controls.OfType(Of clsButton)().First(Function(b) b.Location = New Drawing.Point(411, 362)))
-            End Sub)
-        Tap(ctl)
     End Sub
 End Class

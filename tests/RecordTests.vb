@@ -28,12 +28,7 @@ Public Class RecordTests
 
     ''' <summary>In the editor T: the field tapped, text typed on keyboard K, saved and closed.</summary>
     Private Shared Sub EditField(Of T As Form, K As Form)(ByVal field As String, ByVal text As String)
-        WhenShown(Of T)(Sub(f)
-                            WhenShown(Of K)(Sub(kbd) TypeOn(kbd, text))
-                            Tap(f.Controls.Find(field, True)(0))
-                            Tap(f.Controls("btnSave"))
-                            Tap(f.Controls("btnClose"))
-                        End Sub)
+        FillAndSave(Of T)(Sub(f) TypeIn(Of K)(f, field, text))
     End Sub
 
     ''' <summary>In the select form T: the row that starts with text tapped and confirmed.</summary>
@@ -42,12 +37,6 @@ Public Class RecordTests
                             Tap(f.Controls.OfType(Of mFrameLabel)().First(Function(p) p.Text.StartsWith(text)))
                             Tap(f.Controls("btnClose"))
                         End Sub)
-    End Sub
-
-    ''' <summary>In the form f: the field tapped and text typed on the keyboard K it opens.</summary>
-    Private Shared Sub TypeIn(Of K As Form)(ByVal f As Form, ByVal field As String, ByVal text As String)
-        WhenShown(Of K)(Sub(kbd) TypeOn(kbd, text))
-        Tap(f.Controls.Find(field, True)(0))
     End Sub
 
     ''' <summary>In the form f: the address field tapped, and city, street and phone typed in the address form.</summary>
@@ -69,11 +58,7 @@ Public Class RecordTests
 
     ''' <summary>The editor T filled by fill, saved and closed, as the add bar of the level shown opens it.</summary>
     Private Shared Sub AddOnLevel(Of T As Form)(ByVal fill As Action(Of T))
-        WhenShown(Of T)(Sub(f)
-                            fill(f)
-                            Tap(f.Controls("btnSave"))
-                            Tap(f.Controls("btnClose"))
-                        End Sub)
+        FillAndSave(fill)
         Tap(MainMenu.Controls.OfType(Of mMenuBar)().OrderBy(Function(b) b.Number).Last())
     End Sub
 
