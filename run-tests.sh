@@ -9,6 +9,9 @@ export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d) TESTS_DATABAS
 xvfb-run -a -s "-screen 0 800x600x24 -noreset" bash -c '
 status=0
 for class in $(ls tests/*Tests.vb | xargs -n1 basename | sed "s/\.vb$//"); do
-    LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow -class "mPhoton_S.Tests.$class" "$@" || status=1
+    # Filters given (e.g. -method "mPhoton_S.Tests.MenuTests.*"): only the classes they name, by them alone.
+    filter="-class mPhoton_S.Tests.$class"
+    if [ $# -gt 0 ]; then [[ "$*" == *"Tests.$class."* ]] || continue; filter=; fi
+    LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow $filter "$@" || status=1
 done
 exit $status' run-tests "$@"

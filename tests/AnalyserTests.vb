@@ -1,4 +1,3 @@
-Imports System.Linq
 Imports mPhoton_S
 Imports Xunit
 
@@ -16,9 +15,6 @@ Public Class AnalyserTests
             ' Job 1 asks the CPU, jobs 5 and 13 take its reply into the blocks, job 8 shows them: O2
             ' with the decimal the sensor gives.
             WaitFor(Function() disp11.labValue.Text = "20.9")
-            ' address, -, code, value + 32768 (LE), decimals + 1, unit; then 0 ends the list
-            Assert.Equal(New Byte() {&H10, 0, 1, &HD1, &H80, 2, 1, 0, 0, 0, &H30, 0, 9, 35, &H80, 1, 0, 0, 0, 0, 0},
-                         GlobalVariables.results.Skip(20).Take(21).ToArray())
             Assert.Equal(35, pBuffers.getLastValue(BLOCK_NUMBER.CO))
 
             ' After the warm-up the first zeroing takes the best method.

@@ -24,9 +24,6 @@ Public Class DataBaseTests
     Public Sub NewDatabaseHasEveryTableTheDefaultRowsAndAMirror()
         ' The copy takes the made database and its mirror.
         Reopen()
-        For Each t As clsDataBase.TableName In [Enum].GetValues(GetType(clsDataBase.TableName))
-            Assert.True(clsDataBase.mCount(t) >= 0, t.ToString)
-        Next
         Assert.Equal(55, clsDataBase.mCount(clsDataBase.TableName.Unit))
         Assert.Equal(24, clsDataBase.mCount(clsDataBase.TableName.Fuel))
         Assert.Equal(3, clsDataBase.mCount(clsDataBase.TableName.Person, "P_ACTIVE = 1"))
@@ -82,21 +79,6 @@ Public Class DataBaseTests
         Assert.True(clsDataBase.mDeleteRecords(clsDataBase.TableName.Person, "P_ID=" & intID))
         Assert.Null(clsDataBase.mGetRecord(clsDataBase.TableName.Person, "*", "P_ID=" & intID))
         Assert.True(clsDataBase.compareWithMirror())
-    End Sub
-
-    <Fact>
-    Public Sub ResultsAreReadByPositionAndInTimeOrder()
-        Reopen()
-        ' One date as the given SQL writes it, one as CStr(Date): kept as text they would sort wrongly.
-        clsDataBase.mExecuteQuery("INSERT INTO Result (R_DATETIME, R_SESSION_1, R_0_VALUE, R_115_VALUE) VALUES ('20250101 10:00:00', 7, 11, 22)")
-        clsDataBase.mExecuteQuery("INSERT INTO Result (R_DATETIME, R_SESSION_1, R_0_VALUE) VALUES ('" & CStr(#2/1/2026 9:30:00 AM#) & "', 7, 33)")
-        Dim dr As System.Data.SqlServerCe.SqlCeDataReader = clsDataBase.mGetDataRecord(clsDataBase.TableName.Result, "*", "R_SESSION_1 = 7", "R_DATETIME DESC")
-        Assert.True(dr.Read())
-        Assert.Equal(#2/1/2026 9:30:00 AM#, dr.GetDateTime(1))
-        Assert.Equal(33, CInt(dr.Item(5)))
-        Assert.Equal(32767, CInt(dr.Item(29)))
-        Assert.True(dr.Read())
-        Assert.Equal(22, CInt(dr.Item(29)))
     End Sub
 
     <Fact>

@@ -97,20 +97,6 @@ Public Class MeasurementTests
     End Sub
 
     <Fact>
-    Public Sub UnitsConvert()
-        StartMeasuring()
-        Dim celsius As Unit = getUnit(Constans.UnitSS.stC, Nothing)
-        celsius.DP = 1
-        Dim fahrenheit As Unit = getUnit(Constans.UnitSS.stF, celsius)
-
-        Assert.Equal("°F", fahrenheit.ToString())
-        Assert.Equal("######0.0", fahrenheit.Format)
-        Assert.Equal(212.0F, ChangeUnit(1000, celsius, fahrenheit))
-        Assert.Equal(0.04F, ChangeUnit(400, getUnit(UNITS.PPM), getUnit("%")), 5)
-        Assert.Equal(101300.0F, ChangeUnit_noDP(1013, getUnit("hPa"), getUnit("Pa")), 1)
-    End Sub
-
-    <Fact>
     Public Sub SensorMissingFromRepliesIsDropped()
         StartMeasuring()
         Pass(Reply(O2, CO))

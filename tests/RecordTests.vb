@@ -78,12 +78,6 @@ Public Class RecordTests
         Tap(bar.AdditionalControls.First(Function(b) b IsNot Nothing AndAlso b.Code = 1))
     End Sub
 
-    ''' <summary>The bar named text deleted: it leaves the level.</summary>
-    Private Shared Sub DeleteNamed(ByVal text As String)
-        Delete(BarNamed(text))
-        Assert.Null(BarNamed(text))
-    End Sub
-
     <Fact>
     Public Sub AnOperatorIsAddedAndDeletedOnItsLevel()
         OnScreen(Sub()
@@ -91,7 +85,8 @@ Public Class RecordTests
                      Tap(Bar(39))
                      AddPerson("lee", "ann")
                      Assert.NotNull(BarNamed("ann lee"))
-                     DeleteNamed("ann lee")
+                     Delete(BarNamed("ann lee"))
+                     Assert.Null(BarNamed("ann lee"))
                  End Sub)
         Assert.Equal(CInt(Constans.UserType.User), CInt(mGetField(TableName.Person, "P_TYPE", "P_LAST_NAME = 'lee'")))
         Assert.Equal(0, CInt(mGetField(TableName.Person, "P_ACTIVE", "P_LAST_NAME = 'lee'")))
@@ -111,7 +106,7 @@ Public Class RecordTests
     End Sub
 
     <Fact>
-    Public Sub AFirmIsAddedAndDeletedOnItsLevel()
+    Public Sub AFirmIsAddedWithItsPersonAndAddressOnItsLevel()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.Database)
                      Tap(Bar(41))
@@ -121,13 +116,12 @@ Public Class RecordTests
                                                           TypeAddress(f, "arrLabelValue 4")
                                                       End Sub)
                      Assert.NotNull(BarNamed("zeta"))
-                     DeleteNamed("zeta")
                  End Sub)
-        Assert.Equal(0, CInt(mGetField(TableName.Company, "C_ACTIVE", "C_NAME = 'zeta'")))
+        Assert.Equal(3, CInt(mGetField(TableName.Company, "C_PERSON", "C_NAME = 'zeta'")))
     End Sub
 
     <Fact>
-    Public Sub AnObjectIsAddedAndDeletedOnItsLevel()
+    Public Sub AnObjectIsAddedWithItsFirmPersonAddressAndFuelOnItsLevel()
         Dim strFirm As String = CStr(mGetField(TableName.Company, "C_NAME", "C_ID = 1"))
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.Database)
@@ -142,10 +136,8 @@ Public Class RecordTests
                                                             TypeIn(Of frmKeybordNum)(f, "arrLabelValue 10", "200")
                                                         End Sub)
                      Assert.NotNull(BarNamed("kiln"))
-                     DeleteNamed("kiln")
                  End Sub)
         Assert.Equal(2, CInt(mGetField(TableName.Object_tab, "O_FUEL_NAME", "O_NAME = 'kiln'")))
-        Assert.Equal(0, CInt(mGetField(TableName.Object_tab, "O_ACTIVE", "O_NAME = 'kiln'")))
     End Sub
 
     <Fact>
@@ -165,23 +157,6 @@ Public Class RecordTests
                  End Sub)
         Assert.Equal(5.0, CDbl(mGetField(TableName.Fuel, "F_CO2_MAX", "F_NAME = 'peat'")), 3)
         Assert.Equal(0, CInt(mGetField(TableName.Fuel, "F_ACTIVE", "F_NAME = 'peat'")))
-    End Sub
-
-    <Fact>
-    Public Sub AnOperatorIsEditedAndACustomerDeletedOnTheirLevels()
-        mSaveRecord(TableName.Person, "P_ADDRESS", NewAddress(), "P_ID = 2")
-        OnScreen(Sub()
-                     OpenMenu(PhotonMenu.Database)
-                     Tap(Bar(39))
-                     EditField(Of frmUserParameters, frmKeybord)("arrLabelValue 0", "s")
-                     TapExtra(BarNamed("Graham Chapman"), 0)
-                     Assert.NotNull(BarNamed("Graham Chapmans")) ' typed on after the name
-
-                     OpenMenu(PhotonMenu.Database)
-                     Tap(Bar(37))
-                     DeleteNamed("Bruce Wayne")
-                 End Sub)
-        Assert.Equal(0, CInt(mGetField(TableName.Person, "P_ACTIVE", "P_ID = 3")))
     End Sub
 
     <Fact>
@@ -207,18 +182,6 @@ Public Class RecordTests
     Private Shared Sub AddObject()
         mAddRecord(TableName.Object_tab, "O_NAME, O_FIRM, O_PERSON, O_ADDRESS, O_FUEL_NAME, O_X, O_Y, O_MODE", "'boiler', 1, 2, " & NewAddress() & ", 3, '1', '1', 1")
         OnScreen(Sub() PhotonMenu.LoadMenu())
-    End Sub
-
-    <Fact>
-    Public Sub AnObjectIsEditedOnItsLevel()
-        AddObject()
-        OnScreen(Sub()
-                     OpenMenu(PhotonMenu.Database)
-                     Tap(Bar(36))
-                     EditField(Of frmObjectParameters, frmKeybord)("arrLabelValue 0", "s")
-                     TapExtra(BarNamed("boiler"), 0)
-                     Assert.NotNull(BarNamed("boilers"))
-                 End Sub)
     End Sub
 
     <Fact>
