@@ -26,7 +26,7 @@ Partial Friend Class clsDataBase
     ''' Get data records from table.
     ''' </remarks>
     Public Shared Function mGetDataRecord(ByVal bTablica As TableName, Optional ByVal strPole As String = "*", _
-                                       Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "") As SqlCeDataReader
+                                       Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "", Optional ByVal params() As Object = Nothing) As SqlCeDataReader
         If bolWylaczProgram Then Return Nothing
         Dim intCount As Integer = 0
         Dim strSQL As String = ""
@@ -38,8 +38,9 @@ Partial Friend Class clsDataBase
             '----------------------------------------------------------------------------------------------------------
             If Len(strWhere) > 0 Then strWhere = " WHERE " & strWhere
             If Len(strOrderBy) > 0 Then strOrderBy = " ORDER BY " & strOrderBy
-            intCount = mCount(bTablica, strWhere)
+            intCount = mCount(bTablica, strWhere, Nothing, params)
             If intCount > 0 Then
+                AddParams(SqlCommTmp, params)
                 SqlCommTmp.CommandText = "SELECT " & strPole & " FROM " & NazwaTablicy(bTablica) & strWhere & strOrderBy
                 SqlDr = SqlCommTmp.ExecuteReader
                 Return SqlDr
@@ -77,7 +78,7 @@ Partial Friend Class clsDataBase
     ''' Only one filed coud be updated at the time.
     ''' </remarks>
     Public Shared Function mSaveRecord(ByVal bTablica As TableName, ByVal strPole As String, ByVal strWartosc As String, _
-                                       Optional ByVal strWhere As String = "SET_ID=1") As Boolean
+                                       Optional ByVal strWhere As String = "SET_ID=1", Optional ByVal params() As Object = Nothing) As Boolean
         If bolWylaczProgram Then Return False
         Dim bReturn As Boolean = False
         Dim strSQL As String = ""
@@ -118,6 +119,7 @@ Partial Friend Class clsDataBase
             '----------------------------------------------------------------------------------------------------------
             SqlCommTmp.CommandText = strSQL
             SqlCommTmp.CommandType = CommandType.Text
+            AddParams(SqlCommTmp, params)
             intValue = SqlCommTmp.ExecuteNonQuery()
             SqlCommTmp.Connection = connectionMirror
             SqlCommTmp.ExecuteNonQuery()
@@ -150,7 +152,7 @@ Partial Friend Class clsDataBase
     ''' <remarks>
     ''' Number of records in table
     ''' </remarks>
-    Public Shared Function mCount(ByVal bTablica As TableName, Optional ByVal strWhere As String = "", Optional ByVal dbConnection As SqlCeConnection = Nothing) As Integer
+    Public Shared Function mCount(ByVal bTablica As TableName, Optional ByVal strWhere As String = "", Optional ByVal dbConnection As SqlCeConnection = Nothing, Optional ByVal params() As Object = Nothing) As Integer
         If bolWylaczProgram Then Return 0
         Dim intCount As Integer = 0
         Dim strSQL As String = ""
@@ -171,6 +173,7 @@ Partial Friend Class clsDataBase
             End If
             '-----------------------------------------
             OpenBase(dbConnection)
+            AddParams(SqlCommTmp, params)
             SqlCommTmp.CommandText = "SELECT COUNT(*) as Wynik FROM " & NazwaTablicy(bTablica) & strWhere
             SqlDr = SqlCommTmp.ExecuteReader
             If SqlDr.Read Then

@@ -602,9 +602,10 @@ Partial Class clsDataBase
 
         Private command As SqlCeCommand
 
-        Public Sub New(ByVal sql As String)
+        Public Sub New(ByVal sql As String, Optional ByVal params() As Object = Nothing)
             ' The command is bound to the shared connection at construction time.
             command = connection.CreateCommand()
+            AddParams(command, params)
             command.CommandText = sql
             command.CommandType = CommandType.Text
         End Sub

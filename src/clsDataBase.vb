@@ -224,13 +224,14 @@ Partial Friend Class clsDataBase
         ' The choice is read from AdvAnswer after the modal dialog has closed.
         Return AdvAnswer
     End Function
-    Public Shared Function mAddRecord(ByVal bTablica As TableName, ByVal strPole As String, ByVal strWartosc As String) As Integer
+    Public Shared Function mAddRecord(ByVal bTablica As TableName, ByVal strPole As String, ByVal strWartosc As String, Optional ByVal params() As Object = Nothing) As Integer
         If bolWylaczProgram Then Return 0
 
         Dim Command As SqlCeCommand, intReturn As Integer
         mAddRecord = 0
 
         Command = New SqlCeCommand("", connection)
+        AddParams(Command, params)
         Try
             Dim strTableName As String, idField As String
             strTableName = NazwaTablicy(bTablica)
@@ -267,7 +268,7 @@ Partial Friend Class clsDataBase
 
     End Function
 
-    Public Shared Sub mAddRecord2(ByVal bTablica As TableName, ByVal strPole As String, ByVal strWartosc As String)
+    Public Shared Sub mAddRecord2(ByVal bTablica As TableName, ByVal strPole As String, ByVal strWartosc As String, Optional ByVal params() As Object = Nothing)
         If bolWylaczProgram Then Exit Sub
 
         Dim intReturn As Integer
@@ -284,7 +285,7 @@ Partial Friend Class clsDataBase
         'Zbuduj kwerende
         Dim nowQuery As New clsQuery("INSERT INTO " & NazwaTablicy(bTablica) & _
                                      " (" & (baza(bTablica).przedrostek & "_DATETIME " + strPole) & _
-                                     ") VALUES ('" & Date.Now & "'" & strWartosc & ")")
+                                     ") VALUES ('" & Date.Now & "'" & strWartosc & ")", params)
         ' The insert runs on its own thread and is not awaited, so the caller gets no result
         ' and no error.
         Dim nowExecute As New Thread(AddressOf nowQuery.executeQuerry)
@@ -292,7 +293,15 @@ Partial Friend Class clsDataBase
 
     End Sub
 
-    Public Shared Function mGetRecord(ByVal bTablica As TableName, Optional ByVal strPole As String = "*", Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "") As Collection
+    ''' <summary>Binds the values of a statement's @names, given as name, value, name, value...</summary>
+    Private Shared Sub AddParams(ByVal command As SqlCeCommand, ByVal params() As Object)
+        If params Is Nothing Then Exit Sub
+        For i As Integer = 0 To params.Length - 2 Step 2
+            command.Parameters.AddWithValue(CStr(params(i)), params(i + 1))
+        Next
+    End Sub
+
+    Public Shared Function mGetRecord(ByVal bTablica As TableName, Optional ByVal strPole As String = "*", Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "", Optional ByVal params() As Object = Nothing) As Collection
         If bolWylaczProgram Then Return Nothing
 
         'UWAGA: Funkcja pobiera tylko pierwszy rekord!  Id_Tablicy = Id_Rekordu
@@ -304,6 +313,7 @@ Partial Friend Class clsDataBase
 
         Dim Command As SqlCeCommand = New SqlCeCommand("", connection)
         Dim DataReader As SqlCeDataReader = Nothing
+        AddParams(Command, params)
 
         Try
             ' Only the first row is read. Columns are keyed by name, and the result is Nothing
@@ -505,13 +515,14 @@ Partial Friend Class clsDataBase
         Return True
 
     End Function
-    Public Shared Function mGetField(ByVal bTablica As TableName, ByVal strPole As String, Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "") As Object
+    Public Shared Function mGetField(ByVal bTablica As TableName, ByVal strPole As String, Optional ByVal strWhere As String = "", Optional ByVal strOrderBy As String = "", Optional ByVal params() As Object = Nothing) As Object
         If bolWylaczProgram Then Return Nothing
 
         'UWAGA: Funkcja pobiera tylko pierwszy rekord! 
         'Var = mGetField(A_objects, "A_id", "", "A_objects.A_id DESC")
         Dim Command As SqlCeCommand = New SqlCeCommand("", connection)
         Dim DataReader As SqlCeDataReader = Nothing
+        AddParams(Command, params)
         Try
 
             If strWhere.Length > 0 Then strWhere = " WHERE " & strWhere

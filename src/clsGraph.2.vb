@@ -13,16 +13,17 @@ Partial Class clsGraph
     Dim drResults As SqlServerCe.SqlCeDataReader = Nothing
     Dim bolLoaded As Boolean
     Try
-      Dim session As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "*", "S_ID = " & intSessionID.ToString, "")
-      Dim fuel As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID = " & session("S_FUEL").ToString, "")
-      Dim strWhere As String = "R_SESSION_1 = " & intSessionID.ToString & " AND R_CYCLE_NUMBER = " & intSessCycle.ToString
-      Dim count As Integer = clsDataBase.mCount(clsDataBase.TableName.Result, strWhere)
+      Dim session As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "*", "S_ID = @id", "", New Object() {"@id", intSessionID})
+      Dim fuel As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID = @id", "", New Object() {"@id", session("S_FUEL")})
+      Dim strWhere As String = "R_SESSION_1 = @id AND R_CYCLE_NUMBER = @cycle"
+      Dim params() As Object = {"@id", intSessionID, "@cycle", intSessCycle}
+      Dim count As Integer = clsDataBase.mCount(clsDataBase.TableName.Result, strWhere, Nothing, params)
       frmProgress.Invoke(New Dlg_IntArg(AddressOf setMax), count)
 
       buf = New clsBuffers(Math.Max(count, 1), blocks)
       If Not fuel Is Nothing Then buf.SetParameters(session("S_O2REL"), fuel("F_CO2_MAX"), session("S_NO_IN_NOX"), fuel("F_ALPHA"), fuel("F_A1"), fuel("F_B"))
 
-      drResults = clsDataBase.mGetDataRecord(clsDataBase.TableName.Result, "*", strWhere, "R_ID")
+      drResults = clsDataBase.mGetDataRecord(clsDataBase.TableName.Result, "*", strWhere, "R_ID", params)
       Dim bolFirst As Boolean = True
       Do While Not drResults Is Nothing AndAlso drResults.Read()
         For Each i As Integer In Enumerable.Range(0, 24).Concat({115})

@@ -36,7 +36,7 @@ Public Class frmAnaInList
         lblInfo.BackgroundImg = clsResources.getBitmap("bg_naviBar_1_5")
         Me.Controls.Add(lblInfo)
 
-        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.AnaInSettings, "*", "AI_UID=" & ActiveUserID & " AND AI_SID=0", "")
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.AnaInSettings, "*", "AI_UID=@uid AND AI_SID=0", "", New Object() {"@uid", ActiveUserID})
         Dim bmpField As Bitmap = clsResources.getBitmap("frmIRInfo_field_620x40")
         For i As Integer = 0 To 7
             arrInputs(i) = New clsLabel2
@@ -66,7 +66,7 @@ Public Class frmAnaInList
             arrInputs(i).Controls.Add(arrValues(i))
 
             If rec IsNot Nothing Then
-                Dim var As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.UserVariables, "*", "UV_ID=" & CInt(rec("AI_VAR_ID_" & i)), "")
+                Dim var As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.UserVariables, "*", "UV_ID=@id", "", New Object() {"@id", CInt(rec("AI_VAR_ID_" & i))})
                 If var IsNot Nothing Then
                     arrInputs(i).Text = "#" & (i + 1) & "  " & CStr(var("UV_NAME")) & " (" & CStr(var("UV_SHORT_NAME")) & ")"
                     lblRange.Text = CSng(rec("AI_SIGNAL_MIN_" & i)) & " - " & CSng(rec("AI_SIGNAL_MAX_" & i)) & "  =>  " & _

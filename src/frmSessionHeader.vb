@@ -55,12 +55,12 @@ Public Class frmSessionHeader
     End Sub
 
     Public Overloads Sub ShowDialog(ByVal SessionID As Integer)
-        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "*", "S_ID = " & SessionID.ToString, "")
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "*", "S_ID = @id", "", New Object() {"@id", SessionID})
         If rec Is Nothing Then Exit Sub
         intSessionID = SessionID
         intFuelID = CInt(rec("S_FUEL"))
         StatusBar.Text = CStr(rec("S_NAME")) & "  " & CDate(rec("S_DATE_CREATION")).ToString(strDateTimeFormat)
-        lblFuel.Text = FuelName(clsDataBase.mGetField(clsDataBase.TableName.Fuel, "F_NAME", "F_ID = " & intFuelID.ToString, ""))
+        lblFuel.Text = FuelName(clsDataBase.mGetField(clsDataBase.TableName.Fuel, "F_NAME", "F_ID = @id", "", New Object() {"@id", intFuelID}))
         Me.TopMost = True
         MyBase.ShowDialog()
     End Sub
@@ -79,7 +79,7 @@ Public Class frmSessionHeader
     End Sub
 
     Private Sub SaveData(ByVal sender As Object, ByVal e As EventArgs)
-        btnSave.Enabled = Not clsDataBase.mSaveRecord(clsDataBase.TableName.Session, "S_FUEL", intFuelID.ToString, "S_ID = " & intSessionID.ToString)
+        btnSave.Enabled = Not clsDataBase.mSaveRecord(clsDataBase.TableName.Session, "S_FUEL", "@fuel", "S_ID = @id", New Object() {"@fuel", intFuelID, "@id", intSessionID})
     End Sub
 
     Private Sub FormClose(ByVal sender As Object, ByVal e As EventArgs)

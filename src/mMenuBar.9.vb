@@ -46,7 +46,7 @@ Partial Public Class mMenuBar
                                 ValueData = btn.Code
                                 O2LevelSource = O2LevelSrcType.Analyzer
                             Case 2
-                                ValueData = CDbl(mGetField(TableName.Fuel, "F_FUEL_O2_REL", "F_ID = " & ActiveFuelID.ToString, ""))
+                                ValueData = CDbl(mGetField(TableName.Fuel, "F_FUEL_O2_REL", "F_ID = @id", "", New Object() {"@id", ActiveFuelID}))
                                 O2LevelSource = O2LevelSrcType.Fuel
                             Case 3
                                 resKbd = frmKeybordNum.EditNumber(ValueData.ToString, 0, 21, Text, "%", "", True, True)
@@ -64,7 +64,7 @@ Partial Public Class mMenuBar
 
             Case 31 ' Pump efficiency: the top of the band BarRefresh shows for the button
                 PVHData.PumpEfficiency_new = CInt(Choose(btn.Number + 1, 100, 65, 35, 0))
-                mSaveRecord(TableName.Settings, "SET_DRYER_POMP", PVHData.PumpEfficiency_new.ToString, "SET_ID=1")
+                mSaveRecord(TableName.Settings, "SET_DRYER_POMP", "@pump", "SET_ID=1", New Object() {"@pump", PVHData.PumpEfficiency_new})
                 BarRefresh()
 
             Case 32 ' Backlight 15, 10 or 5 of 15, or typed in; sent to the PC104 controller
@@ -75,7 +75,7 @@ Partial Public Class mMenuBar
                 Else
                     BacklightLevel = 15 - 5 * btn.Code
                 End If
-                mSaveRecord(TableName.Settings, "SET_BACKLIGHT", BacklightLevel.ToString, "SET_ID=1")
+                mSaveRecord(TableName.Settings, "SET_BACKLIGHT", "@level", "SET_ID=1", New Object() {"@level", BacklightLevel})
                 pCom.PC104_BacklightLevel(CByte(BacklightLevel), Nothing)
                 BarRefresh()
 
@@ -109,10 +109,10 @@ Partial Public Class mMenuBar
                     frmScheduler.Dispose()
                 ElseIf Code = 45 Then
                     XLCycleLength = btn.Code * 60
-                    mSaveRecord(TableName.TimeCycle, "T_XL_TIME", XLCycleLength.ToString, "T_ID = 1")
+                    mSaveRecord(TableName.TimeCycle, "T_XL_TIME", "@time", "T_ID = 1", New Object() {"@time", XLCycleLength})
                 Else
                     _3XLCycleLength = btn.Code * 60
-                    mSaveRecord(TableName.TimeCycle, "T_3XL_TIME", _3XLCycleLength.ToString, "T_ID = 1")
+                    mSaveRecord(TableName.TimeCycle, "T_3XL_TIME", "@time", "T_ID = 1", New Object() {"@time", _3XLCycleLength})
                 End If
                 BarRefresh()
                 DeselectOtherAdditionals()
@@ -154,7 +154,7 @@ Partial Public Class mMenuBar
                 DeselectOtherAdditionals()
 
             Case 114 ' Automatic database backup: never, every cycle, or every 2 to 4 cycles
-                mSaveRecord(TableName.Settings, "SET_DB_AUTO_BACKUP", btn.Number.ToString, "SET_ID=1")
+                mSaveRecord(TableName.Settings, "SET_DB_AUTO_BACKUP", "@weeks", "SET_ID=1", New Object() {"@weeks", btn.Number})
                 BarRefresh()
                 DeselectOtherAdditionals()
 
@@ -163,7 +163,7 @@ Partial Public Class mMenuBar
                 Select Case btn.Code
                     Case 3 ' The active fuel: its constants go to the calculations
                         ActiveFuelID = iID
-                        mSaveRecord(TableName.Settings, "SET_ACTIVE_FUEL", ActiveFuelID.ToString, "SET_ID=1")
+                        mSaveRecord(TableName.Settings, "SET_ACTIVE_FUEL", "@fuel", "SET_ID=1", New Object() {"@fuel", ActiveFuelID})
                         Synchronize02Level()
                         mMenu.BarsRefresh()
                     Case 0, 2
@@ -171,7 +171,7 @@ Partial Public Class mMenuBar
                         If btn.Code = 2 Then mMenu.ReloadMenu(iLevel, True, CStr(arrLang("mDecision_065")), CStr(arrLang("mDecision_062")))
                     Case 1
                         If AskDeleteRecord() Then
-                            mSaveRecord(TableName.Fuel, "F_ACTIVE", "0", "F_ID = " & iID.ToString)
+                            mSaveRecord(TableName.Fuel, "F_ACTIVE", "0", "F_ID = @id", New Object() {"@id", iID})
                             mMenu.ReloadMenu(iLevel, True, CStr(arrLang("mDecision_065")), CStr(arrLang("mDecision_062")))
                         End If
                     Case 5
@@ -194,9 +194,9 @@ Partial Public Class mMenuBar
                     Case 1 ' Delete: the record leaves the lists (its ACTIVE flag), the sessions keep it
                         If Not AskDeleteRecord() Then Exit Sub
                         Select Case iLevel
-                            Case 16, 17 : mSaveRecord(TableName.Person, "P_ACTIVE", "0", "P_ID = " & iID.ToString)
-                            Case 18 : mSaveRecord(TableName.Object_tab, "O_ACTIVE", "0", "O_ID = " & iID.ToString)
-                            Case 19 : mSaveRecord(TableName.Company, "C_ACTIVE", "0", "C_ID = " & iID.ToString)
+                            Case 16, 17 : mSaveRecord(TableName.Person, "P_ACTIVE", "0", "P_ID = @id", New Object() {"@id", iID})
+                            Case 18 : mSaveRecord(TableName.Object_tab, "O_ACTIVE", "0", "O_ID = @id", New Object() {"@id", iID})
+                            Case 19 : mSaveRecord(TableName.Company, "C_ACTIVE", "0", "C_ID = @id", New Object() {"@id", iID})
                         End Select
                     Case 5 ' Record sheet
                         PrintOut(CType(Choose(iLevel - 15, FileType.Tmpl_Person, FileType.Tmpl_Person, FileType.Tmpl_Object, FileType.Tmpl_Firm), FileType), iID)
@@ -251,7 +251,7 @@ Partial Public Class mMenuBar
 
             Case PhotonMenu.GasListLevelStart To PhotonMenu.GasListLevelStart + PhotonMenu.GasListLevelLength - 1
                 ' ppm (0) or % (1) for the gas block in ValueData, shown at once on the results
-                If mSaveRecord(TableName.Settings, "SET_BLOCK" & iID.ToString & "_UNIT", btn.Code.ToString, "SET_ID=1") _
+                If mSaveRecord(TableName.Settings, "SET_BLOCK" & iID.ToString & "_UNIT", "@unit", "SET_ID=1", New Object() {"@unit", btn.Code}) _
                     AndAlso pMeasureBlocks(iID) IsNot Nothing Then pMeasureBlocks(iID).displayUnit = getUnit(btn.Code, New Unit)
                 BarRefresh()
                 DeselectOtherAdditionals()

@@ -13,8 +13,8 @@ Partial Public Module modMain
     ''' no results.
     ''' </summary>
     Public Function FindSessionTime(ByVal SessionID As Integer) As TimeSpan
-        Dim Session As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "S_DATE_CREATION", "S_ID = " & SessionID.ToString, "")
-        Dim Result As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Result, "R_DATETIME", "R_SESSION_1 = " & SessionID.ToString, "R_ID DESC")
+        Dim Session As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Session, "S_DATE_CREATION", "S_ID = @id", "", New Object() {"@id", SessionID})
+        Dim Result As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Result, "R_DATETIME", "R_SESSION_1 = @id", "R_ID DESC", New Object() {"@id", SessionID})
         If Session Is Nothing OrElse Result Is Nothing Then Return TimeSpan.Zero
         Return CDate(Result.Item("R_DATETIME")).Subtract(CDate(Session.Item("S_DATE_CREATION")))
     End Function

@@ -26,7 +26,7 @@ Partial Public Module modMain
         Dim strFile As String = Constans.strIxralorTemplates_Path & Constans.strIxralorTmplFull_File
         If File.Exists(strFile) And Not bolOverwrite Then Exit Sub
         Dim strCompany As String = CStr(clsDataBase.mGetField(clsDataBase.TableName.Company, "C_NAME", "C_TYPE=1", ""))
-        Dim colUser As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Person, "P_FIRST_NAME, P_LAST_NAME", "P_ID=" & ActiveUserID.ToString, "")
+        Dim colUser As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Person, "P_FIRST_NAME, P_LAST_NAME", "P_ID=@id", "", New Object() {"@id", ActiveUserID})
         Dim strOperator As String = ""
         If Not colUser Is Nothing Then strOperator = colUser("P_FIRST_NAME") & " " & colUser("P_LAST_NAME")
         Try

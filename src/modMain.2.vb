@@ -229,7 +229,7 @@ Partial Public Module modMain
                 SaveScreen(rectArea, fs)
             End Using
             If strTarget <> "pendrive" Then
-                clsDataBase.mAddRecord2(TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE, I_MODE", "'" & strName & "', '" & Replace(strPath & strName, "'", "''") & "', " & FileType.PrintScreen & ", 1")
+                clsDataBase.mAddRecord2(TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE, I_MODE", "@name, @path, @type, 1", New Object() {"@name", strName, "@path", strPath & strName, "@type", CInt(FileType.PrintScreen)})
             End If
         Catch ex As Exception
             MyMsgBox(cDecisionIco.EXCLAMATION, arrLang("mDecision_016"), ex.Message)

@@ -74,15 +74,17 @@ Partial Public Module modMain
     ''' the settings menu, the calendar and the MODBUS server can save to it.
     ''' </summary>
     Public Sub LoadOperatorSettings(ByVal UserID As Integer)
-        Dim objPS_ID As Object = clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = " & UserID.ToString, "")
+        Dim objPS_ID As Object = clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = @id", "", New Object() {"@id", UserID})
         If objPS_ID Is Nothing Then Exit Sub
 
-        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.PersonSettings, "*", "PS_ID=" & CInt(objPS_ID).ToString, "")
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.PersonSettings, "*", "PS_ID=@id", "", New Object() {"@id", CInt(objPS_ID)})
         If rec Is Nothing Then
             Dim intPS_ID As Integer = clsDataBase.mAddRecord(clsDataBase.TableName.PersonSettings, _
                 "PS_TEMP_UNIT, PS_PRESS_ATM_UNIT, PS_PRESS_DIFF_UNIT, PS_O2_REL, PS_O2_SOURCE, PS_NO_IN_NOX, PS_NO_IN_NOX_SOURCE, PS_DATA_FORMAT, PS_TIME_FORMAT", _
-                String.Join(", ", CInt(UnitTemp), CInt(UnitPressAtm), CInt(UnitPressDiff), O2Level, O2LevelSource, NOinNOx, NOinNOxSource, CInt(DateFormat), CInt(TimeFormat)))
-            If intPS_ID > 0 Then clsDataBase.mSaveRecord(clsDataBase.TableName.Person, "P_SETTINGS", intPS_ID.ToString, "P_ID=" & UserID.ToString)
+                "@temp, @atm, @diff, @o2, @o2src, @nox, @noxsrc, @date, @time", _
+                New Object() {"@temp", CInt(UnitTemp), "@atm", CInt(UnitPressAtm), "@diff", CInt(UnitPressDiff), "@o2", O2Level, "@o2src", O2LevelSource, _
+                              "@nox", NOinNOx, "@noxsrc", NOinNOxSource, "@date", CInt(DateFormat), "@time", CInt(TimeFormat)})
+            If intPS_ID > 0 Then clsDataBase.mSaveRecord(clsDataBase.TableName.Person, "P_SETTINGS", "@ps", "P_ID=@id", New Object() {"@ps", intPS_ID, "@id", UserID})
             Exit Sub
         End If
 

@@ -24,9 +24,9 @@ Partial Public Module modMain
     ''' </summary>
     Public Sub Synchronize02Level()
         If O2LevelSource = O2LevelSrcType.Fuel Then
-            O2Level = CByte(clsDataBase.mGetField(clsDataBase.TableName.Fuel, "F_FUEL_O2_REL", "F_ID = " & ActiveFuelID.ToString, ""))
-            clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_O2_REL", O2Level.ToString, _
-                "PS_ID = " & CInt(clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = " & ActiveUserID.ToString, "")).ToString)
+            O2Level = CByte(clsDataBase.mGetField(clsDataBase.TableName.Fuel, "F_FUEL_O2_REL", "F_ID = @id", "", New Object() {"@id", ActiveFuelID}))
+            clsDataBase.mSaveRecord(clsDataBase.TableName.PersonSettings, "PS_O2_REL", "@o2", "PS_ID = @id", New Object() {"@o2", O2Level, _
+                "@id", CInt(clsDataBase.mGetField(clsDataBase.TableName.Person, "P_SETTINGS", "P_ID = @id", "", New Object() {"@id", ActiveUserID}))})
         End If
         loadFuelParams()
         If pBuffers IsNot Nothing Then pBuffers.SetParameters(255, 255.0!, 255, 255.0!, 255.0!, 255.0!)
@@ -39,7 +39,7 @@ Partial Public Module modMain
     ''' </summary>
     Public Sub SynchronizeClientCompany()
         If ClientCompSrc = 1 Then
-            ClientCompanyID = CInt(clsDataBase.mGetField(clsDataBase.TableName.Object_tab, "O_FIRM", "O_ID = " & ActiveObjectID.ToString, ""))
+            ClientCompanyID = CInt(clsDataBase.mGetField(clsDataBase.TableName.Object_tab, "O_FIRM", "O_ID = @id", "", New Object() {"@id", ActiveObjectID}))
         End If
     End Sub
 

@@ -15,8 +15,8 @@ Partial Public Module modMain
         If UserID < 1 Then Exit Sub
 
         ActiveUserID = UserID
-        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_LAST_USER", UserID.ToString, "SET_ID=1")
-        clsDataBase.mSaveRecord(clsDataBase.TableName.Person, "P_LAST_LOG", "GETDATE()", "P_ID=" & UserID.ToString)
+        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_LAST_USER", "@user", "SET_ID=1", New Object() {"@user", UserID})
+        clsDataBase.mSaveRecord(clsDataBase.TableName.Person, "P_LAST_LOG", "GETDATE()", "P_ID=@id", New Object() {"@id", UserID})
         LoadOperatorSettings(UserID)
     End Sub
 
@@ -104,7 +104,7 @@ Partial Public Module modMain
     ''' </summary>
     Public Sub loadFuelParams()
         FuelIDOld = ActiveFuelID
-        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID=" & ActiveFuelID.ToString, "")
+        Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.Fuel, "*", "F_ID=@id", "", New Object() {"@id", ActiveFuelID})
         If rec Is Nothing Then Exit Sub
         Fuel_CO2max = CSng(rec("F_CO2_MAX"))
         Fuel_HV = CSng(rec("F_HV"))

@@ -69,6 +69,7 @@ Namespace System.Data.SqlServerCe
         Public Property CommandText As String
         Public Property CommandType As CommandType
         Public Property Connection As SqlCeConnection
+        Public ReadOnly Property Parameters As New SqlCeParameterCollection
 
         Public Sub New(ByVal commandText As String, ByVal connection As SqlCeConnection)
             Me.CommandText = commandText
@@ -109,6 +110,9 @@ Namespace System.Data.SqlServerCe
                     intCount = -1
                     For Each sql As String In statements
                         Using cmd As New SqliteCommand(sql, cn)
+                            For Each p As KeyValuePair(Of String, Object) In Parameters.Values
+                                cmd.Parameters.AddWithValue(p.Key, p.Value)
+                            Next
                             If bolReader AndAlso statements.Count = 1 Then
                                 Using rd As SqliteDataReader = cmd.ExecuteReader()
                                     result = New SqlCeDataReader(rd)
@@ -191,6 +195,15 @@ Namespace System.Data.SqlServerCe
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    ''' <summary>The values of the command's @names, bound to each SQLite statement it runs.</summary>
+    Public Class SqlCeParameterCollection
+        Friend ReadOnly Values As New List(Of KeyValuePair(Of String, Object))
+
+        Public Sub AddWithValue(ByVal parameterName As String, ByVal value As Object)
+            Values.Add(New KeyValuePair(Of String, Object)(parameterName, value))
         End Sub
     End Class
 
