@@ -245,7 +245,8 @@ Public Class frmCalibrationIR
             cbCorrectionsList.Items.Item(0) = newCorr
         End If
 
-        cbCorrectionsList.SelectedIndex = 0
+        ' The entry put at index 0 is taken even where the index was 0 already (no change event).
+        If cbCorrectionsList.SelectedIndex = 0 Then cbCorrectionsList_SelectedIndexChanged(cbCorrectionsList, EventArgs.Empty) Else cbCorrectionsList.SelectedIndex = 0
 
         If btnCalibrate.Disabled Then btnCalibrate.Disabled = False
 

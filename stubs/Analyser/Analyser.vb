@@ -33,8 +33,12 @@
 '   mem <CPU|n|board> <memType> <address> <byte>...   memory contents. For a sensor module the
 '                                              address is a page of 4 bytes (EEPROM, SerialEE ...).
 ' What the program writes to a memory is kept and read back before the input file's bytes. A
-' channel's zeroing and one-point calibration are kept in the module's EEPROM pages 256 + 16 *
-' channel + 9 (zero: the signal then) and + 2, + 5 (the gas value given, the signal then).
+' channel's signal is its sensor's value in its decimals (µV); the channel after an IR sensor's,
+' without a line of its own, is that sensor's reference channel, which sees no gas (0 µV). A
+' channel's zeroing (an IR sensor's with its reference channel's) and one-point calibration are
+' kept in the module's EEPROM pages 256 + 16 * channel + 9 (zero: the signal then) and + 2, + 5
+' (the gas value given, the signal then); the IR module's zero-signal memory (Termostat pages
+' 65366 + 4 * channel) reads the zeros kept.
 Imports System.Collections.Concurrent
 Imports System.Collections.Generic
 Imports System.Globalization
@@ -202,10 +206,10 @@ Module Analyser
         Select Case r(p)
             Case 1, 2, 3 ' result of a channel: raw (24 bits + 2^23) or in its unit (16 bits + 32768)
                 Dim s As SensorLine = lstSensors.Find(Function(x) x.intModule = n AndAlso x.intChannel = r(p + 1))
-                If s Is Nothing Then
+                If s Is Nothing AndAlso Not IsReference(n, r(p + 1)) Then
                     r(0) = &H3A
                 Else
-                    Dim v As Integer = Raw(s) + If(r(p) = 1, &H800000, &H8000)
+                    Dim v As Integer = If(s Is Nothing, 0, Raw(s)) + If(r(p) = 1, &H800000, &H8000)
                     r(p + 1) = v And 255
                     r(p + 2) = (v >> 8) And 255
                     r(p + 3) = (v >> 16) And 255
@@ -238,6 +242,7 @@ Module Analyser
                     Dim v As Integer = Raw(s) + &H800000
                     For i As Integer = 0 To 2
                         WriteMem(strModule, 0, intSignalPage * 4 + i, (v >> (8 * i)) And 255)
+                        If r(p) = 5 AndAlso IsReference(n, s.intChannel + 1) Then WriteMem(strModule, 0, (intSignalPage + 16) * 4 + i, (&H800000 >> (8 * i)) And 255)
                     Next
                     If r(p) = 6 Then
                         WriteMem(strModule, 0, (intSignalPage - 3) * 4, r(p + 2))
@@ -247,6 +252,10 @@ Module Analyser
             Case &H11 ' read a page: serial EEPROM data after the address, other memories over it
                 Dim intType As Integer = r(p + 3)
                 If intType = clsCom.Sensor_MemType.CRCs AndAlso Not dicCRC.ContainsKey(strModule) Then r(0) = &H3A
+                If intType = clsCom.Sensor_MemType.Termostat AndAlso (intPage = 65366 OrElse intPage = 65370) Then
+                    intType = clsCom.Sensor_MemType.EEPROM
+                    intPage = 256 + 16 * ((intPage - 65366) \ 4) + 9
+                End If
                 Dim intAt As Integer = If(intType = clsCom.Sensor_MemType.SerialEE, p + 3, p + 1)
                 For i As Integer = 0 To 3
                     r(intAt + i) = ReadMem(strModule, intType, intPage * 4 + i)
@@ -305,6 +314,13 @@ Module Analyser
 
     Private Function Raw(ByVal s As SensorLine) As Integer
         Return CInt(Math.Round(s.dblValue * 10 ^ s.intDP))
+    End Function
+
+    ''' <summary>True for the reference channel of an IR sensor: the next channel, without a line of its own.</summary>
+    Private Function IsReference(ByVal n As Integer, ByVal intChannel As Integer) As Boolean
+        If lstSensors.Exists(Function(x) x.intModule = n AndAlso x.intChannel = intChannel) Then Return False
+        Return lstSensors.Exists(Function(x) x.intModule = n AndAlso x.intChannel = intChannel - 1 AndAlso
+                                     If([Enum].GetName(GetType(Constans.SENSOR_CODE), x.intCode), "").Contains("_IR"))
     End Function
 
     Private Sub WriteMem(ByVal strTarget As String, ByVal intType As Integer, ByVal intAddress As Integer, ByVal bytValue As Byte)
