@@ -87,7 +87,6 @@ Public Class CalibrationTests
                 Dim frm As frmCalibrationElchem = Open(Function() New frmCalibrationElchem With {.BlockNo = BLOCK_NUMBER.CO}, Sub(f) f.ShowDialog())
                 TapOn(frm, "btnZeroing")
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 03 05 00 00 80"))
-                Console.WriteLine("DEBUG GasPress=" & GasPress & " info=" & TextOf(frm, "lblInfo"))
                 TapOn(frm, "btnCalib")
                 Yes()
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 03 06 00 32 80"))
@@ -187,7 +186,6 @@ Public Class CalibrationTests
             Try
                 WaitFor(Function() pMeasureBlocks(33) IsNot Nothing AndAlso GasFlow = 600)
                 Dim frm As frmCalibrationFlow = Open(Function() New frmCalibrationFlow(), Sub(f) f.ShowDialog())
-                Console.WriteLine("DEBUG GasPress=" & GasPress & " info=" & TextOf(frm, "lblInfo"))
                 TapOn(frm, "btnCalib")
                 Yes()
                 ' 550 and today's date at page 388; the signal 350 (+ 2^23) at page 391.
