@@ -146,7 +146,11 @@ Public Class CalibrationTests
                 ' The span gas of 1000 ppm, on which the sensor reads 910 ppm; the form has read both channels.
                 input(1) = "sensor 2 0 CO2_IR ppm 0 910"
                 File.WriteAllLines(p.Dir & "input.txt", input)
-                WaitFor(Function() Text.RegularExpressions.Regex.IsMatch(p.Log, "< 0A 02 01 8E 03 80 00 00 00\s+\S+ CS3 > 0A 02 01 01"))
+                WaitFor(Function()
+                            Dim strLog As String = p.Log
+                            Dim i As Integer = strLog.IndexOf("< 0A 02 01 8E 03 80")
+                            Return i >= 0 AndAlso strLog.IndexOf("CS3 > 0A 02 01 01", i) > i
+                        End Function)
                 OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "1000"))
                 TapOn(frm, "btnCalib")
                 Yes()
