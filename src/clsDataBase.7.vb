@@ -4,16 +4,17 @@
 Partial Friend Class clsDataBase
 
     ''' <summary>
-    ''' I_TYPE values of the IndexFile rows the image and log lists count. BitMap is
-    ''' Constans.FileType.Image.
+    ''' I_TYPE values (Constans.FileType) of the IndexFile rows that level 12's bars count, each
+    ''' that of the files its level lists: images, printouts, templates (from Tmpl_Results up),
+    ''' screenshots and database archives. BitMap is an image too.
     ''' </summary>
     Public Enum ImageType As Byte
-        BitMap
-        General
-        Calibration
-        Scans
-        Report
-        NetRaport
+        BitMap = FileType.Image
+        General = FileType.Image
+        Calibration = FileType.Printout
+        Scans = FileType.Tmpl_Results
+        Report = FileType.PrintScreen
+        NetRaport = FileType.DataBaseBackup
     End Enum
 
     ''' <summary>

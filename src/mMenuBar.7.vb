@@ -662,19 +662,19 @@ Partial Public Class mMenuBar
 
                 DisableBar()
 
-            Case 102 'General loggs
+            Case 102 ' Images
                 ' The enum is concatenated into the filter as its number, giving a filter like
                 ' "I_TYPE = n".
                 ValueText = mCount(TableName.IndexFile, "I_TYPE = " & ImageType.General, Nothing).ToString
-            Case 103 ' Calibration logs
+            Case 103 ' Printouts
                 ValueText = mCount(TableName.IndexFile, "I_TYPE = " & ImageType.Calibration, Nothing).ToString
-            Case 104 ' Scans
+            Case 104 ' Templates
                 ' This filter uses >=, so every I_TYPE at or above ImageType.Scans is counted. The
                 ' other log counts use exact matches.
                 ValueText = mCount(TableName.IndexFile, "I_TYPE >= " & ImageType.Scans, Nothing).ToString
-            Case 105 ' Reports
+            Case 105 ' Screenshots
                 ValueText = mCount(TableName.IndexFile, "I_TYPE = " & ImageType.Report, Nothing).ToString
-            Case 106 ' Raports
+            Case 106 ' Database archives
                 ValueText = mCount(TableName.IndexFile, "I_TYPE = " & ImageType.NetRaport, Nothing).ToString
             Case 107 ' User
                 rec = mGetRecord(TableName.Person, "*", "P_ID=" & GlobalVariables.ActiveUserID.ToString, "")
