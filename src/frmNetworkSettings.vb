@@ -448,7 +448,7 @@ Public Class frmNetworkSettings
         lblSubnetMask.Name = "lblSubnetMask"
         lblSubnetMask.MainText = "lblSubnetMask"
         lblSubnetMask.MainFont = FontLabel
-        lblSubnetMask.MainText = arrLang("frmInternet_003")
+        lblSubnetMask.MainText = arrLang("frmInternet_002")
         lblSubnetMask.TextAlign = mStretchPictbox.TextAlignType.MiddleLeft
         lblSubnetMask.Size = New Size(300, 50)
         lblSubnetMask.Location = New Point(70, 270)
@@ -461,7 +461,7 @@ Public Class frmNetworkSettings
         lblGateway.Name = "lblGateway"
         lblGateway.MainText = "lblGateway"
         lblGateway.MainFont = FontLabel
-        lblGateway.MainText = arrLang("frmInternet_002")
+        lblGateway.MainText = arrLang("frmInternet_003")
         lblGateway.TextAlign = mStretchPictbox.TextAlignType.MiddleLeft
         lblGateway.Size = New Size(300, 50)
         lblGateway.Location = New Point(70, 320)
