@@ -77,13 +77,16 @@ Partial Public Module modMain
 
     ''' <summary>
     ''' The unit with U_PHOTON_CODE code (a UnitSS, UNITS or UnitGroup value), with the decimal
-    ''' places of baseUnit. Code 255 and codes without a row give a unit without name.
+    ''' places a value of baseUnit needs in it: baseUnit's, and more where the unit's numbers are
+    ''' smaller (ppm with 0 decimals is % with 4). A baseUnit without tilt counts as tilt 1. Code
+    ''' 255 and codes without a row give a unit without name.
     ''' </summary>
     Public Function getUnit(ByVal code As Integer, ByVal baseUnit As Unit) As Unit
         Dim u As New Unit
         If code <> UNITS.FREE_UNIT Then u = findUnit("U_PHOTON_CODE", code.ToString)
         If u.Name Is Nothing Then u = newUnit("", code)
-        u.DP = baseUnit.DP
+        Dim sngTilt As Single = If(baseUnit.Tilt = 0, 1, baseUnit.Tilt)
+        u.DP = Math.Max(0, baseUnit.DP + CInt(Math.Ceiling(Math.Log10(sngTilt / u.Tilt) - 0.001)))
         Return u
     End Function
 

@@ -7,8 +7,8 @@ Imports Xunit
 ''' drives a form that a tap opens modally, TypeOn types on the text or numeric keyboard.
 ''' </summary>
 Public Module MenuScreens
-    ''' <summary>A warmed-up analyser of O2, gas temperature and CO2.</summary>
-    Public ReadOnly Analyser As String() = {"warmup 0", "sensor 1 0 O2_ELCH Procent 2 4.00", "sensor 1 1 TgasPhoton stC 1 180.5", "sensor 2 0 CO2_IR Procent 2 12.40"}
+    ''' <summary>A warmed-up analyser of O2, gas temperature, CO2 and CO.</summary>
+    Public ReadOnly Analyser As String() = {"warmup 0", "sensor 1 0 O2_ELCH Procent 2 4.00", "sensor 1 1 TgasPhoton stC 1 180.5", "sensor 2 0 CO2_IR Procent 2 12.40", "sensor 3 0 CO_ELCH ppm 0 120"}
 
     ''' <summary>Runs act on the program's UI thread; modal forms still open after 30 s are closed and fail it.</summary>
     Public Sub OnScreen(ByVal act As Action)
@@ -136,6 +136,18 @@ Public Class MenuTests
         Assert.Equal(0, Setting("SET_BLOCK98_UNIT"))
         program.Restart()
         Assert.Equal(CInt(Constans.UnitSS.ppm), pMeasureBlocks(98).displayUnit.PhotonCode)
+    End Sub
+
+    <Fact>
+    Public Sub APpmGasChosenInPercentShowsItsValue()
+        WaitFor(Function() pMeasureBlocks(5) IsNot Nothing)
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.ParametersTmp01)
+                     Tap(Bar(23))
+                     TapExtra(MainMenu.Controls.OfType(Of mMenuBar)().First(Function(b) b.ValueData = 5), 1) ' %
+                 End Sub)
+        ' CO's tile: 120 ppm is 0.0120 %.
+        WaitFor(Function() MainForm.Controls.Find("labValue", True).Any(Function(l) TypeOf l.Parent Is clsResDisplay AndAlso CType(l.Parent, clsResDisplay).BlockNumber = 5 AndAlso l.Text = "0.0120"))
     End Sub
 
     <Fact>
