@@ -282,13 +282,15 @@ Partial Public Module modMain
     ''' Puts a module into Modules(slot); with an address (module × 16 + channel) the slot is the
     ''' address's module. A status reply is the CPU's 7-byte frame or a sensor's 9-byte frame
     ''' (0A, module, then the same 7 bytes): 09, module type, firmware major, minor, -, CRC state
-    ''' (0 = good), -. Without a reply a module already there is kept, and a new one gets the given
-    ''' type. The serial number is the analyser's (SET_SERIAL).
+    ''' (0 = good), -. Without a reply a module already there is kept, and a new one is asked for
+    ''' its status with InitMeasureBlocks' orders (in demo mode, which asks no analyser, or without
+    ''' an answer it gets the given type). The serial number is the analyser's (SET_SERIAL).
     ''' </summary>
     Public Sub AddModule(ByVal slot As Integer, ByVal status As Byte(), ByVal address As Integer, _
                          ByVal type As Module_Type)
         If address > -1 Then slot = address >> 4
         If status Is Nothing AndAlso Modules(slot) IsNot Nothing Then Return
+        If status Is Nothing AndAlso Not TestMode Then status = CType(If(slot = 0, pCom.CPU_IR_Status(), pCom.GetStatus(CByte(slot))), Byte())
 
         Dim m As New ModulInfo
         m.Slot = slot

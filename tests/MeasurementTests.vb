@@ -19,8 +19,8 @@ Public Class MeasurementTests
     ''' <summary>
     ''' What the program's start sets up before the first reply: the database, the global arrays,
     ''' the settings (LoadSettings, and the active fuel's parameters, loadFuelParams) and the
-    ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line that is
-    ''' not open: its orders queue up unsent.
+    ''' units (InitMeasureBlocks with no module answering). pCom stands for a serial line on
+    ''' which nothing answers: its orders queue up unsent, each served at once without a reply.
     ''' </summary>
     Friend Shared Sub StartMeasuring()
         NewDiskWithDatabase()
@@ -36,8 +36,16 @@ Public Class MeasurementTests
         intSensorsCount = 0
         modCalculations.initUnits()
         pCom = CType(FormatterServices.GetUninitializedObject(GetType(clsCom)), clsCom)
-        GetType(clsCom).GetField("bufOrders", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(pCom, New Queue)
+        GetType(clsCom).GetField("bufOrders", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(pCom, New NoAnswer)
     End Sub
+
+    Private Class NoAnswer
+        Inherits Queue
+        Public Overrides Sub Enqueue(ByVal order As Object)
+            order.GetType().GetField("orderServed").SetValue(order, True)
+            MyBase.Enqueue(order)
+        End Sub
+    End Class
 
     ''' <summary>
     ''' A reply with one 10-byte record per sensor from offset 20: address, -, sensor code, value

@@ -48,6 +48,19 @@ Public Class ModuleTests
     End Sub
 
     <Fact>
+    Public Sub ASensorTakenOutAndPutBackShowsUnderItsModuleType()
+        Dim lines As String() = {"warmup 0", "module 3 0x20 1 0", "sensor 3 0 CO_ELCH ppm 0 35"}
+        Using p As RunningProgram = Started(lines)
+            WaitFor(Function() Modules(3) IsNot Nothing)
+            File.WriteAllLines(p.Dir & "input.txt", lines.Take(2))
+            WaitFor(Function() Modules(3) Is Nothing, 60)
+            File.WriteAllLines(p.Dir & "input.txt", lines)
+            WaitFor(Function() Modules(3) IsNot Nothing)
+            Assert.Equal("SensElch0", Modules(3).Name)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VoltageOutputRangeSetOnItsScreenReachesTheModule()
         ' O2 20.90 % drives output 8 (0-10 V, from 0 to 0 %: at its top), until its range is
         ' set to 0-5 V.
