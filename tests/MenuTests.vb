@@ -151,6 +151,17 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub Level12CountsTheScreenshotsItsLevelBelowLists()
+        OnScreen(Sub()
+                     Tap(NaviBar.BtnTable(7)) ' a screenshot
+                     OpenMenu(102)
+                     Assert.Equal("1", Bar(105).ValueText)
+                     Tap(Bar(105))
+                     Assert.Equal(1, PhotonMenu.PrintScrFilesList.Length)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TheBacklightChosenIsStoredAndSentToThePC104Controller()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.AnalyzerSettings)
