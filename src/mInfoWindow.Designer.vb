@@ -93,7 +93,7 @@ Partial Class mInfoWindow
         Me.WebBrowser.Capture = False
         Me.WebBrowser.Size = New System.Drawing.Size(640, 380)
         If File.Exists(Me.strFileToOpen) Then
-            Me.WebBrowser.Url = New System.Uri(Me.strFileToOpen)
+            Me.WebBrowser.Url = FileUri(Me.strFileToOpen)
         End If
 
         '-------------------------------------------

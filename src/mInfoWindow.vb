@@ -72,9 +72,9 @@ Public Class mInfoWindow
         'Manually navigate WebBrowser of the current HTML-Address
         Try
             If Not File.Exists(strNextSite) Then
-                WebBrowser.Url = New System.Uri(strPath & "nohelp.html")
+                WebBrowser.Url = FileUri(strPath & "nohelp.html")
             Else
-                WebBrowser.Url = New System.Uri(strNextSite)
+                WebBrowser.Url = FileUri(strNextSite)
             End If
         Catch exp As Exception
         End Try
@@ -85,9 +85,9 @@ Public Class mInfoWindow
     Private Sub IndexClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnIndex.Click
         Try
             If Not File.Exists(strPath & "index.html") Then
-                WebBrowser.Url = New System.Uri(strPath & "nohelp.html")
+                WebBrowser.Url = FileUri(strPath & "nohelp.html")
             Else
-                WebBrowser.Url = New System.Uri(strPath & "index.html")
+                WebBrowser.Url = FileUri(strPath & "index.html")
             End If
         Catch exp As Exception
         End Try
@@ -155,7 +155,7 @@ Public Class mInfoWindow
 
         Catch exp As System.IO.IOException
             ' An unreadable page is replaced by the fallback page, which raises Navigated again.
-            WebBrowser.Url = New System.Uri(strPath & "nohelp.html")
+            WebBrowser.Url = FileUri(strPath & "nohelp.html")
         Catch exp As Exception
         Finally
             If sr IsNot Nothing Then

@@ -233,8 +233,6 @@ Public Class mMenu
                 AddHandler Me.BarsTable(0).Click, AddressOf Me.FirmwareRecovery
                 AddHandler Me.BarsTable(1).Click, AddressOf Me.DataBaseRecovery
                 AddHandler Me.BarsTable(2).Click, AddressOf Me.BackupDataBase
-                ' The backup keeps the program too, for the firmware recovery list.
-                AddHandler Me.BarsTable(2).Click, AddressOf Me.BackupFirmware
                 AddHandler Me.BarsTable(3).MouseUp, AddressOf Me.ShowAddControls
                 AddHandler Me.BarsTable(4).Click, AddressOf Me.CopyCurrentDataBase
                 '

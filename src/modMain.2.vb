@@ -134,13 +134,19 @@ Partial Public Module modMain
         End Using
     End Function
 
+    ''' <summary>The file's Uri, as New Uri(path) gave it on the panel: Mono's Uri takes no "\" path.</summary>
+    Public Function FileUri(ByVal strPath As String) As Uri
+        Return New Uri(strPath.Replace("\"c, "/"c))
+    End Function
+
     ''' <summary>
-    ''' Application.DoEvents on a thread that runs a message loop. On the panel a worker thread's
+    ''' Application.DoEvents on a thread that runs a message loop or the main form (whose
+    ''' MessageLoop Mono turns False once a modal dialog has closed). On the panel a worker thread's
     ''' DoEvents pumped its own empty queue; Mono's pumps the one X connection of every window,
     ''' racing the form's thread (its invalid areas changed under it end the program).
     ''' </summary>
     Public Sub DoEvents()
-        If Application.MessageLoop Then Application.DoEvents()
+        If Application.MessageLoop OrElse (MainForm IsNot Nothing AndAlso MainForm.IsHandleCreated AndAlso Not MainForm.InvokeRequired) Then Application.DoEvents()
     End Sub
 #End Region
 

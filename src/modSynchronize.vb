@@ -263,12 +263,12 @@ Module modSynchronize
                         If FileList.Length > 0 Then
                             ' This is the reverse of the mapping in mStructureDataCheck: the stick
                             ' root is replaced by strHardDisk.
-                            strDirCopy = Replace(UsbDirList(intAInc).FullName, mPhoton_S.GlobalVariables.strActiveUSB, mPhoton_S.Constans.strHardDisk, 1, -1, CompareMethod.Binary)
+                            strDirCopy = DevicePath(UsbDirList(intAInc).FullName)
                             If Not System.IO.Directory.Exists(strDirCopy) Then
                                 System.IO.Directory.CreateDirectory(strDirCopy)
                             End If
                             For intBInc = 0 To FileList.Length - 1
-                                strFileCopy = Replace(FileList(intBInc).FullName, mPhoton_S.GlobalVariables.strActiveUSB, mPhoton_S.Constans.strHardDisk, 1, -1, CompareMethod.Binary)
+                                strFileCopy = DevicePath(FileList(intBInc).FullName)
                                 ' Existing device files are overwritten.
                                 System.IO.File.Copy(FileList(intBInc).FullName, strFileCopy, True)
                             Next intBInc
@@ -291,5 +291,10 @@ Module modSynchronize
             mWin.ShowDialog() : mWin.Dispose()
         End Try
     End Sub
+
+    ''' <summary>The device's path of a path on the stick: Mono's FullName has "/" where strActiveUSB has "\".</summary>
+    Private Function DevicePath(ByVal strUsbPath As String) As String
+        Return Replace(strUsbPath.Replace("/"c, "\"c), mPhoton_S.GlobalVariables.strActiveUSB, mPhoton_S.Constans.strHardDisk, 1, -1, CompareMethod.Binary)
+    End Function
 
 End Module
