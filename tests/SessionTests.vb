@@ -79,10 +79,18 @@ Public Class SessionTests
             Assert.Equal(2090, CInt(res("R_0_VALUE")))
             Assert.Equal(35, CInt(res("R_5_VALUE")))
 
-            OnProgram(Sub() Call New frmExport().ShowDialog(SID.ToString))
+            ' The CSV button of the session's bar (the newest first) on the sessions level of the quick menu.
+            OnProgram(Sub()
+                          Tap(StatusBar)
+                          Tap(QuickMenu.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Number = 5))
+                          TapExtra(Bar(PhotonMenu.SessionsLevelStart), 0)
+                      End Sub)
             Dim frm As frmExport = OnForm(Of frmExport)(Sub(f) Tap(f.Controls("btnExport")))
             Yes()
-            frm.Invoke(New MethodInvoker(AddressOf frm.Close))
+            ' Its close button closes and disposes the window; the program goes on.
+            frm.BeginInvoke(New MethodInvoker(Sub() Tap(frm.Controls("btnClose"))))
+            WaitFor(Function() frm.IsDisposed)
+            OnScreen(Sub() Assert.True(bolMenuVisible))
             Dim strCsv As String = File.ReadAllText(Directory.GetFiles(strStick & "mPhoton/results/", "session_" & SID & "_*.csv").Single())
             Assert.Contains("""20,9"";""%"";""35"";""ppm"";", strCsv)
         End Using
@@ -123,6 +131,30 @@ Public Class SessionTests
 
             Directory.Delete(strStick, True)
             WaitFor(Function() Not bolPenDrive AndAlso strActiveUSB = "")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheDatabaseAndAScreenshotCopiedToTheStickArriveThere()
+        Using p As New RunningProgram(O2)
+            Dim strStick As String = PlugStick(p)
+            MainForm.Invoke(New MethodInvoker(Sub() Tap(NaviBar.BtnTable(7))))
+            Dim strShot As String = Path.GetFileName(Directory.GetFiles(Constans.strData_Printscreen_Path).Single())
+            ' The current database from the data recovery level, then the screenshot from its list;
+            ' each says it is copied once it is there.
+            OnProgram(Sub()
+                          OpenMenu(111)
+                          Tap(Bar(115))
+                      End Sub)
+            Yes()
+            Assert.True(File.Exists(strStick & "mPhoton/database/" & Constans.strDB_File))
+            OnProgram(Sub()
+                          OpenMenu(102)
+                          Tap(Bar(105))
+                          TapExtra(Bar(PhotonMenu.PrintScrFilesLevelStart), 3)
+                      End Sub)
+            Yes()
+            Assert.True(File.Exists(strStick & strShot))
         End Using
     End Sub
 
