@@ -148,6 +148,7 @@ Public Class SessionTests
                       End Sub)
             Yes()
             Assert.True(File.Exists(strStick & "mPhoton/database/" & Constans.strDB_File))
+            WaitFor(Function() Not Application.OpenForms.OfType(Of mDecisionWindow)().Any())
             OnProgram(Sub()
                           OpenMenu(102)
                           Tap(Bar(105))
