@@ -195,8 +195,14 @@ Public Module TestDevice
             If GlobalVariables.MainForm IsNot Nothing AndAlso f.GetValue(GlobalVariables.MainForm) IsNot Nothing Then CType(f.GetValue(GlobalVariables.MainForm), Thread).Abort()
             ' The running jobs and a zeroing (its own pool thread) end with their serial orders.
             WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
-            ' Application.Exit, as the program's own shutdown ends it (frmMain.vb:499): every form closes at once, so no timer ticks on a disposed one.
-            If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then GlobalVariables.MainForm.Invoke(New MethodInvoker(AddressOf Application.Exit))
+            ' Application.Exit, as the program's own shutdown ends it (frmMain.vb:499), with the quick menu hidden first:
+            ' its hide timer, pending for 6 s after the start, would tick on the closed status bar.
+            If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then
+                GlobalVariables.MainForm.Invoke(New MethodInvoker(Sub()
+                                                                     GlobalVariables.QuickMenu.Hide()
+                                                                     Application.Exit()
+                                                                 End Sub))
+            End If
             thProgram.Join(10000)
             ' The servers, the database and the skin, as the job loop's shutdown closes them.
             If GlobalVariables.Serwerek IsNot Nothing Then GlobalVariables.Serwerek.stopThreade()
