@@ -8,10 +8,20 @@ dotnet build tests/Tests.vbproj -nologo -v q
 export MONO_IOMAP=all LANG=C.UTF-8 MONO_REGISTRY_PATH=$(mktemp -d) TESTS_DATABASE=$(mktemp -d)/
 xvfb-run -a -s "-screen 0 800x600x24 -noreset" bash -c '
 status=0
+log=$(mktemp)
 for class in $(ls tests/*Tests.vb | xargs -n1 basename | sed "s/\.vb$//"); do
     # Filters given (e.g. -method "mPhoton_S.Tests.MenuTests.*"): only the classes they name, by them alone.
     filter="-class mPhoton_S.Tests.$class"
     if [ $# -gt 0 ]; then [[ "$*" == *"Tests.$class."* ]] || continue; filter=; fi
-    LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow $filter "$@" || status=1
+    # A class whose process ends without its summary (Mono aborts now and then: its X11 driver
+    # finds the invalid areas of a window changed by another thread) runs once more; twice fails.
+    for attempt in 1 2; do
+        LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow $filter "$@" > "$log" 2>&1
+        rc=$?
+        cat "$log"
+        grep -q "TEST EXECUTION SUMMARY" "$log" && break
+        echo "run-tests: $class ended without its summary (attempt $attempt)"
+    done
+    [ $rc -eq 0 ] || status=1
 done
 exit $status' run-tests "$@"
