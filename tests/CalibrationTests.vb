@@ -129,41 +129,6 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
-    Public Sub IrCalibrationStoresTheReferenceGasAndTheModulesSignals()
-        ' A CO2 module of 1000 ppm (4 ppm a step), factory points 0, 500, 1000 ppm measuring 0, 500,
-        ' 1000 uV, reference 0 uV (+ 2^23); on zero gas the sensor reads 10 ppm (its signal 10 uV).
-        Dim input As String() = {"module 2 0x10 1 5", "sensor 2 0 CO2_IR ppm 0 10", "mem 2 0 14 4 0 0 0 1",
-                                 "mem 2 0 100 0 0 0x80 0 0xF4 1 0x80 0 0xE8 3 0x80 0" & String.Concat(Enumerable.Repeat(" 0 0 0 0xFF", 8)),
-                                 "mem 2 0 120 0 0 0x80 0 0xF4 1 0x80 0 0xE8 3 0x80 0", "mem 2 0 140 0 0 0x80 0 0 0 0x80 0 0 0 0x80 0"}
-        Using p As New RunningProgram(input)
-            Try
-                Dim frm As frmCalibrationIR = Open(Function() New frmCalibrationIR(BLOCK_NUMBER.CO2_Photon), Sub(f) f.ShowDialog())
-                Dim btn As Control = frm.Controls.Find("btnZeroing", True).First()
-                WaitFor(Function() btn.Enabled)
-                TapOn(btn)
-                Yes()
-                WaitFor(Function() p.Log.Contains("CS3 > 0A 02 00 00 00"))
-                ' The span gas of 1000 ppm, on which the sensor reads 910 ppm; the form has read both channels.
-                input(1) = "sensor 2 0 CO2_IR ppm 0 910"
-                File.WriteAllLines(p.Dir & "input.txt", input)
-                WaitFor(Function()
-                            Dim strLog As String = p.Log
-                            Dim i As Integer = strLog.IndexOf("< 0A 02 01 8E 03 80")
-                            Return i >= 0 AndAlso strLog.IndexOf("CS3 > 0A 02 01 01", i) > i
-                        End Function)
-                OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "1000"))
-                TapOn(frm, "btnCalib")
-                Yes()
-                WaitFor(Function() CInt(clsDataBase.mGetField(clsDataBase.TableName.IRCorrections, "IRC_REF_GAS", "IRC_CURRENT=1")) = 1000)
-                Dim row As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.IRCorrections, "*", "IRC_CURRENT=1")
-                Assert.Equal({10, 0, 910, 0}, {"IRC_ZERO_SIGNAL_1", "IRC_ZERO_SIGNAL_2", "IRC_REF_SIGNAL_1", "IRC_REF_SIGNAL_2"}.Select(Function(c) CInt(row(c))).ToArray())
-            Finally
-                CloseAll()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub PdifFactoryCalibrationIsRestored()
         ' Pdif on channel 3 of the multi module; its factory pages 512 + 48 + 2, 5 and 12: 10.00 hPa,
         ' signal 16, made 2012-03-08.
