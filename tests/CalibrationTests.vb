@@ -58,16 +58,12 @@ Public Module Screens
         Return CStr(frm.Invoke(New Func(Of String)(Function() frm.Controls.Find(strName, True).First().Text)))
     End Function
 
-    ''' <summary>
-    ''' Closes every modal screen still open, and stops the quick menu's hiding timer, which would
-    ''' otherwise tick into the closed program.
-    ''' </summary>
+    ''' <summary>Closes every modal screen still open.</summary>
     Public Sub CloseAll()
         MainForm.Invoke(New MethodInvoker(Sub()
                                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).Reverse().ToArray()
                                                   f.Close()
                                               Next
-                                              QuickMenu.Hide()
                                           End Sub))
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Any(Function(x) x.Modal AndAlso x.Visible))
     End Sub
