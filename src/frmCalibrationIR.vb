@@ -241,7 +241,7 @@ Public Class frmCalibrationIR
 
         Else
             newCorr = cbCorrectionsList.Items.Item(0)
-            newCorr.RefGas = CInt(txtRefGas.Text)
+            newCorr.RefGas = CInt(ChangeUnit(sngGasCalibBase, uBaseUnit, uPPM, False))
             cbCorrectionsList.Items.Item(0) = newCorr
         End If
 

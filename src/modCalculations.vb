@@ -897,6 +897,9 @@ Public Module modCalculations
             InitAnaoutsBlocks(pBuffers)
 
             CheckSensors()
+            ' The modules' own data (calibration pressure, compensations, flow factor) is read
+            ' into their blocks in the background.
+            ThreadPool.QueueUserWorkItem(AddressOf pCom.updateSensorsData_th)
         Catch ex As Exception
 
         Finally

@@ -255,6 +255,7 @@ Partial Public Module modMain
             Case SENSOR_CODE.TambPhoton : Return BLOCK_NUMBER.TambPhoton
             Case SENSOR_CODE.TgasPhoton : Return BLOCK_NUMBER.TgasPhoton
             Case SENSOR_CODE.PFlow : Return BLOCK_NUMBER.Pflow
+            Case SENSOR_CODE.Ubat : Return BLOCK_NUMBER.Ubat
             Case 133 : Return BLOCK_NUMBER.PumpFlowPhoton
             Case 135 : Return BLOCK_NUMBER.PumpFlowDryer
             Case Else : Return BLOCK_NUMBER.NONE

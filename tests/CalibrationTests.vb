@@ -96,26 +96,54 @@ Public Class CalibrationTests
         End Using
     End Sub
     Private Const IR As String = "sensor 2 0 CO2_IR Procent 2 3.10"
+    ''' <summary>Its range, which the program reads at the start: 4 ppm a step, divider 1.</summary>
+    Private Const IRRange As String = "mem 2 0 14 4 0 0 0 1"
 
     <Fact>
-    Public Sub IrZeroingIsSentAndTheSensorRestarted()
-        ' Its range (4 ppm a step, divider 1) and three factory points: gas 0, 500, 1000 ppm,
-        ' measuring signal 100000, 80000, 65000, reference signal 50000 (+ 2^23); no more points.
-        Using p As New RunningProgram("module 2 0x10 1 5", IR, "mem 2 0 14 4 0 0 0 1",
-                                      "mem 2 0 100 0 0 0x80 0 0xF4 1 0x80 0 0xE8 3 0x80 0" & String.Concat(Enumerable.Repeat(" 0 0 0 0xFF", 8)),
-                                      "mem 2 0 120 0xA0 0x86 0x81 0 0x80 0x38 0x81 0 0xE8 0xFD 0x80 0",
-                                      "mem 2 0 140 0x50 0xC3 0x80 0 0x50 0xC3 0x80 0 0x50 0xC3 0x80 0")
+    Public Sub IrZeroingAndCalibrationWriteTheCurveThroughTheSignalsRead()
+        ' The gas at 1013.0 + 2.0 hPa (Pabs and its gauge pressure on the multi module); a CO2 module
+        ' of 20.48 % (800 ppm a step, divider 100), factory points 0, 10, 20 % measuring 0, 1000,
+        ' 2000 uV, reference 0 uV (+ 2^23); on zero gas it reads 0.10 % (10 uV).
+        Dim input As String() = {"module 1 0x70 2 1", "sensor 1 3 Pabs hPa 1 1013.0", "sensor 1 5 Ubat hPa 1 2.0",
+                                 "module 2 0x10 1 5", "sensor 2 0 CO2_IR Procent 2 0.10", "mem 2 0 14 0x20 3 0 0 100",
+                                 "mem 2 0 100 0 0 0x80 0 0xA0 0x86 0x81 0 0x40 0x0D 0x83 0" & String.Concat(Enumerable.Repeat(" 0 0 0 0xFF", 8)),
+                                 "mem 2 0 120 0 0 0x80 0 0xE8 3 0x80 0 0xD0 7 0x80 0", "mem 2 0 140 0 0 0x80 0 0 0 0x80 0 0 0 0x80 0"}
+        Using p As New RunningProgram(input)
             Try
+                ' The module's calibration pressure (its default 1000.0 hPa) and the gas's pressure are in.
+                WaitFor(Function() GasPress = 10150 AndAlso pMeasureBlocks(BLOCK_NUMBER.CO2_Photon).CalibPress = 10000)
                 Dim frm As frmCalibrationIR = Open(Function() New frmCalibrationIR(BLOCK_NUMBER.CO2_Photon), Sub(f) f.ShowDialog())
-                ' The curves are read on a thread of the form's own, which frees the buttons after.
                 Dim btn As Control = frm.Controls.Find("btnZeroing", True).First()
                 WaitFor(Function() btn.Enabled)
                 TapOn(btn)
                 Yes()
+                ' The zeroing is sent and the sensor restarted; the sensor keeps the zero signal of channel 0.
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 05 00 00 80") AndAlso p.Log.Contains("CS3 > 0A 02 00 00 00"))
-                ' The zero signal of channel 0 (310 = 3.10 %) is kept by the sensor.
-                Assert.Equal(New Byte() {&H36, 1, &H80}, CType(MainForm.Invoke(New Func(Of Object)(Function() pCom.ReadMemory_EE(2, 256 + 9, clsCom.Sensor_MemType.EEPROM))), Byte()).Skip(3).Take(3).ToArray())
-                ' Closed with its button, which stops its reading timer.
+                Assert.Equal(New Byte() {10, 0, &H80}, CType(MainForm.Invoke(New Func(Of Object)(Function() pCom.ReadMemory_EE(2, 256 + 9, clsCom.Sensor_MemType.EEPROM))), Byte()).Skip(3).Take(3).ToArray())
+                ' The span gas of 10 %, on which the sensor reads 9.80 %; the form has read both channels.
+                input(4) = "sensor 2 0 CO2_IR Procent 2 9.80"
+                File.WriteAllLines(p.Dir & "input.txt", input)
+                WaitFor(Function()
+                            Dim strLog As String = p.Log
+                            Dim i As Integer = strLog.IndexOf("< 0A 02 01 D4 03 80")
+                            Return i >= 0 AndAlso strLog.IndexOf("CS3 > 0A 02 01 01", i) > i
+                        End Function)
+                ' The reference gas typed twice, 1 then 10 %.
+                OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "1"))
+                OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "10"))
+                TapOn(frm, "btnCalib")
+                Yes()
+                WaitFor(Function() CInt(clsDataBase.mGetField(clsDataBase.TableName.IRCorrections, "IRC_REF_GAS", "IRC_CURRENT=1")) = 100000)
+                Dim row As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.IRCorrections, "*", "IRC_CURRENT=1")
+                Assert.Equal({10, 0, 980, 0}, {"IRC_ZERO_SIGNAL_1", "IRC_ZERO_SIGNAL_2", "IRC_REF_SIGNAL_1", "IRC_REF_SIGNAL_2"}.Select(Function(c) CInt(row(c))).ToArray())
+                Dim labRefGas As Control = CType(GetType(frmCalibrationIR).GetField("labRefGas", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), Control)
+                Assert.Equal("10 %", CStr(frm.Invoke(New Func(Of String)(Function() labRefGas.Text))))
+                ' Pages 40..: the factory points' signals on the new curve, which the gas at 1015.0 hPa
+                ' puts through 10 uV at 0 % and 980 uV at 10 % x 1015 / 1000 (factory 1015 uV).
+                Assert.Contains("CS3 > 0A 02 13 28 00 0A 00 80", p.Log)
+                Assert.Contains("CS3 > 0A 02 13 29 00 C6 03 80", p.Log)
+                ' Closed with its button while it reads the curves back (its factory points first).
+                WaitFor(Function() p.Log.LastIndexOf("CS3 > 0A 02 11 64 00") > p.Log.IndexOf("CS3 > 0A 02 13 2A 00"))
                 TapOn(frm, "btnClose")
                 WaitFor(Function() Not frm.Visible)
             Finally
@@ -179,7 +207,7 @@ Public Class CalibrationTests
     <Fact>
     Public Sub ModuleScreenShowsTheModuleAndWritesTheStatusLog()
         ' An IR module keeping CRCs whose memory checksum is wrong (status byte 7 = 1).
-        Using p As New RunningProgram("module 2 0x10 1 5", IR, "crc 2 1")
+        Using p As New RunningProgram("module 2 0x10 1 5", IR, IRRange, "crc 2 1")
             Try
                 bolPenDrive = True
                 strActiveUSB = p.Dir
@@ -204,7 +232,7 @@ Public Class CalibrationTests
 
     <Fact>
     Public Sub ModuleMemoryIsRestoredFromItsCurrentBackup()
-        Using p As New RunningProgram("module 2 0x10 1 5", IR, "crc 2")
+        Using p As New RunningProgram("module 2 0x10 1 5", IR, IRRange, "crc 2")
             Try
                 ' The module's 1024 pages of 4 bytes and their CRC-16/CCITT.
                 Dim image(4097) As Byte
@@ -236,7 +264,7 @@ Public Class CalibrationTests
 
     <Fact>
     Public Sub TheModulesFlashBackupIsReadAgainAfterAZeroing()
-        Using p As New RunningProgram("warmup 0", "module 2 0x10 1 5", IR)
+        Using p As New RunningProgram("warmup 0", "module 2 0x10 1 5", IR, IRRange)
             Try
                 Measuring()
                 Dim strBackup As String = Constans.strData_Flash_Path & "flash_" & Modules(2).SerialNo & "_" & Modules(2).Name & ".br"
