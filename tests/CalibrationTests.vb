@@ -58,10 +58,16 @@ Public Module Screens
         Return CStr(frm.Invoke(New Func(Of String)(Function() frm.Controls.Find(strName, True).First().Text)))
     End Function
 
-    ''' <summary>Closes every modal screen still open.</summary>
+    ''' <summary>
+    ''' Closes every modal screen still open, its reading timers stopped as its close button stops
+    ''' them: they would tick on after the screen, on the program's thread.
+    ''' </summary>
     Public Sub CloseAll()
         MainForm.Invoke(New MethodInvoker(Sub()
                                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).Reverse().ToArray()
+                                                  For Each fi As Reflection.FieldInfo In f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(Timer))
+                                                      If fi.GetValue(f) IsNot Nothing Then CType(fi.GetValue(f), Timer).Enabled = False
+                                                  Next
                                                   f.Close()
                                               Next
                                           End Sub))

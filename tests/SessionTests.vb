@@ -50,6 +50,8 @@ Public Class SessionTests
         OnProgram(Sub() Tap(NaviBar.BtnTable(5)))
         Yes()
         WaitFor(Function() session_1ID = 0)
+        ' StopRecording clears it first; StoreSessionToDB writes S_COUNT and S_DURATION after it, on the program's thread.
+        MainForm.Invoke(New MethodInvoker(Sub() Assert.Equal(0, session_1ID)))
         Return SID
     End Function
 

@@ -117,7 +117,7 @@ Public Module TestDevice
     ''' directory meanwhile) and the analyser stand-in on its other end, reading the given input
     ''' lines (input.txt; its log is orders.log). It returns once an operator, the first of the
     ''' select form, is chosen and the main screen is up. Dispose stops the job loop, waits for the
-    ''' jobs that run, closes the program and its serial threads and ends the stand-ins.
+    ''' jobs that run, closes the program, ends its job loop through its own shutdown and ends the stand-ins.
     ''' </summary>
     Public Class RunningProgram
         Implements IDisposable
@@ -191,8 +191,6 @@ Public Module TestDevice
 
         Public Sub Dispose() Implements IDisposable.Dispose
             GlobalVariables.bolTimerEnabled = False
-            Dim f As FieldInfo = GetType(frmMain).GetField("thTimTick", BindingFlags.NonPublic Or BindingFlags.Instance)
-            If GlobalVariables.MainForm IsNot Nothing AndAlso f.GetValue(GlobalVariables.MainForm) IsNot Nothing Then CType(f.GetValue(GlobalVariables.MainForm), Thread).Abort()
             ' The running jobs and a zeroing (its own pool thread) end with their serial orders.
             WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
             ' Application.Exit, as the program's own shutdown ends it (frmMain.vb:499), with the quick menu hidden first:
@@ -203,17 +201,23 @@ Public Module TestDevice
                                                                      Application.Exit()
                                                                  End Sub))
             End If
-            thProgram.Join(10000)
-            ' The servers, the database and the skin, as the job loop's shutdown closes them.
-            If GlobalVariables.Serwerek IsNot Nothing Then GlobalVariables.Serwerek.stopThreade()
-            If GlobalVariables.SerwerUDP IsNot Nothing Then GlobalVariables.SerwerUDP.stopThreade()
-            If GlobalVariables.SerwMODBUS IsNot Nothing Then GlobalVariables.SerwMODBUS.stopThreade()
-            If GlobalVariables.pCom IsNot Nothing Then
-                GlobalVariables.pCom.bolStopThreads = True
-                GlobalVariables.pCom.ClosePort()
+            ' Its thread then leaves Sub Main, unless Mono loses the quit (the thread then idles in its loop): the test goes on.
+            thProgram.Join(2000)
+            ' Then the job loop ends through the program's own shutdown, as Yes to the power key's question sets it
+            ' (frmMain.ShowShutDownWnd): it closes the serial line, the servers, the database and the skin, and leaves its loop.
+            Dim thTimTick As Thread = If(GlobalVariables.MainForm Is Nothing, Nothing, CType(GetType(frmMain).GetField("thTimTick", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(GlobalVariables.MainForm), Thread))
+            If thTimTick IsNot Nothing AndAlso thTimTick.IsAlive Then
+                GlobalVariables.bolShuttingDownWndOpen = True
+                GlobalVariables.bolShuttingDownConfirmed = True
+                GlobalVariables.bolWylaczProgram = True
+                GlobalVariables.bolTimerEnabled = True
+                Assert.True(thTimTick.Join(60000))
             End If
+            ' As a new process has them: the database works again, a later start asks before it shuts down.
+            GlobalVariables.bolWylaczProgram = False
+            GlobalVariables.bolShuttingDownWndOpen = False
+            GlobalVariables.bolShuttingDownConfirmed = False
             clsDataBase.Dispose()
-            clsResources.Dispose()
             Environment.CurrentDirectory = strOldDir
             For Each p As Process In Enumerable.Reverse(processes) ' the analyser before its pty, which it leaves when the pty goes
                 If Not p.HasExited Then p.Kill()
