@@ -65,8 +65,8 @@ Public Module Screens
     Public Sub CloseAll()
         MainForm.Invoke(New MethodInvoker(Sub()
                                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).Reverse().ToArray()
-                                                  For Each fi As Reflection.FieldInfo In f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(Timer))
-                                                      If fi.GetValue(f) IsNot Nothing Then CType(fi.GetValue(f), Timer).Enabled = False
+                                                  For Each tim As Timer In f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Select(Function(x) x.GetValue(f)).OfType(Of Timer)()
+                                                      tim.Enabled = False
                                                   Next
                                                   f.Close()
                                               Next

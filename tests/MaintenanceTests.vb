@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 Imports mPhoton_S
@@ -33,10 +32,6 @@ Public Class MaintenanceTests
         watchdog.Dispose()
         clsDataBase.Dispose()
     End Sub
-
-    Private Shared Function Field(Of T)(obj As Object, strName As String) As T
-        Return CType(obj.GetType().GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), T)
-    End Function
 
     ''' <summary>
     ''' Runs act on the UI thread once a form of type T is shown. The polling runs on the steady

@@ -84,6 +84,11 @@ Public Module TestDevice
         End Try
     End Function
 
+    ''' <summary>A private field of obj, as its own class reads it.</summary>
+    Public Function Field(Of T)(obj As Object, strName As String) As T
+        Return CType(obj.GetType().GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), T)
+    End Function
+
     ''' <summary>A tap: MouseDown, MouseUp and Click, as the control would get them.</summary>
     Public Sub Tap(ByVal ctl As Control)
         Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
@@ -205,7 +210,7 @@ Public Module TestDevice
             thProgram.Join(2000)
             ' Then the job loop ends through the program's own shutdown, as Yes to the power key's question sets it
             ' (frmMain.ShowShutDownWnd): it closes the serial line, the servers, the database and the skin, and leaves its loop.
-            Dim thTimTick As Thread = If(GlobalVariables.MainForm Is Nothing, Nothing, CType(GetType(frmMain).GetField("thTimTick", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(GlobalVariables.MainForm), Thread))
+            Dim thTimTick As Thread = If(GlobalVariables.MainForm Is Nothing, Nothing, Field(Of Thread)(GlobalVariables.MainForm, "thTimTick"))
             If thTimTick IsNot Nothing AndAlso thTimTick.IsAlive Then
                 GlobalVariables.bolShuttingDownWndOpen = True
                 GlobalVariables.bolShuttingDownConfirmed = True
