@@ -200,14 +200,25 @@ Public Module TestDevice
             WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
             ' Application.Exit, as the program's own shutdown ends it (frmMain.vb:499), with the quick menu hidden first:
             ' its hide timer, pending for 6 s after the start, would tick on the closed status bar.
+            ' Mono posts that quit to the main form's window and drops it once the window's destroy has been handled; the thread
+            ' would idle on in its loop and handle the next started program's windows too (the invalid areas of a window changed
+            ' by two threads: Mono's X11 race). So the quit also goes, through Mono's internal PostMessage, to a window of the
+            ' thread that stands, each second until the thread has left Sub Main.
+            Dim keeper As Control = Nothing
             If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then
                 GlobalVariables.MainForm.Invoke(New MethodInvoker(Sub()
                                                                      GlobalVariables.QuickMenu.Hide()
+                                                                     keeper = New Control
+                                                                     keeper.CreateControl()
                                                                      Application.Exit()
                                                                  End Sub))
+                Dim post As MethodInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic Or BindingFlags.Static).Single(Function(m) m.Name = "PostMessage" AndAlso m.GetParameters().Length = 4)
+                For i As Integer = 1 To 30
+                    If thProgram.Join(1000) Then Exit For
+                    post.Invoke(Nothing, {keeper.Handle, [Enum].ToObject(post.GetParameters()(1).ParameterType, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
+                Next
             End If
-            ' Its thread then leaves Sub Main, unless Mono loses the quit (the thread then idles in its loop): the test goes on.
-            thProgram.Join(2000)
+            Assert.False(thProgram.IsAlive)
             ' Then the job loop ends through the program's own shutdown, as Yes to the power key's question sets it
             ' (frmMain.ShowShutDownWnd): it closes the serial line, the servers, the database and the skin, and leaves its loop.
             Dim thTimTick As Thread = If(GlobalVariables.MainForm Is Nothing, Nothing, Field(Of Thread)(GlobalVariables.MainForm, "thTimTick"))
