@@ -204,8 +204,8 @@ Public Module TestDevice
             ' would idle on in its loop and handle the next started program's windows too (the invalid areas of a window changed
             ' by two threads: Mono's X11 race). So the quit also goes, through Mono's internal PostMessage, to a window of the
             ' thread that stands, each second until the thread has left Sub Main.
-            Dim keeper As Control = Nothing
             If GlobalVariables.MainForm IsNot Nothing AndAlso GlobalVariables.MainForm.IsHandleCreated Then
+                Dim keeper As Control = Nothing
                 GlobalVariables.MainForm.Invoke(New MethodInvoker(Sub()
                                                                      GlobalVariables.QuickMenu.Hide()
                                                                      keeper = New Control
@@ -213,9 +213,10 @@ Public Module TestDevice
                                                                      Application.Exit()
                                                                  End Sub))
                 Dim post As MethodInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic Or BindingFlags.Static).Single(Function(m) m.Name = "PostMessage" AndAlso m.GetParameters().Length = 4)
+                Dim quit As Object() = {keeper.Handle, [Enum].ToObject(post.GetParameters()(1).ParameterType, &H12), IntPtr.Zero, IntPtr.Zero} ' WM_QUIT
                 For i As Integer = 1 To 30
                     If thProgram.Join(1000) Then Exit For
-                    post.Invoke(Nothing, {keeper.Handle, [Enum].ToObject(post.GetParameters()(1).ParameterType, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
+                    post.Invoke(Nothing, quit)
                 Next
             End If
             Assert.False(thProgram.IsAlive)
