@@ -196,8 +196,9 @@ Public Module TestDevice
 
         Public Sub Dispose() Implements IDisposable.Dispose
             GlobalVariables.bolTimerEnabled = False
-            ' The running jobs and a zeroing (its own pool thread) end with their serial orders.
-            WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 120)
+            ' The running jobs and a zeroing (its own pool thread) end with their serial orders. After a zeroing, job 16 reads
+            ' every module's 1024 flash pages again (UpdateCRCinSensors): up to about a minute here, longer under load.
+            WaitFor(Function() GlobalVariables.intBusyThreads = 0 AndAlso Not GlobalVariables.SendCO2ZeroLevel, 300)
             ' Application.Exit, as the program's own shutdown ends it (frmMain.vb:499), with the quick menu hidden first:
             ' its hide timer, pending for 6 s after the start, would tick on the closed status bar.
             ' Mono posts that quit to the main form's window and drops it once the window's destroy has been handled; the thread
