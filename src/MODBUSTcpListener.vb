@@ -13,7 +13,8 @@ Public Class MODBUSTcpListener
 
     Function ArrayToInt(ByVal arrTab() As Byte, ByVal iOffset As Integer) As Integer
         Dim iInteger As Integer
-        iInteger = arrTab(iOffset) + arrTab(iOffset + 1) * 256 + arrTab(iOffset + 2) * 256 * 256 + arrTab(iOffset + 3) + 16777216
+        iInteger = arrTab(iOffset) + arrTab(iOffset + 1) * 256 + arrTab(iOffset + 2) * 256 * 256 + (CInt(arrTab(iOffset + 3)) << 24)
+        Return iInteger
 
     End Function
 
@@ -38,15 +39,22 @@ Public Class MODBUSTcpListener
                     Dim tcpCon As Net.Sockets.TcpClient = server.AcceptTcpClient
 
                     nstream = tcpCon.GetStream
+                    Soket = tcpCon.Client
 
                     Dim int As Integer = 1
+                    Dim iDane As Integer = 0
                     While (int <> 0)
-                        int = nstream.Read(bytesReceived, 0, bytesReceived.Length)
+                        int = nstream.Read(bytesReceived, iDane, bytesReceived.Length - iDane)
 
                         If int = 0 Then
                             System.Threading.Thread.Sleep(50)
                             Exit While
                         End If
+                        iDane += int
+
+                        Do While iDane >= 6
+                        Dim iRamka As Integer = 6 + bytesReceived(5) + bytesReceived(4) * 256
+                        If iDane < iRamka Then Exit Do
 
                         Try
 
@@ -128,26 +136,16 @@ Public Class MODBUSTcpListener
                                         subZapiszRejestrNr(bytesReceived(9), bytesReceived(8), bytesReceived(11), bytesReceived(10))
 
                                     Case Else
-                                        ReDim msg(11)
-                                        ReDim wyTablica(0)
-                                        wyTablica(0) = 1
-
-                                        ReDim msg(wyTablica.Length + 8)
-
+                                        ReDim msg(8)
                                         msg(0) = bytesReceived(0)
                                         msg(1) = bytesReceived(1)
                                         msg(2) = bytesReceived(2)
                                         msg(3) = bytesReceived(3)
-
+                                        msg(4) = 0
+                                        msg(5) = 3
                                         msg(6) = bytesReceived(6)
-                                        msg(7) = bytesReceived(7)
-
-                                        msg(4) = (2 * (bytesReceived(11) + bytesReceived(10) * 256) + 3) \ 256
-                                        msg(5) = (2 * (bytesReceived(11) + bytesReceived(10) * 256) + 3) Mod 256
-
-                                        msg(8) = 2 * (bytesReceived(11) + bytesReceived(10) * 256)
-
-                                        System.Array.Copy(wyTablica, 0, msg, 9, wyTablica.Length)
+                                        msg(7) = CByte(bytesReceived(7) Or &H80)
+                                        msg(8) = 1
                                 End Select
 
 
@@ -161,6 +159,9 @@ Public Class MODBUSTcpListener
                             server.Stop()
                             Exit While
                         End Try
+                        System.Array.Copy(bytesReceived, iRamka, bytesReceived, 0, iDane - iRamka)
+                        iDane -= iRamka
+                        Loop
                     End While
 
                     tcpCon.Close()
@@ -276,7 +277,7 @@ Public Class MODBUSTcpListener
                 tymArr(0) = il
                 tymArr(1) = 0
 
-            Case 40000
+            Case 40000, 40240
 
                 tymArr(0) = ActiveFuelID
                 tymArr(1) = 0
@@ -330,6 +331,7 @@ Public Class MODBUSTcpListener
 
             Case 40249
                 tymArr(0) = BacklightLevel
+                tymArr(1) = 0
 
             Case Else
                 tymArr(0) = 255
@@ -570,8 +572,9 @@ Public Class MODBUSTcpListener
 
 
     Public Sub stopThreade()
-        If server IsNot Nothing Then server.Stop()
         bolStopThread = True
+        If server IsNot Nothing Then server.Stop()
+        If Soket IsNot Nothing Then Soket.Close()
     End Sub
 
 
