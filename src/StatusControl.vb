@@ -16,6 +16,7 @@ Class StatusControl
             Return MyBase.Text
         End Get
         Set(ByVal value As String)
+            MyBase.Text = value
             ' Text appears on image 0 only.
             If IcosBox(0) IsNot Nothing Then
                 IcosBox(0).MainText = value
