@@ -114,15 +114,15 @@ Public Class clsButton
     ''' </summary>
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
         Try
-            If Not Me.Enabled Or _disabled Then Exit Sub 'Nothing should happen.
+            If Not Me.Enabled Or _disabled Then _isDown = False : Me.Refresh() : Exit Sub 'Nothing should happen.
             If _isDown = True Then
                 'дествия при отжатии, после нажатия на кнопку
-                Me.OnClick(Nothing) 'виртуальный щелчок
+                Me.OnClick(e) 'виртуальный щелчок
             Else
                 _isDown = False
                 Me.Refresh()
-                MyBase.OnMouseUp(e) 'raise overridden event.
             End If
+            MyBase.OnMouseUp(e) 'raise overridden event.
 
         Catch ex As Exception
 
@@ -267,11 +267,11 @@ Public Class clsButton
             Else
                 Me.foreColorTmp = Me.ForeColor
             End If
-            e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.foreColorTmp), sz, sf)
+            Using br As New SolidBrush(Me.foreColorTmp)
+                e.Graphics.DrawString(Me.Text, Me.Font, br, sz, sf)
+            End Using
         End If
 
-
-        g.Dispose()
 
     End Sub
 
@@ -323,6 +323,8 @@ Public Class clsButton
                 Me._background = New Bitmap(Me.ParentBg)
                 ImageLoader.AlphaBMP.getAlphaBitmapStr(Me._background, clsResources.getBitmapStream(Me._background_alpha))
                 e.Graphics.DrawImage(Me._background, 0, 0)
+                Me._background.Dispose()
+                Me._background = Nothing
             End If
         End If
     End Sub
