@@ -126,8 +126,7 @@ Public Class clsComAnaIns
         thread.Start()
         thread.Join()
         bolOrderSended = False
-        ' A short answer does not set comError, so the buffer is returned with its unfilled bytes
-        ' left at zero.
+        ' A short answer leaves no data, so Nothing is returned for it.
         If Not (comError) Then
             Return orderAnswer.getData()
         Else
@@ -273,8 +272,9 @@ Public Class clsComAnaIns
                         End Try
                     Loop While numError < 3 And numAnswer < answerBuf.Length
 
-                    ' A short answer only raises intErrorCounter.
+                    ' A short answer raises intErrorCounter and leaves no data.
                     If numAnswer <> answerBuf.Length Then
+                        answerBuf = Nothing
                         intErrorCounter += 1
                         Exit Sub
                     End If
