@@ -86,6 +86,7 @@ Public Class clsComIxralor
     ''' PrintWriter. Each call starts Tmp.txt empty.
     ''' </summary>
     Public Sub ResetIxralor()
+        If Not (PrintWriter Is Nothing) Then PrintWriter.Close()
         If IO.File.Exists(strIxralorTemplates_Path & "Tmp.txt") Then IO.File.Delete(strIxralorTemplates_Path & "Tmp.txt")
         PrintStream = IO.File.Create(strIxralorTemplates_Path & "Tmp.txt")
         PrintStream.Close()
@@ -238,9 +239,13 @@ Public Class clsComIxralor
     End Sub
 
     ''' <summary>
-    ''' Leaves the text copy open; TurnOffIxralor closes it.
+    ''' Also closes the text copy if it is still open.
     ''' </summary>
     Public Sub Dispose()
+        If Not (PrintWriter Is Nothing) Then
+            PrintWriter.Close()
+            PrintWriter = Nothing
+        End If
         If Not (PortRS Is Nothing) Then
             Try
                 PortRS.Close()
@@ -271,9 +276,12 @@ Public Class clsComIxralor
                     clsComIxralor.PortRS.DiscardInBuffer()
                     clsComIxralor.PortRS.DiscardOutBuffer()
                     clsComIxralor.PortRS.Write(orderBuf, 0, orderBuf.Length)
-                    ' Gives the printer time to take the data. Whatever is still buffered
-                    ' afterwards is discarded.
+                    ' Gives the printer time to take the data, and waits until all of it has
+                    ' left the output buffer.
                     System.Threading.Thread.Sleep(timeout)
+                    Do While clsComIxralor.PortRS.IsOpen AndAlso clsComIxralor.PortRS.BytesToWrite > 0
+                        System.Threading.Thread.Sleep(timeout)
+                    Loop
                     If clsComIxralor.PortRS.IsOpen Then
                         clsComIxralor.PortRS.DiscardOutBuffer()
                         clsComIxralor.PortRS.DiscardInBuffer()
