@@ -101,15 +101,15 @@ Partial Friend Class clsDataBase
                 lstPola = PodzielText(strPole)
                 lstWartosci = PodzielText(strWartosc)
                 strSQL = "UPDATE " & NazwaTablicy(bTablica) & " SET "
+                If lstPola.Count <> lstWartosci.Count Then
+                    MsgBox("Zle okreslone pola w zapytaniu do bazy." & vbCrLf & "Funkcja: mSaveRecord." & vbCrLf & strSQL & strPole & " = " & strWartosc, MsgBoxStyle.Critical)
+                    Return bReturn
+                End If
                 For i = 0 To lstPola.Count - 1
                     strSQL = strSQL & lstPola(i) & "=" & lstWartosci(i) & ", "
                 Next
                 strSQL = Microsoft.VisualBasic.Left(strSQL, Len(strSQL) - 2)
                 strSQL &= " WHERE " & strWhere
-                If lstPola.Count <> lstWartosci.Count Then
-                    MsgBox("Zle okreslone pola w zapytaniu do bazy." & vbCrLf & "Funkcja: mSaveRecord." & vbCrLf & strSQL, MsgBoxStyle.Critical)
-                    Return bReturn
-                End If
                 '----------------------------------------------------------------------------------------------------------
                 '----------------------------------------------------------------------------------------------------------
             Else
@@ -121,11 +121,15 @@ Partial Friend Class clsDataBase
             SqlCommTmp.CommandType = CommandType.Text
             AddParams(SqlCommTmp, params)
             intValue = SqlCommTmp.ExecuteNonQuery()
-            SqlCommTmp.Connection = connectionMirror
-            SqlCommTmp.ExecuteNonQuery()
             If intValue = 1 Then
                 bReturn = True
             End If
+            Try
+                SqlCommTmp.Connection = connectionMirror
+                SqlCommTmp.ExecuteNonQuery()
+            Catch exMirror As Exception
+                Debug.WriteLine("mSaveRecord mirror ex: " & exMirror.Message)
+            End Try
             '----------------------------------------------------------------------------------------------------------
             '----------------------------------------------------------------------------------------------------------
         Catch ex As Exception
@@ -221,7 +225,7 @@ Partial Friend Class clsDataBase
                 Else
                     dtLastUpdate1 = Nothing
                 End If
-                Array.Clear(col, 0, col.Length)
+                If col IsNot Nothing Then Array.Clear(col, 0, col.Length)
 
                 col = mGetRecordsBySQL("SELECT MAX(" & baza(i).przedrostek & "_DATETIME) FROM " & baza(i).nazwa, connectionMirror)
                 If col IsNot Nothing AndAlso Not col(0)(1).Equals(DBNull.Value) Then
@@ -229,7 +233,7 @@ Partial Friend Class clsDataBase
                 Else
                     dtLastUpdate2 = Nothing
                 End If
-                Array.Clear(col, 0, col.Length)
+                If col IsNot Nothing Then Array.Clear(col, 0, col.Length)
 
                 'compare
                 If (iCount2 = iCount1 And dtLastUpdate1.Equals(dtLastUpdate2)) Then Continue For
@@ -270,7 +274,7 @@ Partial Friend Class clsDataBase
             If IO.File.Exists(strDB_FilePath) = False Then
             Else
                 If Len(strBackupFile) < 1 Then
-                    strBackupFile = Replace(strDB_FilePath, "mPhotonBase2.sdf", (Microsoft.VisualBasic.Left("mPhotonBase2.sdf", (Len("mPhotonBase2.sdf") - 4)) & "_backup_" & Date.Now.ToString("yyyyMMddhhmmss") & ".sdf"))
+                    strBackupFile = Replace(strDB_FilePath, "mPhotonBase2.sdf", (Microsoft.VisualBasic.Left("mPhotonBase2.sdf", (Len("mPhotonBase2.sdf") - 4)) & "_backup_" & Date.Now.ToString("yyyyMMddHHmmss") & ".sdf"))
                 End If
                 IO.File.Copy(strDB_FilePath, strBackupFile, True)
             End If
@@ -344,7 +348,9 @@ Partial Friend Class clsDataBase
     Public Shared Function mCreateDatabase() As Boolean
         Try
             If IO.File.Exists(strDB_FilePath) Then
-                mBackupDatabase()
+                Dim strBackupFile As String = Replace(strDB_FilePath, "mPhotonBase2.sdf", (Microsoft.VisualBasic.Left("mPhotonBase2.sdf", (Len("mPhotonBase2.sdf") - 4)) & "_backup_" & Date.Now.ToString("yyyyMMddHHmmss") & ".sdf"))
+                mBackupDatabase(strBackupFile)
+                If Not IO.File.Exists(strBackupFile) OrElse (New IO.FileInfo(strBackupFile)).Length <> (New IO.FileInfo(strDB_FilePath)).Length Then Return False
                 IO.File.Delete(strDB_FilePath)
             End If
             '-----------------------------------------------------------------------------------------------------------
@@ -363,7 +369,7 @@ Partial Friend Class clsDataBase
                     connection = Nothing
 
                     If col_count = "R_O2_DP" Then
-                        strPrevVersion_path = strBackup_Path & Replace("mPhotonBase.sdf", ".sdf", "_backup_" & Date.Now.ToString("yyyyMMddhhmmss") & ".sdf")
+                        strPrevVersion_path = strBackup_Path & Replace("mPhotonBase.sdf", ".sdf", "_backup_" & Date.Now.ToString("yyyyMMddHHmmss") & ".sdf")
                     End If
                 End If
 
