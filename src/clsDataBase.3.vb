@@ -82,7 +82,7 @@ Partial Friend Class clsDataBase
                   strSQL(start + 2) = strSQL(start + 2).Remove(strSQL(start + 2).Length - 1, 1)
                   strSQL(start + 2) &= CInt(mRecord.GetValue(ordinal)) & ",'"
                Else
-                  strSQL(start + 2) &= mRecord.GetValue(ordinal) & "','"
+                  strSQL(start + 2) &= (mRecord.GetValue(ordinal) & "").Replace("'", "''") & "','"
                End If
             End If
          Next 'po polach danej opcji
@@ -123,7 +123,7 @@ Partial Friend Class clsDataBase
       Dim fName As String
 
       Dim result_count As Integer
-      Dim ProgWin As mDecisionWindow
+      Dim ProgWin As mDecisionWindow = Nothing
 
       Try
 
@@ -142,8 +142,8 @@ Partial Friend Class clsDataBase
             mRecord.Dispose()
 
 
-            cmd.CommandText = "SELECT AI_ID FROM AnaInSettings WHERE AI_SID=" & mSesion_id.ToString
-            mRecord = cmd.ExecuteReader()
+            SourceCommand.CommandText = "SELECT AI_ID FROM AnaInSettings WHERE AI_SID=" & mSesion_id.ToString
+            mRecord = SourceCommand.ExecuteReader()
             ' CreateAnalyzer is set only when AnaInSettings has a row for this session id.
             If mRecord.Read Then 'jeśli na poprzedniej bazie 
                CreateAnalyzer = True
@@ -151,6 +151,7 @@ Partial Friend Class clsDataBase
 
 
             'rozpoczynam zliczanie wyników !!! jeśli wyników jest dużo to trzeba utworzyć jakis screen z ladowaniem danych
+            mRecord.Dispose()
             SourceCommand.CommandText = "SELECT COUNT(R_ID) FROM Result WHERE R_SESSION_1=" & mSesion_id
             mRecord = SourceCommand.ExecuteReader()
             If mRecord.Read Then
@@ -166,6 +167,7 @@ Partial Friend Class clsDataBase
             ProgWin.Show()
             ProgWin.Refresh()
 
+            mRecord.Dispose()
             SourceCommand.CommandText = "SELECT * FROM Result WHERE R_SESSION_1=" & mSesion_id
             mRecord = SourceCommand.ExecuteReader()
 
@@ -243,13 +245,11 @@ Partial Friend Class clsDataBase
                         Ord = mRecord.GetOrdinal(fName)
                         strSQL(7) &= "AIR_" & k & "_VALUE,"
                         strSQL(8) &= mRecord.GetValue(Ord) & "','"
-                        ' After the loop CreateAnalyzer holds only the outcome for k = 7; if that
-                        ' column is missing, later results get no analyzer row. The current row is
-                        ' still inserted.
+                        ' A missing value column is skipped; CreateAnalyzer stays set, so later
+                        ' results still get an analyzer row.
                         CreateAnalyzer = True 'czy byly jakiekolwiek wyniki
                      Catch ex As System.IndexOutOfRangeException
                         Ord = -1
-                        CreateAnalyzer = False
                      End Try
                   Next
 
@@ -304,7 +304,7 @@ Partial Friend Class clsDataBase
                cmd.ExecuteNonQuery()
             End While
 
-            ProgWin.Close() : ProgWin.Dispose()
+            ProgWin.Close() : ProgWin.Dispose() : ProgWin = Nothing
          End If
 
          ' Slots 0 to 2 are reused. This part runs even when no session was found.
@@ -351,6 +351,7 @@ Partial Friend Class clsDataBase
          Debug.WriteLine("ImportDataFromOldDB: " & ex.Message)
       Finally
          If Not mRecord Is Nothing Then mRecord.Dispose()
+         If Not ProgWin Is Nothing Then ProgWin.Close() : ProgWin.Dispose()
          If Not connectionMirror Is Nothing Then connectionMirror.Dispose()
          If Not SourceCommand Is Nothing Then SourceCommand.Dispose()
       End Try
