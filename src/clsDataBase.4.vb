@@ -36,7 +36,7 @@ Partial Friend Class clsDataBase
             sqlString(6) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'min', 'minute', 's', 0.01666667, 0, 0, 255, '' )"
             sqlString(7) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'h', 'hour', 's', 2.77778E-4, 0, 0, 255, '' )"
             sqlString(8) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'g/MJ', 'gram per gigajoule', 'g/MJ', 1, 0, 1,  5, '' )"
-            sqlString(9) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'kg/GJ', 'kilogram per gigajoule', 'g/MJ', 0.001, 0, 0, 255, '' )"
+            sqlString(9) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'kg/GJ', 'kilogram per gigajoule', 'g/MJ', 1, 0, 0, 255, '' )"
             ' U_BASE_UNIT is built with the same Chr call as U_NAME, so the text of a derived
             ' row's base unit stays equal to its base row's name. Chr above 127 maps through
             ' the current ANSI code page.
@@ -62,8 +62,8 @@ Partial Friend Class clsDataBase
             sqlString(27) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'ft', 'feet', 'm', 3.2808, 0, 0, 255, '' )"
             sqlString(28) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'yd', 'yard', 'm', 1.0936, 0, 0, 255, '' )"
             sqlString(29) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'm" + Chr(178) + "', 'square meter', 'm" + Chr(178) + "', 1, 0, 1, 255, '' )"
-            sqlString(30) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'sq ft', 'square feet', 'm', 10.7639, 0, 0, 255, '' )"
-            sqlString(31) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'sq yd', 'square yard', 'm', 1.19599, 0, 0, 255, '' )"
+            sqlString(30) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'sq ft', 'square feet', 'm" + Chr(178) + "', 10.7639, 0, 0, 255, '' )"
+            sqlString(31) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'sq yd', 'square yard', 'm" + Chr(178) + "', 1.19599, 0, 0, 255, '' )"
             sqlString(32) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'm" + Chr(179) + "', 'cubic meter', 'm" + Chr(179) + "', 1, 0, 1, 25, '' )"
             sqlString(33) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'cu ft', 'cubic feet', 'm" + Chr(179) + "', 35.3147, 0, 0, 255, '' )"
             sqlString(34) = "INSERT INTO Unit (U_NAME, U_NAME_FULL, U_BASE_UNIT, U_TILT, U_SHIFT, U_BASE_EXIST, U_PHOTON_CODE, U_INFO)VALUES( 'l', 'liter', 'm" + Chr(179) + "', 1000, 0, 1, 26, '' )"
