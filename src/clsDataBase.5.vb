@@ -8,7 +8,8 @@ Partial Friend Class clsDataBase
         Dim polecenia(54) As String
 
         Dim iLiczba As Integer
-        cmdSelect = New SqlCeCommand("", connection)
+        If dbConnection Is Nothing Then dbConnection = connection
+        cmdSelect = New SqlCeCommand("", dbConnection)
         iLiczba = 0
         polecenia(iLiczba) = "INSERT INTO MODBUSRegisters (REG_Register_NO, REG_VAR_NAME_HI, REG_VAR_NAME_LO, REG_VAR_TYPE, REG_PROC_NAME)VALUES( '40000', 'ActiveFuelIDHi', 'ActiveFuelIDLo', 1, '')"
         iLiczba += 1
@@ -22,9 +23,10 @@ Partial Friend Class clsDataBase
         iLiczba += 1
         polecenia(iLiczba) = "INSERT INTO MODBUSRegisters (REG_Register_NO, REG_VAR_NAME_HI, REG_VAR_NAME_LO, REG_VAR_TYPE, REG_PROC_NAME)VALUES( '40008', 'ActiveFuelIDHi', 'ActiveFuelIDLo', 4, 'PrzykladNazwaProcedury')"
         iLiczba += 1
-        ' Opens the shared connection, which is still open on return, so a later CloseBase call is
-        ' needed to release it.
-        OpenBase()
+        ' Opens the given connection, or the shared one when none is given, which is still open on
+        ' return, so a later CloseBase call is needed to release it.
+        Try
+        OpenBase(dbConnection)
         ' Runs only the filled slots, since iLiczba equals the number of statements; unused array
         ' slots are never executed.
         For i As Integer = 0 To iLiczba - 1
@@ -34,6 +36,9 @@ Partial Friend Class clsDataBase
             ' statements, while rows already inserted stay.
             cmdSelect.ExecuteNonQuery()
         Next
+        Finally
+            cmdSelect.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
