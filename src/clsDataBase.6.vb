@@ -79,6 +79,7 @@ Partial Class clsDataBase
             command.CommandText = "SELECT COUNT(*) as Wynik FROM Result_old"
             reader = command.ExecuteReader
             If reader.Read Then intResult = CType(reader.GetValue(0).ToString, Integer)
+            reader.Dispose()
 
 
             ' ## Przepisanie danych ##
@@ -120,7 +121,7 @@ Partial Class clsDataBase
                         strDataName = strDataName & strName & reader.GetName(J).ToString & ", "
                         ' Every value is sent as quoted text with each single quote doubled. For
                         ' example, O'B becomes 'O''B'.
-                        strDataValue = strDataValue & "'" & Replace(reader.GetValue(J).ToString, "'", "''") & "', "
+                        strDataValue = strDataValue & "'" & Replace(SqlLiteralText(reader.GetValue(J)), "'", "''") & "', "
                     End If
 
                 Next J
@@ -139,6 +140,7 @@ Partial Class clsDataBase
                 End If
 
             End While
+            reader.Dispose()
 
             frmW.Close() : frmW.Dispose()
             CloseBase(Nothing) : OpenBase(Nothing)
@@ -147,18 +149,18 @@ Partial Class clsDataBase
             ' call throws and jumps to Catch, so Result_old is not dropped and the index is not
             ' created.
             command.CommandText = "DROP TABLE Buffer"
-            reader = command.ExecuteReader
+            command.ExecuteNonQuery()
             command.CommandText = "DROP TABLE Marker"
-            reader = command.ExecuteReader
+            command.ExecuteNonQuery()
             command.CommandText = "DROP TABLE SnapShot"
-            reader = command.ExecuteReader
+            command.ExecuteNonQuery()
             command.CommandText = "DROP TABLE Variable"
-            reader = command.ExecuteReader
+            command.ExecuteNonQuery()
 
 
             ' ## Usuniecie starej tabeli ##
             command.CommandText = "DROP TABLE Result_old"
-            reader = command.ExecuteReader
+            command.ExecuteNonQuery()
 
 
             ' ## Dodatkowy Index ##
@@ -174,6 +176,8 @@ Partial Class clsDataBase
         Finally
             ' This also closes the progress window when a failed row insert returns early.
             If Not frmW Is Nothing Then frmW.Close() : frmW.Dispose()
+            If reader IsNot Nothing Then reader.Dispose()
+            command.Dispose()
         End Try
 
     End Sub
@@ -260,13 +264,15 @@ Partial Class clsDataBase
                             ' A dropped table is not added to strTableTemp, so the loop below
                             ' treats it as missing and recreates it.
                             command.CommandText = "DROP TABLE " & strTableName
-                            command.ExecuteReader()
+                            command.ExecuteNonQuery()
                         Else
+                            If intReader > UBound(strTableTemp) Then ReDim Preserve strTableTemp(intReader)
                             strTableTemp(intReader) = strTableName ' rekord w tabeli tymczasowej
                             intReader += 1 ' Licznik indexow (pozycji tabeli tymczasowej)
                         End If
 
                     Else 
+                        If intReader > UBound(strTableTemp) Then ReDim Preserve strTableTemp(intReader)
                         strTableTemp(intReader) = strTableName ' rekord w tabeli tymczasowej
                         intReader += 1 ' Licznik indexow (pozycji tabeli tymczasowej)
                     End If
@@ -289,7 +295,7 @@ Partial Class clsDataBase
 
                         ' czy tablica baza(I).nazwa istnieje w bazie danych
                         bolResult = False
-                        For J = 0 To intMaxTableIndex
+                        For J = 0 To UBound(strTableTemp)
                             If baza(I).nazwa = strTableTemp(J) Then : bolResult = True : Exit For : End If
                         Next J
 
@@ -541,8 +547,8 @@ Partial Class clsDataBase
             ' is never raised to the caller.
             fs = New IO.FileStream(strFile, IO.FileMode.Append)
             sw = New IO.StreamWriter(fs)
-            ' "hh" is 12-hour with no AM/PM, so 01:00 and 13:00 are written the same way.
-            sw.WriteLine("[" & Date.Now.ToString("yyyy-MM-dd hh:mm:ss") & "] " & strText)
+            ' "HH" is a 24-hour clock, so 01:00 and 13:00 are written differently.
+            sw.WriteLine("[" & Date.Now.ToString("yyyy-MM-dd HH:mm:ss") & "] " & strText)
 
         Catch exc As Exception : System.Diagnostics.Debug.WriteLine("WriteToFailureLog exc: " & exc.ToString)
 
@@ -558,6 +564,12 @@ Partial Class clsDataBase
         End Try
 
     End Sub
+    ' function: culture-independent text of a value for SQL
+    Private Shared Function SqlLiteralText(ByVal value As Object) As String
+        If TypeOf value Is DateTime Then Return DirectCast(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Return Convert.ToString(value, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
     ' function: get file size
     Private Shared Function GetFileSize(ByVal strFile As String) As Long
 
