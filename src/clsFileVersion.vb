@@ -62,7 +62,7 @@ Public NotInheritable Class clsFileVersion
 
       Try
 
-         fStream = New FileStream(fileName, FileMode.Open)
+         fStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
          ' ********************************
          ' * Now get the FileVersion
          ' *   file version in the resource table (should be the .Net file version)
@@ -648,7 +648,7 @@ Public NotInheritable Class clsFileVersion
                Return 2
             End If
          Case &H8
-            If tRows(0, 0) > &H7FF Then
+            If tRows(14, 0) > &H7FF Then
                Return 4
             Else
                Return 2
@@ -684,7 +684,7 @@ Public NotInheritable Class clsFileVersion
                Return 2
             End If
          Case &HE
-            If tRows(31, 0) > &H7FF Then
+            If tRows(32, 0) > &H7FF Then
                Return 4
             Else
                Return 2
