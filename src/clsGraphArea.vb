@@ -122,9 +122,9 @@ Public Class clsGraphArea
         ElseIf positionX > Width - labTime_1.Width Then
             positionX = Width - labTime_1.Width
         End If
-        labTime_1.Left = positionX
+        markers(index).Left = positionX
         If Not text.Equals("") Then
-            labTime_1.Text = text
+            markers(index).Text = text
         End If
         Refresh()
     End Sub
@@ -203,7 +203,7 @@ Public Class clsGraphArea
         Dim i As Int32          ' index of current label
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim xposition_t As Int32    ' xfirst / xsecond
-            xposition_t = Control.MousePosition.X
+            xposition_t = PointToClient(Control.MousePosition).X
             For n As Int32 = 0 To markers.Length - 1
                 If markers(n).Equals(sender) Then
                     i = n
@@ -286,7 +286,9 @@ Public Class clsGraphArea
             End If
         End If
         If ShowMarker Then
-            e.Graphics.DrawLine(New Pen(colMarker), markersXPos(0), 0, markersXPos(0), Height - 1)
+            Using markerPen As New Pen(colMarker)
+                e.Graphics.DrawLine(markerPen, markersXPos(0), 0, markersXPos(0), Height - 1)
+            End Using
         End If
     End Sub
 
