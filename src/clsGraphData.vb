@@ -3,8 +3,8 @@ Imports System.Threading
 Public Class clsGraphData
     ''' <summary>
     ''' The arrays below take their bounds from this initial value before the constructor body runs,
-    ''' so they hold indices 0 to 3 whatever varsNo is. Loops use it as the highest index, not a
-    ''' count.
+    ''' so they hold indices 0 to 3 unless the constructor enlarges them for a larger varsNo. Loops
+    ''' use it as the highest index, not a count.
     ''' </summary>
     Public VARIABLES_NUMBER As Integer = 3
     Private Const MROY As Int32 = 10
@@ -204,6 +204,7 @@ Public Class clsGraphData
         ' Must match the two-pixel margin in the Height setter.
         graphHeight_ = height - 2
         VARIABLES_NUMBER = varsNo
+        If varsNo > UBound(Visibility) Then ReDim Preserve Visibility(varsNo), autoScale_(varsNo), dp_(varsNo), min_(varsNo), max_(varsNo), sngMin_(varsNo), sngMax_(varsNo), avr_(varsNo), range_(varsNo), scale_(varsNo), scaleMin_(varsNo), scaleMax_(varsNo), sngScaleMin_(varsNo), sngScaleMax_(varsNo), spanOY_(varsNo), minSpan_(varsNo), valperpx_(varsNo), lastValues_(varsNo), lastValHeight_(varsNo), lastAvrHeight_(varsNo), variables_(varsNo), linesThickness_(varsNo), colors_(varsNo), MarkerValue(varsNo), LinesPoints(varsNo), pens(varsNo)
         ' Otherwise GraphPoints stays Nothing.
         If dataFromOutBuffer Then ReDim GraphPoints(varsNo)
         avrFaktor_ = 1
@@ -425,8 +426,9 @@ Public Class clsGraphData
         Thread_genGraph.Start()
     End Sub
     Public Sub stopThreade()
-        ' Requires a thread from makeThreade. Clearing Thread_genGraph also ends the genGraph loop
-        ' condition.
+        ' Does nothing without a thread from makeThreade. Clearing Thread_genGraph also ends the
+        ' genGraph loop condition.
+        If Thread_genGraph Is Nothing Then Exit Sub
         Call Thread_genGraph.Abort()
         Call Thread_genGraph.Join()
         Thread_genGraph = Nothing
@@ -482,9 +484,13 @@ Public Class clsGraphData
         Dim i As Integer
 
         For i = 0 To VARIABLES_NUMBER
-            ' Pens are built once per genGraph call from colors_, so setColor after the thread
-            ' starts does not reach them. Only the width is reapplied on each pass.
-            pens(i) = New Pen(colors_(i))
+            ' Pens are built once and recoloured once per genGraph call from colors_, so setColor
+            ' after the thread starts does not reach them. Only the width is reapplied on each pass.
+            If pens(i) Is Nothing Then
+                pens(i) = New Pen(colors_(i))
+            Else
+                pens(i).Color = colors_(i)
+            End If
             pens(i).Width = linesThickness_(i)
         Next
 
