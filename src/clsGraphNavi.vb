@@ -55,9 +55,9 @@ Public Class clsGraphNavi
 
     Public Sub refreshDataLen(ByVal valsInBuffers As Integer)
 
-        ' 1800 values fill one hour (4 windows of 450), so dividing by 1801 keeps exactly 1800
+        ' 1800 values fill one hour (4 windows of 450), so counting from the last value keeps exactly 1800
         ' values in hour 0, and 1801 values start hour 1.
-        Dim hours_ As Integer = Int(valsInBuffers / 1801)
+        Dim hours_ As Integer = (valsInBuffers - 1) \ 1800
 
         ' When the buffer holds fewer hours than before, go back to the first window of hour 0 so
         ' the active hour never points past the data.
@@ -87,6 +87,7 @@ Public Class clsGraphNavi
                 clsGraph.bolCycleLoading = True
                 clsGraph.loadSession(clsGraph.intSessionID, clsGraph.intSessCycle2 + 1) 'Load previous session
                 progressBar.ActiveSegment = 1
+                intActiveHour_ = 0
                 setSegments()
                 Exit Sub
             End If
@@ -164,16 +165,16 @@ Public Class clsGraphNavi
         '**BACKGROUND SCALE BAR
         Dim g As Graphics = e.Graphics
 
-        g.FillRectangle(New SolidBrush(progressBar.ActiveColor), 0, 0, Width, progressBar.Top)
+        Using brush_ As New SolidBrush(progressBar.ActiveColor), pen_ As New Pen(progressBar.BarColor2, 4)
+            g.FillRectangle(brush_, 0, 0, Width, progressBar.Top)
 
-        'Markers
-        g.DrawLine(New Pen(progressBar.BarColor2, 4), 0, 2, Width, 2)
-        g.DrawLine(New Pen(progressBar.BarColor2, 4), 2, 0, 2, 10)
-        g.DrawLine(New Pen(progressBar.BarColor2, 4), 148, 0, 148, 10)
-        g.DrawLine(New Pen(progressBar.BarColor2, 4), 298, 0, 298, 10)
-        g.DrawLine(New Pen(progressBar.BarColor2, 4), 448, 0, 448, 10)
-
-        g.Dispose()
+            'Markers
+            g.DrawLine(pen_, 0, 2, Width, 2)
+            g.DrawLine(pen_, 2, 0, 2, 10)
+            g.DrawLine(pen_, 148, 0, 148, 10)
+            g.DrawLine(pen_, 298, 0, 298, 10)
+            g.DrawLine(pen_, 448, 0, 448, 10)
+        End Using
     End Sub
     ''' <summary>
     ''' Segments are numbered from the right: segment 1 is the rightmost, which matches the axis
@@ -296,22 +297,23 @@ Public Class clsGraphNavi
             Dim g As Graphics = e.Graphics
             Dim intUnchrgX As Integer = Width - barLen_
 
-            'Bar
-            g.FillRectangle(New SolidBrush(BarColor2), 0, 5, CInt(Width), barHeight_ - 1)
-            ' The filled part is anchored at the right edge and grows leftward as data increases.
-            g.FillRectangle(New SolidBrush(BarColor1), intUnchrgX, 7, barLen_ - 1, barHeight_ - 4)
+            Using brush2_ As New SolidBrush(BarColor2), brush1_ As New SolidBrush(BarColor1), activeBrush_ As New SolidBrush(ActiveColor), pen_ As New Pen(MyBase.BackColor)
+                'Bar
+                g.FillRectangle(brush2_, 0, 5, CInt(Width), barHeight_ - 1)
+                ' The filled part is anchored at the right edge and grows leftward as data increases.
+                g.FillRectangle(brush1_, intUnchrgX, 7, barLen_ - 1, barHeight_ - 4)
 
-            For i As Integer = 1 To segments_
-                intUnchrgX = Width - (i * (segmentLen_ + 1))
+                For i As Integer = 1 To segments_
+                    intUnchrgX = Width - (i * (segmentLen_ + 1))
 
-                If i = activeSegment_ Then
-                    g.DrawRectangle(New Pen(MyBase.BackColor), intUnchrgX, 5, segmentLen_, barHeight_ - 1)
-                    g.FillRectangle(New SolidBrush(ActiveColor), intUnchrgX + 1, 0, segmentLen_ - 2, 6)
-                Else
-                    g.DrawRectangle(New Pen(MyBase.BackColor), intUnchrgX, 5, segmentLen_, barHeight_ - 1)
-                End If
-            Next
-            g.Dispose()
+                    If i = activeSegment_ Then
+                        g.DrawRectangle(pen_, intUnchrgX, 5, segmentLen_, barHeight_ - 1)
+                        g.FillRectangle(activeBrush_, intUnchrgX + 1, 0, segmentLen_ - 2, 6)
+                    Else
+                        g.DrawRectangle(pen_, intUnchrgX, 5, segmentLen_, barHeight_ - 1)
+                    End If
+                Next
+            End Using
         End Sub
 
     End Class
