@@ -215,7 +215,6 @@ Public Class clsLabel2
             e.Graphics.DrawString(Me.Text, Me.Font, renderBrush, renderArea, drawFormat)
         End If
 
-        g.Dispose()
         MyBase.OnPaint(e)
     End Sub
 
