@@ -96,6 +96,7 @@ Public Class clsLang
                     intLastRecord += 1
                 End If
             Next
+            If intLastRecord = 0 Then arrLangAvailable = New LangProperty() {}
         End If
     End Sub
 
@@ -141,6 +142,10 @@ Public Class clsLang
             End If
 
         Catch ex As Exception
+            If Not (ObjProgressForm Is Nothing) Then
+                ObjProgressForm.Close()
+                ObjProgressForm.Dispose()
+            End If
             ' strPath and intLinia hold what the failing step set last: the file being read and
             ' the zero-based line index, or "arrLang create" and the index into arrActive when the
             ' merge failed.
