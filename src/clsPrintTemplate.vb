@@ -258,12 +258,18 @@ Partial Public Class clsPrintTemplate
                 f = Nothing
             Catch exep As IO.IOException
                 ErrorMessage = GlobalVariables.arrLang("prnTemplate_020") & ": [E006]"
+                bolRezult = False
+                Exit For
             Catch exep As OutOfMemoryException
                 GC.Collect()
                 GC.WaitForPendingFinalizers()
                 ErrorMessage = GlobalVariables.arrLang("prnTemplate_020") & ": [E006]"
+                bolRezult = False
+                Exit For
             Catch exep As Exception
                 ErrorMessage = GlobalVariables.arrLang("prnTemplate_020") & ": [E006]"
+                bolRezult = False
+                Exit For
             Finally
                 If Not f Is Nothing Then
                     f.Close()
@@ -473,7 +479,7 @@ Partial Public Class clsPrintTemplate
                             Dim record As Object
                             Dim intOrdinal As Integer = DB_Source.GetOrdinal(field)
                             record = DB_Source.Item(intOrdinal)
-                            If record Is Nothing Then
+                            If record Is Nothing OrElse IsDBNull(record) Then
                             Else
                                 txtResult = DB_Source.Item(field)
                                 txt = txt.Replace("$field='" & field & "'", txtResult)
@@ -538,7 +544,9 @@ Partial Public Class clsPrintTemplate
                         Else
                             intColor = &HFF000000 'default
                         End If
-                        gx.DrawLine(New Pen(Color.FromArgb(intColor), thickness), x0, y0, x1, y1)
+                        Using pn As New Pen(Color.FromArgb(intColor), thickness)
+                            gx.DrawLine(pn, x0, y0, x1, y1)
+                        End Using
                     Case "rectangle"
                         Dim width As Integer = mm2px(CSng(templateNode.Attributes.GetNamedItem("width").Value))
                         Dim height As Integer = mm2px(CSng(templateNode.Attributes.GetNamedItem("height").Value))
@@ -559,12 +567,16 @@ Partial Public Class clsPrintTemplate
                         Dim bgcolor As Integer
                         If Not templateNode.Attributes.GetNamedItem("bgcolor") Is Nothing Then
                             bgcolor = colorFromHex(templateNode.Attributes.GetNamedItem("bgcolor").Value)
-                            gx.FillRectangle(New System.Drawing.SolidBrush(Color.FromArgb(bgcolor)), area)
+                            Using br As New System.Drawing.SolidBrush(Color.FromArgb(bgcolor))
+                                gx.FillRectangle(br, area)
+                            End Using
                         Else
                             bgcolor = PAPER_COLOR 'default          
                         End If
                         If thickness > 0 Then
-                            gx.DrawRectangle(New Pen(Color.FromArgb(intColor), thickness), area)
+                            Using pn As New Pen(Color.FromArgb(intColor), thickness)
+                                gx.DrawRectangle(pn, area)
+                            End Using
                         End If
                         lastArea = area
                     Case "circle"
@@ -589,11 +601,15 @@ Partial Public Class clsPrintTemplate
                         Dim bgcolor As Integer
                         If Not templateNode.Attributes.GetNamedItem("bgcolor") Is Nothing Then
                             bgcolor = colorFromHex(templateNode.Attributes.GetNamedItem("bgcolor").Value)
-                            gx.FillEllipse(New System.Drawing.SolidBrush(Color.FromArgb(bgcolor)), area)
+                            Using br As New System.Drawing.SolidBrush(Color.FromArgb(bgcolor))
+                                gx.FillEllipse(br, area)
+                            End Using
                         Else
                             bgcolor = PAPER_COLOR  'default        
                         End If
-                        gx.DrawEllipse(New Pen(Color.FromArgb(intColor), thickness), area)
+                        Using pn As New Pen(Color.FromArgb(intColor), thickness)
+                            gx.DrawEllipse(pn, area)
+                        End Using
                         lastArea = area
                     Case "label"
                         Dim width As Integer
@@ -709,10 +725,14 @@ Partial Public Class clsPrintTemplate
                         area = New Rectangle(x0, y0, width, height)
                         If Not templateNode.Attributes.GetNamedItem("bgcolor") Is Nothing Then
                             bgcolor = colorFromHex(templateNode.Attributes.GetNamedItem("bgcolor").Value)
-                            gx.FillRectangle(New System.Drawing.SolidBrush(Color.FromArgb(bgcolor)), area)
+                            Using br As New System.Drawing.SolidBrush(Color.FromArgb(bgcolor))
+                                gx.FillRectangle(br, area)
+                            End Using
                         End If
                         If thickness > 0 Then
-                            gx.DrawRectangle(New Pen(Color.FromArgb(intColor), thickness), area)
+                            Using pn As New Pen(Color.FromArgb(intColor), thickness)
+                                gx.DrawRectangle(pn, area)
+                            End Using
                         End If
                         drawString(gx, area, strFont, strText, strAling, StringFormatFlags.NoClip, padding)
                         lastArea = area
@@ -796,6 +816,7 @@ Partial Public Class clsPrintTemplate
                         Else
                             gx.DrawImage(bmp, x0, y0)
                         End If
+                        bmp.Dispose()
                         lastArea = area
                 End Select
                 If Not frmProgress Is Nothing Then
@@ -879,6 +900,7 @@ Partial Public Class clsPrintTemplate
         Dim firstRow As Boolean = True
         Dim firstCol As Boolean = True
         For row As Integer = 0 To rowsNode.Count - 1
+            firstRow = True
             Dim colsNode = rowsNode(row).ChildNodes
             For col As Integer = 0 To colsNode.Count - 1
                 If (Not table_cell(row, col) Is Nothing) AndAlso table_cell(row, col).Equals(EMPTY_CELL) Then
@@ -969,6 +991,7 @@ Partial Public Class clsPrintTemplate
                         newCell.Height = txtLen.Height
                     End If
                     If row_height(row) < newCell.Height Or firstRow = True Then row_height(row) = newCell.Height
+                    firstRow = False
                     table_cell(row, col) = newCell
                 End If
             Next
@@ -1014,9 +1037,13 @@ Partial Public Class clsPrintTemplate
 
         Dim area As New Rectangle(x0, y0, table_width, table_height)
         If backColor <> PAPER_COLOR Then
-            gx.FillRectangle(New System.Drawing.SolidBrush(Color.FromArgb(backColor)), area)
+            Using br As New System.Drawing.SolidBrush(Color.FromArgb(backColor))
+                gx.FillRectangle(br, area)
+            End Using
         End If
-        gx.DrawRectangle(New Pen(Color.FromArgb(borderColor), border), area)
+        Using pn As New Pen(Color.FromArgb(borderColor), border)
+            gx.DrawRectangle(pn, area)
+        End Using
 
         Dim cellArea As Rectangle
         For r As Integer = 0 To row_height.Length - 1
@@ -1026,9 +1053,13 @@ Partial Public Class clsPrintTemplate
                     cellArea = New Rectangle(table_cell(r, c).X, table_cell(r, c).Y, table_cell(r, c).Width, table_cell(r, c).Height)
 
                     If table_cell(r, c).BGcolor <> PAPER_COLOR Then
-                        gx.FillRectangle(New System.Drawing.SolidBrush(Color.FromArgb(table_cell(r, c).BGcolor)), cellArea)
+                        Using br As New System.Drawing.SolidBrush(Color.FromArgb(table_cell(r, c).BGcolor))
+                            gx.FillRectangle(br, cellArea)
+                        End Using
                     End If
-                    gx.DrawRectangle(New Pen(Color.FromArgb(table_cell(r, c).Color), table_cell(r, c).Border), cellArea)
+                    Using pn As New Pen(Color.FromArgb(table_cell(r, c).Color), table_cell(r, c).Border)
+                        gx.DrawRectangle(pn, cellArea)
+                    End Using
                     drawString(gx, cellArea, table_cell(r, c).CellFont, table_cell(r, c).Text, table_cell(r, c).Align, 0, table_cell(r, c).Padding)
                 End If
             Next
@@ -1077,7 +1108,10 @@ Partial Public Class clsPrintTemplate
                 txtArea = New Rectangle(bounds.X, bounds.Y + (bounds.Height - cellTxtLen.Height) / 2, bounds.Width, cellTxtLen.Height)
         End Select
         strFrm.FormatFlags = formatFlags
-        gx.DrawString(text, fnt.font_, New SolidBrush(fnt.color_), txtArea, strFrm)
+        Using br As New SolidBrush(fnt.color_)
+            gx.DrawString(text, fnt.font_, br, txtArea, strFrm)
+        End Using
+        strFrm.Dispose()
     End Sub
 
     Private Sub genLoop(ByVal loopNode As XmlNode)
