@@ -80,16 +80,24 @@ Public Class clsProgressBar
         intBarLength = CType((Width - 2 * Distance) * ((intValue - intMinimum) / (intMaximum - intMinimum)), Integer)
     End Sub
 
+    Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
+        setBarLength()  '長さのアップデート
+        Invalidate()  '描き直し
+    End Sub
+
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         MyBase.OnPaint(e)
 
-        Select Case bsStyle
-            Case BarStyle.Positive
-                e.Graphics.FillRectangle(New SolidBrush(ForeColor), Distance, Distance, intBarLength, Height - 2 * Distance)
-            Case BarStyle.Negative
-                ' Negative fills the remainder, from the bar's end to the right margin.
-                e.Graphics.FillRectangle(New SolidBrush(ForeColor), Distance + intBarLength, Distance, Width - 2 * Distance - intBarLength, Height - 2 * Distance)
-        End Select
+        Using br As New SolidBrush(ForeColor)
+            Select Case bsStyle
+                Case BarStyle.Positive
+                    e.Graphics.FillRectangle(br, Distance, Distance, intBarLength, Height - 2 * Distance)
+                Case BarStyle.Negative
+                    ' Negative fills the remainder, from the bar's end to the right margin.
+                    e.Graphics.FillRectangle(br, Distance + intBarLength, Distance, Width - 2 * Distance - intBarLength, Height - 2 * Distance)
+            End Select
+        End Using
     End Sub
 
     Enum BarStyle As Byte  '振る舞いを決めるEnum型
