@@ -85,7 +85,7 @@ Public Class clsResDisplay
                 strFormat_ = "######0.0"
                 ' This is the text displayError(10) shows, e.g. ">" followed by the range in the
                 ' unit's format.
-                strOverRange = ">" & ChangeUnit(pMeasureBlocks_tmp(Value).MeasureRange, Unit, Unit).ToString(_unit.Format)
+                strOverRange = ">" & ChangeUnit(pMeasureBlocks_tmp(Value).MeasureRange, pMeasureBlocks_tmp(Value).baseUnit, Unit).ToString(_unit.Format)
                 RaiseEvent NameChanged(BlockName, _blockNo, DisplayNumber, Unit.DP)
             End If
         End Set
@@ -159,8 +159,8 @@ Public Class clsResDisplay
                     If _blockNo = 33 Then       'PM 2,5 + PM 10
                         avr1 = pBuffers.getLastAvrValue(33)
                         avr2 = pBuffers.getLastAvrValue(34)
-                        If avr1 = Short.MinValue Then avr1 = 0
-                        If avr2 = Short.MinValue Then avr2 = 0
+                        If avr1 = Short.MinValue And avr2 <> Short.MinValue Then avr1 = 0
+                        If avr2 = Short.MinValue And avr1 <> Short.MinValue Then avr2 = 0
                         newValue = avr1 + avr2
                         If avr1 = Short.MinValue And avr2 = Short.MinValue Then newValue = Short.MinValue
                     End If
@@ -169,8 +169,8 @@ Public Class clsResDisplay
                     If _blockNo = 33 Then       'PM 2,5 + PM 10
                         avr1 = pBuffers.getSessionAVR(33)
                         avr2 = pBuffers.getSessionAVR(34)
-                        If avr1 = Short.MinValue Then avr1 = 0
-                        If avr2 = Short.MinValue Then avr2 = 0
+                        If avr1 = Short.MinValue And avr2 <> Short.MinValue Then avr1 = 0
+                        If avr2 = Short.MinValue And avr1 <> Short.MinValue Then avr2 = 0
                         newValue = avr1 + avr2
                         If avr1 = Short.MinValue And avr2 = Short.MinValue Then newValue = Short.MinValue
                     End If
@@ -530,15 +530,19 @@ Public Class clsResDisplay
                 ' The Big layout draws a swatch of the graph colour, with a lighter top and left
                 ' edge and a darker bottom and right edge. It sits left of labName, which starts
                 ' at x=24 in this layout.
-                e.Graphics.FillRectangle(New SolidBrush(ColorOnGraph), 5, 10, 15, 32)
+                Using graphBrush As New SolidBrush(ColorOnGraph)
+                    e.Graphics.FillRectangle(graphBrush, 5, 10, 15, 32)
+                End Using
 
                 Dim brighterColor As Color = clsGraphData.brighter(ColorOnGraph, 0.55F)
                 Dim darkerColor As Color = clsGraphData.darker(ColorOnGraph, 0.65F)
-                e.Graphics.DrawLine(New Pen(brighterColor), 4, 10, 20, 10)
-                e.Graphics.DrawLine(New Pen(brighterColor), 4, 10, 4, 42)
+                Using brighterPen As New Pen(brighterColor), darkerPen As New Pen(darkerColor)
+                    e.Graphics.DrawLine(brighterPen, 4, 10, 20, 10)
+                    e.Graphics.DrawLine(brighterPen, 4, 10, 4, 42)
 
-                e.Graphics.DrawLine(New Pen(darkerColor), 20, 11, 20, 42)
-                e.Graphics.DrawLine(New Pen(darkerColor), 4, 42, 20, 42)
+                    e.Graphics.DrawLine(darkerPen, 20, 11, 20, 42)
+                    e.Graphics.DrawLine(darkerPen, 4, 42, 20, 42)
+                End Using
 
             Case DispType.Big_With_Graph
                 If Not GraphBmp Is Nothing Then
