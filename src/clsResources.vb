@@ -148,7 +148,7 @@ Public Class clsResources
             fsResourcesStream.Close()
             fsResourcesStream = Nothing
         End If
-        fsResourcesStream = New FileStream(strStylePath, FileMode.Open)
+        fsResourcesStream = New FileStream(strStylePath, FileMode.Open, FileAccess.Read)
         frResourcesReader = New BinaryReader(fsResourcesStream)
         loadKeys()
     End Sub
@@ -244,10 +244,12 @@ Public Class clsResources
         writeFile(Constans.strData_Templates_Path & "tmplPrintout.xml", True)
         writeFile(Constans.strData_Templates_Path & "tmplPrintScr.xml", True)
         writeFile(Constans.strData_Templates_Path & "tmplResults.xml", True)
+        If Not Directory.Exists(Constans.strData_Language_Path) Then Directory.CreateDirectory(Constans.strData_Language_Path)
         writeFile(Constans.strData_Language_Path & "slang_default.lng", My.Resources.slang_gb, True)
         writeFile(Constans.strData_Language_Path & "slang_gb.lng", My.Resources.slang_gb, True)
         writeFile(Constans.strData_Language_Path & "slang_pl.lng", My.Resources.slang_pl, True)
         writeFile(Constans.strData_Language_Path & "slang_de.lng", My.Resources.slang_de, True)
+        If Not Directory.Exists(Constans.strIxralorTemplates_Path) Then Directory.CreateDirectory(Constans.strIxralorTemplates_Path)
         writeFile(Constans.strIxralorTemplates_Path & "ixralorFonts.mf", My.Resources.ixralorFonts, True)
         If Not Directory.Exists(Constans.strData_Skins_Path) Then Directory.CreateDirectory(Constans.strData_Skins_Path)
         ' Default.skn is rewritten every start, so Init can always load the "Default" style.
@@ -258,7 +260,7 @@ Public Class clsResources
         If Not Directory.Exists(Constans.strData_Flash_Path) Then Directory.CreateDirectory(Constans.strData_Flash_Path)
         writeFile(Constans.strData_Flash_Path & "SensIR CH4_25.EEP", My.Resources.SensIR_25, True)
         writeFile(Constans.strData_Flash_Path & "SensIR CO_25.EEP", My.Resources.SensIR_25, True)
-        writeFile(Constans.strData_Flash_Path & "SensIR CO2!_25.EEP", My.Resources.SensIR_25, True)
+        writeFile(Constans.strData_Flash_Path & "SensIR CO2_25.EEP", My.Resources.SensIR_25, True)
         writeFile(Constans.strData_Flash_Path & "SensIR NO_25.EEP", My.Resources.SensIR_25, True)
         writeFile(Constans.strData_Flash_Path & "SensIR NO2_25.EEP", My.Resources.SensIR_25, True)
         writeFile(Constans.strData_Flash_Path & "SensIR N2O_25.EEP", My.Resources.SensIR_25, True)
@@ -298,7 +300,7 @@ Public Class clsResources
 
         rkey = Registry.LocalMachine.OpenSubKey("init\", True)
         If Not rkey Is Nothing Then
-            Dim sBuff As String = "\Hard Disk\Tools\winvnc.exe"
+            Dim sBuff As String = Constans.strHardDisk & "Tools\winvnc.exe"
             rkey.SetValue("Depend35", bKeyData, RegistryValueKind.Binary)
             rkey.SetValue("Launch35", sBuff, RegistryValueKind.String)
             rkey.Flush()
@@ -352,6 +354,7 @@ Public Class clsResources
                      &HD2, &H80}
             rkey.SetValue("ConfigData", bKeyData, RegistryValueKind.Binary)
             'create sub key for index 0
+            Dim parentKey As RegistryKey = rkey
             rkey = rkey.CreateSubKey("mPrn0000")
             ' The mPrn0000 subkey reuses the parent's ConfigData but has InitialIndex 9 instead of
             ' 3.
@@ -359,6 +362,7 @@ Public Class clsResources
             rkey.SetValue("ConfigData", bKeyData, RegistryValueKind.Binary)
             rkey.Flush()
             rkey.Close()
+            parentKey.Close()
         End If
 
         rkey = Registry.LocalMachine.CreateSubKey("Drivers\USB\LoadClients\Default\Default\255\FTDI_DEVICE")
