@@ -74,6 +74,7 @@ Public Class clsUDPserver
                         ' If the key is missing, key stays Nothing; the next line then throws
                         ' and the request gets no reply.
                         key = Registry.LocalMachine.OpenSubKey("Comm\PCI\E100CE51\Parms\TCPIP\", True)
+                        Try
 
                         DhcpEnabled = CInt(key.GetValue("EnableDHCP"))
 
@@ -104,7 +105,9 @@ Public Class clsUDPserver
                             Else : ReDim Gateway(0) : Gateway(0) = CType(key.GetValue("DhcpDefaultGateway"), String)
                             End If
                         End If
-                        key.Close()
+                        Finally
+                            If key IsNot Nothing Then key.Close()
+                        End Try
 
                         ' Convert.ToByte throws on a non-numeric part or one above 255, which
                         ' also drops the reply.
