@@ -55,19 +55,19 @@ Public Class clsZip
 
             SourceStream = File.OpenRead(strSourceFile)
             ' This replaces the 128KB buffer with one the size of the whole file plus one byte
-            ' (ReDim takes the upper bound), so the copy normally finishes in one read. CInt
-            ' overflows for files of 2GB or more.
-            ReDim Buff(CInt(SourceStream.Length))
+            ' (ReDim takes the upper bound) for small files; larger files are copied in 128KB
+            ' reads.
+            ReDim Buff(CInt(Min(SourceStream.Length, intBuffer)))
 
             ZipEntry = New ZipEntry(ZipFileName)
             ZipEntry.DateTime = Date.Now
 
             ZipCheck = New Crc32
             ZipCheck.Reset()
-            ZipEntry.Crc = ZipCheck.Value
+            ZipEntry.Crc = GetFileCrc32(SourceStream)
             ZipStream.PutNextEntry(ZipEntry)
 
-            SourceStream = File.OpenRead(strSourceFile)
+            SourceStream.Position = 0
             Cnt = 1
             ' Cnt = 1 only primes the loop; the last pass writes zero bytes.
             Do While Cnt > 0
