@@ -127,10 +127,9 @@ Public Class frmAddress
             ' edit numeric keyboard
             StatusBar.Text = arrLabelCaption(7).MainText & ": " & arrLabelParameters(strDataBaseKey - 2).Text
             Dim strNowaWartosc As String
-            ' The keyboard gets the current text without its last character, so a 5-character
-            ' value is passed as its first 4 characters. Empty text is passed as empty.
+            ' The keyboard gets the current text as it is. Empty text is passed as empty.
             If arrLabelParameters(strDataBaseKey).Text.Length > 0 Then
-                strNowaWartosc = Microsoft.VisualBasic.Left(arrLabelParameters(strDataBaseKey).Text, arrLabelParameters(strDataBaseKey).Text.Length - 1)
+                strNowaWartosc = arrLabelParameters(strDataBaseKey).Text
             Else
                 strNowaWartosc = ""
             End If
