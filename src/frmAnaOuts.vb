@@ -15,6 +15,7 @@ Partial Public Class frmAnaOuts
         End Get
         Set(ByVal value As Integer)
             blockNo_ = value
+            UIIndex = value - 40
             strGasName = getBlockName(blockNo_)
 
             anaOutBlock = GlobalVariables.pMeasureBlocks(value)
@@ -101,6 +102,9 @@ Partial Public Class frmAnaOuts
             warnning.Dispose()
             Return
         End If
+        ' Voltage outputs start at block 48, so a voltage request below that opens the first
+        ' voltage output.
+        If type = ANAOUT_TYPE.Voltage And blockNo < 48 Then blockNo = 48
         ' Only blocks 40..55 are analogue outputs. Other numbers, or a missing block, show a
         ' warning instead of the form.
         If (blockNo < 40 Or blockNo > 55) OrElse GlobalVariables.pMeasureBlocks_tmp(blockNo) Is Nothing Then
@@ -111,9 +115,6 @@ Partial Public Class frmAnaOuts
             warnning.Dispose()
         Else
             Cursor.Current = Cursors.WaitCursor
-            ' Voltage outputs start at block 48, so a voltage request below that opens the first
-            ' voltage output.
-            If type = ANAOUT_TYPE.Voltage And blockNo < 48 Then blockNo = 48
             Dim frmAnaOuts_ = New frmAnaOuts
             frmAnaOuts_.BlockNo = blockNo
             frmAnaOuts_.AnaOutType = type
@@ -567,10 +568,10 @@ Partial Public Class frmAnaOuts
 
         ' The range saved comes from the label text rescaled with the current source's DP, not
         ' from newMinValue or newMaxValue.
-        tmp = CSng(Val(labMaxValue.Text))
+        tmp = CSng(Val(labMaxValue.Text.Replace(",", ".")))
         anaOutBlock.RangeMax = tmp * (10 ^ sourceBlock.baseUnit.DP)
 
-        tmp = CSng(Val(labMinValue.Text))
+        tmp = CSng(Val(labMinValue.Text.Replace(",", ".")))
         anaOutBlock.RangeMin = tmp * (10 ^ sourceBlock.baseUnit.DP)
 
         ' Range is always recomputed from max and min, so it matches the stored endpoints.
@@ -709,12 +710,14 @@ Partial Public Class frmAnaOuts
                     BeepShort()
                     Select Case AnaOutType
                         Case ANAOUT_TYPE.Current
+                            If GlobalVariables.pMeasureBlocks(40 + i) Is Nothing Then Exit For
                             UIIndex = i
                             BlockNo = 40 + i
                             reloadForm()
                         ' Voltage outputs use UIIndex 8..15 and blocks 48..55; current outputs use
                         ' 0..7 and 40..47.
                         Case ANAOUT_TYPE.Voltage
+                            If GlobalVariables.pMeasureBlocks(48 + i) Is Nothing Then Exit For
                             UIIndex = i + 8
                             BlockNo = 48 + i
                             reloadForm()
@@ -752,7 +755,7 @@ Partial Public Class frmAnaOuts
                 Threading.Thread.Sleep(250)
             End While
             Me.Invoke(DlgMethod, New Object() {""})
-            hintTh = Nothing
+            Threading.Interlocked.CompareExchange(hintTh, Nothing, Threading.Thread.CurrentThread)
         Catch ex As Exception
         End Try
     End Sub
@@ -774,7 +777,9 @@ Partial Public Class frmAnaOuts
             Case 7 : xPos = 600
         End Select
 
-        e.Graphics.DrawRectangle(New Pen(activeColor, 2), xPos, 17, 23, 33)
+        Using outlinePen As New Pen(activeColor, 2)
+            e.Graphics.DrawRectangle(outlinePen, xPos, 17, 23, 33)
+        End Using
     End Sub
 
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
