@@ -8,6 +8,7 @@ Partial Class frmCalibrationElchem
 
         Font1.Dispose()
         Font4.Dispose()
+        Me.lblInfo.Font.Dispose()
 
         MyBase.Dispose(disposing)
     End Sub
