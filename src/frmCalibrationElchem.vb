@@ -136,7 +136,7 @@ Public Class frmCalibrationElchem
 
         ' The entry field is seeded only while it is empty, so a value the user typed survives the
         ' one-second refresh.
-        If labPressNew_val.Text.Equals("") Then
+        If labPressNew_val.Text.Equals("") AndAlso Not (rxBuf Is Nothing) Then
             sngPressSource = dataInt
             labPressNew_val.Text = sngPressSource.ToString(PRESS_FORMAT)
         End If
@@ -187,7 +187,7 @@ Public Class frmCalibrationElchem
                     labSignalFactory.Text = "---"
                     labDateFactory.Text = "---"
                     bolErrorFactory = True
-                Else
+                ElseIf Not bolErrorFactory Then
                     dataInt = (CType(dataInt, Integer) - CType(8388608, Integer))
                     labSignalFactory.Text = dataInt.ToString(SIGNAL_FORMAT)
                     bolErrorFactory = False
@@ -206,7 +206,7 @@ Public Class frmCalibrationElchem
                     labSignalFactory.Text = "---"
                     labDateFactory.Text = "---"
                     bolErrorFactory = True
-                Else
+                ElseIf Not bolErrorFactory Then
                     labDateFactory.Text = toDate.ToString("dd-MM-yyyy")
                     bolErrorFactory = False
                 End If
@@ -301,7 +301,7 @@ Public Class frmCalibrationElchem
                     strpageTx = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 512 + (intCanal * 16) + iPage, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
 
                     If Not (strpageTx Is Nothing) Then
-                        GlobalVariables.pCom.SavePageEE(CType(intModule, Byte), 256 + (intCanal * 16) + iPage, strpageTx(3), strpageTx(4), strpageTx(5), strpageTx(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                        If Not GlobalVariables.pCom.SavePageEE(CType(intModule, Byte), 256 + (intCanal * 16) + iPage, strpageTx(3), strpageTx(4), strpageTx(5), strpageTx(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing) Then errorRead = True
                     Else
                         errorRead = True
                         Exit For
@@ -325,6 +325,7 @@ Public Class frmCalibrationElchem
 
         ' Entry is limited to 20 through 20000 in the block's base unit.
         result = frmKeybordNum.EditNumber(sngPressSource.ToString, 20, 20000, labCaption_8.Text, uBaseUnit.Name, PRESS_FORMAT, True, False, "")
+        If result.canceled Then Exit Sub
         ' Val reads the keypad text. The label keeps the text as typed.
         sngPressSource = CType(Val(result.number), Single)
         labPressNew_val.Text = result.number
