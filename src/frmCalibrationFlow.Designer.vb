@@ -6,9 +6,11 @@ Partial Class frmCalibrationFlow
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
+        Dim infoFont As System.Drawing.Font = Me.lblInfo.Font
         Font1.Dispose()
         Font4.Dispose()
         MyBase.Dispose(disposing)
+        infoFont.Dispose()
     End Sub
 
     'NOTE: The following procedure is required by the Windows Form Designer
