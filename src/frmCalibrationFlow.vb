@@ -215,22 +215,26 @@ Public Class frmCalibrationFlow
                     Dim bolRes As Boolean = False
                     ' Six bytes from work area &H60 are copied one by one to &H38..&H3D.
                     Dim arrDataFromEEprom As Byte() = pCom.CPU_IR_ReadMem(clsCom.CPU_MemType.WorkArea, 1, &H60, &H0, True, Nothing)
-                    ' Each CPU_SaveByte below follows its own CPU_UnlockMem; keep that pairing
-                    ' when moving or adding writes.
-                    pCom.CPU_UnlockMem(True, Nothing)
+                    If arrDataFromEEprom Is Nothing Then
+                        bolRes = True
+                    Else
+                        ' Each CPU_SaveByte below follows its own CPU_UnlockMem; keep that pairing
+                        ' when moving or adding writes.
+                        pCom.CPU_UnlockMem(True, Nothing)
 
-                    ' --- Restore data ---
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H38, &H0, arrDataFromEEprom(0), True, Nothing)
-                    pCom.CPU_UnlockMem(True, Nothing)
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H39, &H0, arrDataFromEEprom(1), True, Nothing)
-                    pCom.CPU_UnlockMem(True, Nothing)
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3A, &H0, arrDataFromEEprom(2), True, Nothing)
-                    pCom.CPU_UnlockMem(True, Nothing)
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3B, &H0, arrDataFromEEprom(3), True, Nothing)
-                    pCom.CPU_UnlockMem(True, Nothing)
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3C, &H0, arrDataFromEEprom(4), True, Nothing)
-                    pCom.CPU_UnlockMem(True, Nothing)
-                    pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3D, &H0, arrDataFromEEprom(5), True, Nothing)
+                        ' --- Restore data ---
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H38, &H0, arrDataFromEEprom(0), True, Nothing)) Then bolRes = True
+                        pCom.CPU_UnlockMem(True, Nothing)
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H39, &H0, arrDataFromEEprom(1), True, Nothing)) Then bolRes = True
+                        pCom.CPU_UnlockMem(True, Nothing)
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3A, &H0, arrDataFromEEprom(2), True, Nothing)) Then bolRes = True
+                        pCom.CPU_UnlockMem(True, Nothing)
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3B, &H0, arrDataFromEEprom(3), True, Nothing)) Then bolRes = True
+                        pCom.CPU_UnlockMem(True, Nothing)
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3C, &H0, arrDataFromEEprom(4), True, Nothing)) Then bolRes = True
+                        pCom.CPU_UnlockMem(True, Nothing)
+                        If Not SavedByte(pCom.CPU_SaveByte(clsCom.CPU_MemType.WorkArea, &H3D, &H0, arrDataFromEEprom(5), True, Nothing)) Then bolRes = True
+                    End If
                     ' --- Send result ---
                     If bolRes Then
                         lblInfo.Text = textPart(CType(GlobalVariables.arrLang.Item("frmCalibPdif_018"), String), lblInfo.Font, 382)
@@ -245,10 +249,16 @@ Public Class frmCalibrationFlow
         End If
     End Sub
 
+    ''' <summary>CPU_SaveByte returns the raw reply; &amp;HE5 means the byte was saved.</summary>
+    Private Function SavedByte(ByVal arrReply As Array) As Boolean
+        Return arrReply IsNot Nothing AndAlso arrReply(0) = &HE5
+    End Function
+
     Private Sub ClickValue(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strWhatAmI As String = CType(sender, Control).Name
         Dim result As NumKbdResult = frmKeybordNum.EditNumber(sngFlowSource.ToString, 50, 150, _
                     labCaption_8.Text, pMeasureBlocks(33).baseUnit.ToString, pMeasureBlocks(33).baseUnit.Format, True, False, "")
+        If result.canceled Then Exit Sub
         ' Val reads up to the first non-numeric character and always uses "." as the decimal
         ' separator.
         sngFlowSource = Val(result.number)
@@ -323,7 +333,7 @@ Public Class frmCalibrationFlow
             PumpEfficiency = 0
         End If
         If decrease Then
-            PumpEfficiency -= 1
+            If PumpEfficiency > 0 Then PumpEfficiency -= 1
 
 
         Else
