@@ -7,7 +7,13 @@ Partial Class frmCalibrationIR
         Font1.Dispose()
         Font2.Dispose()
         Font4.Dispose()
+        Dim fntList As System.Drawing.Font = Nothing
+        Dim fntInfo As System.Drawing.Font = Nothing
+        If disposing AndAlso Me.cbCorrectionsList IsNot Nothing Then fntList = Me.cbCorrectionsList.Font
+        If disposing AndAlso Me.lblInfo IsNot Nothing Then fntInfo = Me.lblInfo.Font
         MyBase.Dispose(disposing)
+        If fntList IsNot Nothing Then fntList.Dispose()
+        If fntInfo IsNot Nothing Then fntInfo.Dispose()
     End Sub
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -218,7 +224,7 @@ Partial Class frmCalibrationIR
         Me.btnCalibrate.IMG_Normal = clsResources.getBitmap("frm_KalibPdif_btn_up")
         Me.btnCalibrate.IMG_Normal_over = clsResources.getBitmap("frm_KalibPdif_btn_down")
         Me.btnCalibrate.IMG_Disabled = clsResources.getBitmap("frm_KalibPdif_btn_dissable")
-        Me.btnRestore.Disabled = True
+        Me.btnCalibrate.Disabled = True
         '
         '------------------------------------------- NAVIGATION
         '
