@@ -8,6 +8,7 @@ Partial Class frmCalibrationPDif
         'free fonts
         Font1.Dispose()
         Font4.Dispose()
+        Me.lblInfo.Font.Dispose()
 
         MyBase.Dispose(disposing)
     End Sub
