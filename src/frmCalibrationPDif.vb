@@ -119,7 +119,7 @@ Public Class frmCalibrationPDif
 
             ' The reference value is filled in only while the field is empty, so the timer does
             ' not overwrite what the operator has entered.
-            If labPressNew_val.Text.Equals("") Then
+            If labPressNew_val.Text.Equals("") AndAlso bytVBuff Is Nothing = False Then
                 sngPressSource = sngVBuff
                 labPressNew_val.Text = sngPressSource.ToString(PRESS_FORMAT)
             End If
@@ -164,7 +164,7 @@ Public Class frmCalibrationPDif
                 bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                 If bytVBuff Is Nothing = False Then
                     sngVBuff = (CInt(bytVBuff(5)) << 16 Or CInt(bytVBuff(4)) << 8 Or bytVBuff(3))
-                    If sngVBuff = 16777215 Then
+                    If bolErrorFactory OrElse sngVBuff = 16777215 Then
                         labPressFactory.Text = "---"
                         labSignalFactory.Text = "---"
                         labDateFactory.Text = "---"
@@ -184,7 +184,7 @@ Public Class frmCalibrationPDif
 
                     ' A factory date that is later than now, or all ones, is also treated as no
                     ' factory data.
-                    If sngVBuff1.CompareTo(DateTime.Now) > 0 Or sngVBuff = 65535 Then
+                    If bolErrorFactory OrElse sngVBuff1.CompareTo(DateTime.Now) > 0 Or sngVBuff = 65535 Then
                         labPressFactory.Text = "---"
                         labSignalFactory.Text = "---"
                         labDateFactory.Text = "---"
@@ -286,7 +286,7 @@ Public Class frmCalibrationPDif
                 For i As Integer = 0 To 15
                     bytVBuff = pCom.ReadMemory_EE(intModule, 512 + intCanal * 16 + i, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
                     If bytVBuff Is Nothing = False Then
-                        pCom.SavePageEE(intModule, 256 + intCanal * 16 + i, bytVBuff(3), bytVBuff(4), bytVBuff(5), bytVBuff(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
+                        If Not pCom.SavePageEE(intModule, 256 + intCanal * 16 + i, bytVBuff(3), bytVBuff(4), bytVBuff(5), bytVBuff(6), clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing) Then bytErrorStep = True
                     Else
                         bytErrorStep = True
                         Exit For
@@ -310,6 +310,7 @@ Public Class frmCalibrationPDif
 
         ' The entry is limited to 500..2000 in the base unit of block 14.
         Dim ape As NumKbdResult = frmKeybordNum.EditNumber(sngPressSource.ToString, 500, 2000, labCaption_8.Text, uBaseUnit.Name, PRESS_FORMAT, True, False, "")
+        If ape.canceled Then Exit Sub
         ' Val reads the text with a period as the decimal separator whatever the regional
         ' settings.
         sngPressSource = Val(ape.number)
