@@ -226,7 +226,6 @@ Public Class frmDecisionAdvanced
         ' The background is drawn before the base paint, so anything painted afterwards appears on
         ' top.
         gr.DrawImage(BackgroundImage, 0, 0)
-        gr.Dispose()
 
         MyBase.OnPaint(e)
     End Sub
