@@ -15,6 +15,15 @@ Partial Class frmDispConfig
         If Belka_150x54_off IsNot Nothing Then Belka_150x54_off.Dispose()
         If Belka_150x54_disabled IsNot Nothing Then Belka_150x54_disabled.Dispose()
         If Belka_150x50_disabled IsNot Nothing Then Belka_150x50_disabled.Dispose()
+        If disposing Then
+            For Each tbl As clsButton() In {tblCompGases, tblToxGases, tblAmbVariables, tblBurnParameters, tblIntVariables, tblExtVariables, tblToxResType, tblVacat}
+                If tbl IsNot Nothing Then
+                    For Each btn As clsButton In tbl
+                        If btn IsNot Nothing AndAlso btn.Font IsNot Nothing Then btn.Font.Dispose()
+                    Next
+                End If
+            Next
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
