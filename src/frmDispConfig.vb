@@ -162,7 +162,7 @@ Public Class frmDispConfig
                 FindToxGas(VariableID, True)
                 LastChangedTab = 1
             ' Ambient variables
-            Case 14 To 23, 88
+            Case 14 To 22, 88, 119
                 SelectTab(2)
                 FindAmbVariable(getBlockName(VariableID), True)
                 LastChangedTab = 2
@@ -213,6 +213,7 @@ Public Class frmDispConfig
             ' pick releases nothing.
             Case Else
                 SelectTab(0)
+                NewVariableID = VariableID
                 LastSelBtn = 0
         End Select
 
