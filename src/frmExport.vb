@@ -269,7 +269,7 @@ Public Class frmExport
                                 If Not (arrFuelInSession Is Nothing) Then
                                     strBuffer = FuelName(arrFuelInSession.Item("F_NAME"))
                                     For i = 1 To 20
-                                        If i < strBuffer.Length Then
+                                        If i <= strBuffer.Length Then
                                             tabValue(i - 1) = Asc(Mid(strBuffer, i, 1))
                                         Else
                                             tabValue(i - 1) = Asc(" ")
@@ -569,6 +569,8 @@ Public Class frmExport
                                 Exit Sub
                             End If
                         Loop
+                        drResults.Close()
+                        drResults = Nothing
                         ' BinaryWriter.Close also closes the MemoryStream it wraps, so WriteTo has
                         ' to run before it.
                         ms.WriteTo(fs)
@@ -628,6 +630,18 @@ Public Class frmExport
         Finally
             ' Finally also runs on every Exit Sub above, so the flags and the progress bar are
             ' reset on cancel and on a missing drive too.
+            If Not bw Is Nothing Then
+                bw.Close()
+                bw = Nothing
+            End If
+            If Not fs Is Nothing Then
+                fs.Close()
+                fs = Nothing
+            End If
+            If Not drResults Is Nothing Then
+                drResults.Close()
+                drResults = Nothing
+            End If
             Me.bolProcedureExport = False
             Me.bolExitExport = False
             FormReload()
@@ -646,6 +660,8 @@ Public Class frmExport
         Else
             If old_unit <> new_unit.PhotonCode Then
                 sngValue = ChangeUnit(sngValue, getUnit(old_unit, bzero), new_unit, False)
+                sngValue = CSng(Math.Round(sngValue))
+                If (sngValue > &HFFFF) Or (sngValue < 0) Then sngValue = 0
             End If
             bw.Write(CByte(sngValue Mod &H100))
             bw.Write(CByte(sngValue \ &H100))
@@ -754,6 +770,8 @@ Public Class frmExport
                                 ' UV_ID only the first record is kept.
                                 If Not Me.arrUserVar.Contains(arrExportSessionsData(j).Item("UV_ID")) Then Me.arrUserVar.Add(arrExportSessionsData(j), arrExportSessionsData(j).Item("UV_ID"))
                             Next
+                        Else
+                            Me.arrUserVar = Nothing
                         End If
                         ' A session with fewer rows than one averaging group gets a warning and no
                         ' file, and the next session is tried.
@@ -796,6 +814,7 @@ Public Class frmExport
                                 firstAnaInID = CurrentAnaInResults.GetValue(0)
                                 lastAnaInID = CurrentAnaInResults.GetValue(1)
                             End If
+                            CurrentAnaInResults.Close()
                         End If
 
                         Dim rowsCount As Integer = 0
@@ -861,6 +880,7 @@ Public Class frmExport
 
                                     If CurrentValue = 32767 And Not btnAllresults.Active Then Continue For
                                     MeasureStart(intZakress) += CurrentValue
+                                    BufSize(intZakress) += 1
 
                                     If ResultCounter = 1 Then
                                         Me.arrExportMeasureBlocks(intID) = New measurementBlock(intID, intID, Me.arrSessionID(i).Item("S_UNIT_" & intID.ToString), Me.arrSessionID(i).Item("S_DP_" & intID.ToString), 255)
@@ -876,6 +896,7 @@ Public Class frmExport
                                         CurrentValue = CDbl(CurrentAnaInResults.Item(intID + 3))
                                         If CurrentValue = 32767 And Not btnAllresults.Active Then Continue For
                                         MeasureStart(intZakress) += CurrentValue
+                                        BufSize(intZakress) += 1
                                     End If
 
                                     If ResultCounter = 1 And rowsCount > 0 Then
@@ -968,7 +989,11 @@ Public Class frmExport
                                     ' Average of the group. An average of exactly -&H8000 or
                                     ' &H7FFF marks the block with error 6, which the output loop
                                     ' prints as ---.
-                                    CurrentValue = MeasureStart(intZakress) / AvrCounter
+                                    If BufSize(intZakress) > 0 Then
+                                        CurrentValue = MeasureStart(intZakress) / BufSize(intZakress)
+                                    Else
+                                        CurrentValue = &H7FFF
+                                    End If
 
                                     If (CurrentValue = -&H8000) Or (CurrentValue = &H7FFF) Then
                                         If (Me.arrExportMeasureBlocks(intID) IsNot Nothing) Then Me.arrExportMeasureBlocks(intID).errors = 6
@@ -979,6 +1004,7 @@ Public Class frmExport
                                     exportBuffers.AddValueToBuffer(intID, CInt(CurrentValue))
 
                                     MeasureStart(intZakress) = 0
+                                    BufSize(intZakress) = 0
                                 Next
                                 ' Called after all raw averages of the group are added, so
                                 ' calculated blocks use this group's values.
@@ -1025,6 +1051,8 @@ Public Class frmExport
                             End If
 
                         Loop 'do waith resulta
+                        drResults.Close()
+                        drResults = Nothing
 
                         ' Closed before the copy so the buffered text reaches the temp file.
                         SWRITE.Close()
