@@ -93,7 +93,10 @@ Public Class frmFirmParameters
         arrLabelValue(6).Text = arrData("Info") 'komentarz
 
         If Len(arrData("ImagePath").ToString) > 0 Then
-            Dim bitmap1 As New Bitmap(arrData("ImagePath").ToString)
+            Dim bitmap1 As Bitmap
+            Using bmpFile As New Bitmap(arrData("ImagePath").ToString)
+                bitmap1 = New Bitmap(bmpFile)
+            End Using
             Dim SizeX As Size = ResizePictureBox(bitmap1.Size, scrPicture.Size)
             ' Centres the photo on (83, 92), the middle of the 167x185 row. For example, a 157x120
             ' result gives Top 92-60 = 32 and Left 83-78.5 = 4.5, which Integer conversion rounds
@@ -101,14 +104,14 @@ Public Class frmFirmParameters
             scrPicture.Top = 92 - SizeX.Height / 2
             scrPicture.Left = 83 - SizeX.Width / 2
             scrPicture.Size = SizeX
-            scrPicture.Image = bitmap1
+            SetPictureImage(bitmap1, True)
         Else
             Dim bitmap1 As Bitmap = getBitmap("no_image")
             Dim SizeX As Size = ResizePictureBox(bitmap1.Size, scrPicture.Size)
             scrPicture.Top = 92 - SizeX.Height / 2
             scrPicture.Left = 83 - SizeX.Width / 2
             scrPicture.Size = SizeX
-            scrPicture.Image = getBitmap("no_image")
+            SetPictureImage(getBitmap("no_image"), False)
         End If
         'Sprawdzenie czy nastąpiła zmiana parametrów.
         CheckParameterChange()
@@ -131,6 +134,18 @@ Public Class frmFirmParameters
         Me.TopMost = True
         Me.BringToFront()
         Me.ResumeLayout()
+    End Sub
+
+    ''' <summary>
+    ''' Puts a new image in scrPicture. The previous image is disposed only when it was loaded
+    ''' from a file here, since bitmaps from getBitmap are not owned by this form.
+    ''' </summary>
+    Private Sub SetPictureImage(ByVal img As Image, ByVal bolFromFile As Boolean)
+        Dim oldImage As Image = scrPicture.Image
+        Dim bolOldFromFile As Boolean = (scrPicture.Tag IsNot Nothing)
+        scrPicture.Image = img
+        scrPicture.Tag = If(bolFromFile, CObj(True), Nothing)
+        If bolOldFromFile AndAlso oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub ClickBeep(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -182,6 +197,7 @@ Public Class frmFirmParameters
                     frm1.Owner = Me
                     frm1.TopMost = True
                     frm1.BringToFront()
+                    DataCollection = Nothing
                     frm1.ShowDialog(CInt(arrData("PersonID")), Me.Name, True)
                     frm1.Dispose()
 
@@ -235,6 +251,7 @@ Public Class frmFirmParameters
                     frmAddress1.Owner = Me
                     frmAddress1.TopMost = True
                     frmAddress1.BringToFront()
+                    DataCollection = Nothing
                     frmAddress1.ShowDialog(Me.Name, arrData("Name"), bolEdit)
                     frmAddress1.Dispose()
                     If DataCollection Is Nothing = False Then
@@ -383,6 +400,7 @@ Public Class frmFirmParameters
             arrData.Add(DataCollection("I_TYPE"), "ImageType")
         End If
         arrLabelValue(0).Enabled = True
+        Me.ResumeLayout()
     End Sub
 
     ''' <summary>
@@ -549,6 +567,8 @@ Public Class frmFirmParameters
                             dw.Dispose()
                             Exit Sub
                         End If
+                    Else
+                        Exit Sub
                     End If
                 Case Constans.Answer.NO
                 Case Constans.Answer.CANCEL
