@@ -27,6 +27,7 @@ Public Class frmFirmSelect
 
   ' obrazek
   Private Obrazek As mStretchPictbox
+  Private bmpFirmImage As Bitmap
 
   ' Przyciski
   Private btnScrolUp As mGraphicButton,
@@ -310,7 +311,10 @@ Public Class frmFirmSelect
               ' A missing or empty path falls back to the default company picture instead of
               ' failing to load the bitmap.
               If Len(arrData(j)("ImageFullPath")) > 0 And System.IO.File.Exists(arrData(j)("ImageFullPath")) = True Then
-                Obrazek.Image = New Bitmap(arrData(j)("ImageFullPath").ToString)
+                Dim bmpOld As Bitmap = bmpFirmImage
+                bmpFirmImage = New Bitmap(arrData(j)("ImageFullPath").ToString)
+                Obrazek.Image = bmpFirmImage
+                If bmpOld IsNot Nothing Then bmpOld.Dispose()
                 Obrazek.Visible = True
               Else
                 Obrazek.Image = getBitmap("ico_110x160_Firma")
@@ -425,10 +429,13 @@ Public Class frmFirmSelect
       btnOK.Visible = CBool(IIf(intSelectID > 0, True, False)) 'wyświetlamy przycisk OK gdy posiadamy wybrane dane
 
       ' obsługa obrazków
+      Dim bmpOld As Bitmap = bmpFirmImage
+      bmpFirmImage = Nothing
       If arrData(intIndexMain).Contains("ImageFullPath") = True Then
         fullpath = arrData(intIndexMain)("ImageFullPath")
         If fullpath.Length > 0 And System.IO.File.Exists(fullpath) = True Then
-          Obrazek.Image = New Bitmap(fullpath)
+          bmpFirmImage = New Bitmap(fullpath)
+          Obrazek.Image = bmpFirmImage
           Obrazek.Visible = True
         Else
           Obrazek.Image = getBitmap("ico_110x160_Firma")
@@ -438,6 +445,7 @@ Public Class frmFirmSelect
         Obrazek.Image = getBitmap("ico_110x160_Firma")
         Obrazek.Visible = True
       End If
+      If bmpOld IsNot Nothing Then bmpOld.Dispose()
 
     Catch ex As Exception
       ' Any failure while selecting is shown to the user with the full exception text.
