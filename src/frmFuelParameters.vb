@@ -360,7 +360,7 @@ Public Class frmFuelParameters
             If arrDataFuelQ IsNot Nothing Then
                 ' Both collections receive the same database values. arrDataFuelStart stays as the
                 ' baseline that CheckFuelParameterChange compares against. If the record is not
-                ' found, both collections stay empty.
+                ' found, both collections get blank values.
                 arrDataFuel.Add(arrDataFuelQ("F_ID"), "F_ID")
                 arrDataFuel.Add(arrDataFuelQ("F_NAME"), "F_NAME")
                 arrDataFuel.Add(arrDataFuelQ("F_ACTIVE"), "F_ACTIVE")
@@ -395,6 +395,10 @@ Public Class frmFuelParameters
             Else
                 lblInfo.Text = CStr(GlobalVariables.arrLang("frmFuelParam_019"))
                 lblInfo.Visible = True
+                For Each strKey As String In New String() {"F_ID", "F_NAME", "F_ACTIVE", "F_MODE", "F_CO2_MAX", "F_HV", "F_A1", "F_B", "F_ALPHA", "F_FUEL_O2_REL", "F_VSS", "F_VAIR", "F_TD", "F_UNIT", "F_INFO"}
+                    arrDataFuel.Add(IIf(strKey = "F_MODE", "0", ""), strKey)
+                    arrDataFuelStart.Add(IIf(strKey = "F_MODE", "0", ""), strKey)
+                Next
             End If
         End If
     End Sub
@@ -504,6 +508,12 @@ Public Class frmFuelParameters
             bolChange = False
             LoadFuelId()
             intFuelShowNo = arrIdFuel.Count - 1
+            For i As Integer = 0 To arrIdFuel.Count - 1
+                If arrIdFuel(i) = intFuelId Then
+                    intFuelShowNo = i
+                    Exit For
+                End If
+            Next
             LoadFuelParameters()
             FormReload()
             ' This is set after FormReload because FormReload overwrites lblInfo.Text in every
