@@ -339,6 +339,8 @@ Public Class frmFuelSelect
         'pokazanie opisu jeśli jest
         If arrData(x).Contains("F_INFO") Then
             lblInfo.Text = arrLang("frmObjParam_005") & ":" & vbCrLf & arrData(x).Item("F_INFO")
+        Else
+            lblInfo.Text = arrLang("frmObjParam_005") & ":"
         End If
         If arrData(x).Item("F_UNIT") = 28 Then
             Obrazek.Image = clsResources.getBitmap("ico_110x160_PaliwoStale")
