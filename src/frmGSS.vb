@@ -125,9 +125,9 @@ Public Class frmGSS
         Dim DryerTable As clsDataBase.TableName = clsDataBase.TableName.Settings
         Dim col, val As String
         col = "SET_DRYER_POMP, SET_DRYER_COOLER1, SET_DRYER_HOSE, SET_PUMP2"
-        val = PVHData.PumpEfficiency_new & ", " & CStr(40) & ", " & PVHData.HoseTemp_new & ", " & PVHData.PumpEfficiency2_new
+        val = PVHData.PumpEfficiency_new & ", @cooler, " & PVHData.HoseTemp_new & ", " & PVHData.PumpEfficiency2_new
         ' All settings live in one row, SET_ID=1.
-        mSaveRecord(DryerTable, col, val, "SET_ID=1")
+        mSaveRecord(DryerTable, col, val, "SET_ID=1", New Object() {"@cooler", PeltierDryerData.CoolerTemp_new})
     End Sub
 
     Private Sub refreshData()
