@@ -232,6 +232,13 @@ Public Class frmIRinfo
                 arrBackupFiles(1).Enabled = False
                 arrBackupFiles(1).Disabled = True
                 arrBackupFiles(1).Text = "---"
+            Else
+                arrBackupFiles(0).Enabled = False
+                arrBackupFiles(0).Disabled = True
+                arrBackupFiles(0).Text = "---"
+                arrBackupFiles(1).Enabled = False
+                arrBackupFiles(1).Disabled = True
+                arrBackupFiles(1).Text = "---"
             End If
         End If
 
@@ -552,7 +559,7 @@ Public Class frmIRinfo
         btn_90x30_down = CType(clsResources.getBitmap("btn_90x30_down"), Bitmap)
 
         ' ReDim replaces the array declared above, so the number of backup buttons is set here.
-        ReDim arrBackupFiles(2)
+        ReDim arrBackupFiles(1)
         Dim k As Int32 = 0
         While k <= arrBackupFiles.Length - 1
             arrBackupFiles(k) = New clsButton()
