@@ -257,7 +257,7 @@ Public Class frmImageSelect2
 
                 ' Without the import folder on the drive the list stays Nothing, so ShowDialog
                 ' shows its "no files" message.
-                MyMsgBox(cDecisionIco.EXCLAMATION, GlobalVariables.arrLang("mDecision_016"), GlobalVariables.arrLang("mDecision_086") & vbCrLf & Directory)
+                MyMsgBox(cDecisionIco.EXCLAMATION, GlobalVariables.arrLang("mDecision_016"), GlobalVariables.arrLang("mDecision_086") & vbCrLf & strPath)
                 Exit Sub
 
             End If
@@ -309,8 +309,8 @@ Public Class frmImageSelect2
                                     ' Only language files named like "slang_xx.lng" are accepted.
                                     ' That is 6 + 2 + 4 = 12 characters, and AddImage reads the
                                     ' code at characters 6 and 7.
-                                    If Fileinf(i).Name.Substring(0, 6).ToLower = "slang_" _
-                                    And Fileinf(i).Name.Length = 12 Then
+                                    If Fileinf(i).Name.Length = 12 _
+                                    AndAlso Fileinf(i).Name.Substring(0, 6).ToLower = "slang_" Then
                                         ReDim Preserve arrImageData(j)
                                         arrImageData(j).name = Fileinf(i).Name.ToString
                                         arrImageData(j).path = Fileinf(i).FullName.ToString
@@ -359,7 +359,7 @@ Public Class frmImageSelect2
         ' Only types below 100 (images) get a date, size and preview. Templates and language files
         ' are just selected.
         If FileType_ < 100 Then
-            lblInfo.Text = tempCreationDate.ToString("yyyy.MM.dd") & vbCrLf & tempCreationDate.ToString("hh:mm:ss")
+            lblInfo.Text = tempCreationDate.ToString("yyyy.MM.dd") & vbCrLf & tempCreationDate.ToString("HH:mm:ss")
             ' The previous picture is released before a new bitmap is loaded to free device
             ' memory.
             If Me.ObrazekPliku.Image IsNot Nothing Then
@@ -410,6 +410,8 @@ Public Class frmImageSelect2
             Exit Sub
         End If
 
+        If strSelName Is Nothing Then Exit Sub
+
         Try
             Dim TempFileType As Byte = FileType_
             ' A ".tmp" template goes to a separate folder and is stored as type 210. This
@@ -417,6 +419,8 @@ Public Class frmImageSelect2
             If arrImageData(intIndex).name.ToLower.EndsWith(".tmp") Then
                 Directory = Constans.strIxralorTemplates_Path.Remove(0, Constans.strHardDisk.Length)
                 TempFileType = 210
+            ElseIf FileType_ >= 100 And FileType_ <= 210 Then
+                Directory = Constans.strData_Templates_Path.Remove(0, Constans.strHardDisk.Length)
             End If
 
             ' Directory holds the target folder without the hard disk prefix, so the prefix is
@@ -504,9 +508,8 @@ Public Class frmImageSelect2
                             , "I_NAME, I_INFO, I_TYPE" _
                             , "'" _
                             & SqlText(fileXMLCollection.Name) & "', '" _
-                            & SqlText(fileXMLCollection.Info) & "', " _
-                            & TempFileType.ToString _
-                            , "I_PATCH = '" & SqlText(PatchTarget) & "' AND I_TYPE = " & TempFileType.ToString)
+                            & SqlText(fileXMLCollection.Info) & "', @type" _
+                            , "I_PATCH = '" & SqlText(PatchTarget) & "'", New Object() {"@type", CInt(fileXMLCollection.Type)})
 
                         Else
 
