@@ -76,6 +76,7 @@ Partial Public Class frmMain
           NafionDryerData.VersionBig = a(2)
           NafionDryerData.VersionSmall = a(3)
           NafionDryerData.DryerStatus = a(4)
+          bytBuf = 0
           a = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, 30, DryerMemoType.EEPROM, True, Nothing)
           If Not a Is Nothing Then bytBuf = a(1)
           pCom.GSS_WriteMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, 30, DryerMemoType.EEPROM, bytBuf Or 1, True, Nothing)
@@ -240,6 +241,8 @@ Partial Public Class frmMain
                 ' BeginInvoke queues DoZeroing on the form thread without waiting. The in-progress
                 ' bit stays set after this, so further zero requests are skipped while it is set.
                 Me.BeginInvoke(New Dlg_NoArgs(AddressOf DoZeroing))
+              Else
+                DigitInFuncInProgress = DigitInFuncInProgress And Not digitIOhandler
               End If
             Case Else
               DigitInFuncInProgress = DigitInFuncInProgress And Not digitIOhandler
