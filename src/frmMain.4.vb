@@ -96,7 +96,7 @@ Partial Public Class frmMain
     Private Sub ServeTimeTableMeasurments()
         Select Case TimeTablePhase
             Case Constans.TimeTableMeasurements.Zeroing
-                If DelayedCyclicTime.CompareTo(TimeTableFullCycleTimeEnd) >= 0 Then
+                If TimeTableTime.CompareTo(TimeTableFullCycleTimeEnd) >= 0 Then
                     'end of this cycle through
                     'cycle doesn't start
                     CalculateTimeTablePhases()
