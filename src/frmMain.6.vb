@@ -27,7 +27,7 @@ Partial Public Class frmMain
                 cpi &= arrLang("mNaviInfo_020")
 
             Case Constans.Cyclic.Zeroing
-                cpi = arrLang("mNaviInfo_012") & " " & (CyclicZeroingTime / 60).ToString("F1") & "' +" & (CyclicMeasurmentTime / 60).ToString("F1") & "/" & (CyclicFullCycleTime / 60).ToString("F1") & ". " & arrLang("mNaviInfo_014") & (CyclicZeroingTime / 60).ToString & "'." & vbNewLine
+                cpi = arrLang("mNaviInfo_012") & " " & (CyclicZeroingTime / 60).ToString("F1") & "' +" & (CyclicMeasurmentTime / 60).ToString("F1") & "/" & (CyclicFullCycleTime / 60).ToString("F1") & ". " & arrLang("mNaviInfo_014") & (CyclicZeroingTime / 60).ToString("F1") & "'." & vbNewLine
 
                 Dim iZeroingInterval As TimeSpan = CyclicZeroingTimeEnd.Subtract(CyclicTime)
                 ' TimeSpan.Minutes is only the 0-59 minutes component, so hours are not part of
