@@ -392,6 +392,8 @@ Partial Public Class frmMain
 
             Next
 
+        End If
+
             If Not clsDataBase.mExecuteQuery("DELETE FROM AnaOutSettings WHERE AO_SID=" & SessionID) Then
                 MyMsgBox(cDecisionIco.EXCLAMATION, arrLang.Item("mDecision_016"), arrLang.Item("mDecision_055"))
             End If
@@ -403,8 +405,6 @@ Partial Public Class frmMain
             If Not clsDataBase.mExecuteQuery("DELETE FROM UserVariables WHERE UV_SID=" & SessionID) Then
                 MyMsgBox(cDecisionIco.EXCLAMATION, arrLang.Item("mDecision_016"), arrLang.Item("mDecision_055"))
             End If
-
-        End If
 
     End Sub
 
@@ -621,12 +621,12 @@ Partial Public Class frmMain
                                     ' An existing session row already holds the copied ID for
                                     ' channel k, so no new row is inserted.
                                     lngVarIdNew = vntVarsIdsNew(k)
-                                    clsDataBase.mSaveRecord(clsDataBase.TableName.UserVariables, strNames, strValues, "UV_UID=" & ActiveUserID & " AND UV_SID=" & SessionID)
+                                    clsDataBase.mSaveRecord(clsDataBase.TableName.UserVariables, strNames, strValues, "UV_ID=@uvid", New Object() {"@uvid", lngVarIdNew})
                                 End If
                                 lngVarIds.Add(lngVarIdNew, CStr(vntVarsIds(k)))
 
                             Else
-                                lngVarIdNew = 0
+                                lngVarIdNew = CInt(lngVarIds(CStr(vntVarsIds(k))))
                             End If
 
 
