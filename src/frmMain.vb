@@ -23,6 +23,7 @@ Partial Public Class frmMain
     Public int_IrResult As Integer
     Private arrTW() As System.Threading.WaitCallback
     Private intResultThCnt As Integer
+    Private ReadOnly busyLock As New Object
 
     Private iNextTempChange As Integer
     Const OVER_HEATING_TIME As Integer = 20 * 60
@@ -103,6 +104,7 @@ Partial Public Class frmMain
         For i As Integer = 0 To subKeyNames.Length - 1
             mydkey = dkTouch.OpenSubKey(subKeyNames(i))
             NazwaUrzadzenia = mydkey.GetValue("Name")
+            mydkey.Close()
             If NazwaUrzadzenia IsNot Nothing Then
                 If NazwaUrzadzenia.ToString.StartsWith("HID") Then
                     System.Windows.Forms.Cursor.Show()
@@ -406,6 +408,9 @@ Partial Public Class frmMain
                         str1 = 0
                         cs1 = pCom.GSS_ReadMemory(clsCom.TRANSMISSION_ROUTE.CS6_GS_PDR, &H1E, clsCom.DryerMemoType.EEPROM, True, Nothing)
                         If cs1 IsNot Nothing Then str1 = cs1(1)
+                        pCom.GSS_WriteMemory(clsCom.TRANSMISSION_ROUTE.CS6_GS_PDR, &H1E, clsCom.DryerMemoType.EEPROM, (str1 And &HFE), True, Nothing)
+                        pCom.GSS_Restart(clsCom.TRANSMISSION_ROUTE.CS6_GS_PDR, True, Nothing)
+                        pCom.GSS_SetMode(clsCom.TRANSMISSION_ROUTE.CS6_GS_PDR, clsCom.DryerMode.PDR_Standby, &HFF, 0, True, Nothing)
 
                         str1 = 0
                         cs1 = pCom.GSS_ReadMemory(clsCom.TRANSMISSION_ROUTE.CS7_GS_PVH, &H1E, clsCom.DryerMemoType.EEPROM, True, Nothing)
@@ -572,11 +577,19 @@ Partial Public Class frmMain
         ' A job's slot is busy while its bit 2^cycle is set, so a job still running when its turn
         ' comes again is skipped, not queued twice. Only the job itself clears the bit, on return;
         ' an exception before that leaves the slot busy and that job is never queued again.
-        If (intBusyThreads And (2 ^ cycle)) > 0 Then Exit Sub
-        intBusyThreads = intBusyThreads Or (2 ^ cycle)
+        SyncLock busyLock
+            If (intBusyThreads And (2 ^ cycle)) > 0 Then Exit Sub
+            intBusyThreads = intBusyThreads Or (2 ^ cycle)
+        End SyncLock
         ' cycle is 1 to 16 here because TimTick increments before calling, so arrTW(0) is never
         ' queued from this loop.
         ThreadPool.QueueUserWorkItem(arrTW(cycle))
+    End Sub
+
+    Private Sub ClearBusyBit(ByVal mask As UInteger)
+        SyncLock busyLock
+            intBusyThreads = intBusyThreads And mask
+        End SyncLock
     End Sub
 
     'Every 0.25 sec
@@ -586,22 +599,22 @@ Partial Public Class frmMain
         refreshClock(Nothing)
         ' The mask is every bit except 2^cycle, e.g. 4294967293 = &HFFFFFFFD clears bit 1 (value
         ' 2); each TimCycle_nn clears bit nn, and TimCycle_16 clears 65536.
-        intBusyThreads = intBusyThreads And 4294967293UI
+        ClearBusyBit(4294967293UI)
     End Sub
 
     Public Sub TimCycle_02(ByVal state As Object)
         GetPVHResults(Nothing)
-        intBusyThreads = intBusyThreads And 4294967291UI
+        ClearBusyBit(4294967291UI)
     End Sub
 
     Public Sub TimCycle_03(ByVal state As Object)
         CheckDryers(Nothing)
-        intBusyThreads = intBusyThreads And 4294967287UI
+        ClearBusyBit(4294967287UI)
     End Sub
 
     Public Sub TimCycle_04(ByVal state As Object)
         CheckDigitIOConnection(Nothing)
-        intBusyThreads = intBusyThreads And 4294967279UI
+        ClearBusyBit(4294967279UI)
     End Sub
 
     Public Sub TimCycle_05(ByVal state As Object)
@@ -610,12 +623,12 @@ Partial Public Class frmMain
         Catch ex As Exception
             Debug.WriteLine("frmMain.refreshResults ex: " & ex.Message)
         End Try
-        intBusyThreads = intBusyThreads And 4294967263UI
+        ClearBusyBit(4294967263UI)
     End Sub
 
     Public Sub TimCycle_06(ByVal state As Object)
         refreshMeasurements(Nothing)
-        intBusyThreads = intBusyThreads And 4294967231UI
+        ClearBusyBit(4294967231UI)
     End Sub
 
     Public Sub TimCycle_07(ByVal state As Object)
@@ -625,37 +638,37 @@ Partial Public Class frmMain
             writeToCSV(Nothing)
         End If
         InitIxralorPrinter(Nothing)
-        intBusyThreads = intBusyThreads And 4294967167UI
+        ClearBusyBit(4294967167UI)
     End Sub
 
     Public Sub TimCycle_08(ByVal state As Object)
         refreshDisplays(Nothing)
-        intBusyThreads = intBusyThreads And 4294967039UI
+        ClearBusyBit(4294967039UI)
     End Sub
 
     Public Sub TimCycle_09(ByVal state As Object)
         CheckCPU_IR(Nothing)
         refreshClock(Nothing)
-        intBusyThreads = intBusyThreads And 4294966783UI
+        ClearBusyBit(4294966783UI)
     End Sub
 
     Public Sub TimCycle_10(ByVal state As Object)
         If IsAnaOutsConnected = False Then
             CheckAnaOutsConnection(Nothing)
         End If
-        intBusyThreads = intBusyThreads And 4294966271UI
+        ClearBusyBit(4294966271UI)
     End Sub
 
     Public Sub TimCycle_11(ByVal state As Object)
         StoreResultsInDB(Nothing)
-        intBusyThreads = intBusyThreads And 4294965247UI
+        ClearBusyBit(4294965247UI)
     End Sub
 
     Public Sub TimCycle_12(ByVal state As Object)
         If Not pAnaInsCom Is Nothing Then
             initAnaIns(Nothing)
         End If
-        intBusyThreads = intBusyThreads And 4294963199UI
+        ClearBusyBit(4294963199UI)
     End Sub
 
     Public Sub TimCycle_13(ByVal state As Object)
@@ -664,17 +677,17 @@ Partial Public Class frmMain
         Catch ex As Exception
             Debug.WriteLine("frmMain.refreshResults ex: " & ex.Message)
         End Try
-        intBusyThreads = intBusyThreads And 4294959103UI
+        ClearBusyBit(4294959103UI)
     End Sub
 
     Public Sub TimCycle_14(ByVal state As Object)
         refreshMeasurements(Nothing)
-        intBusyThreads = intBusyThreads And 4294950911UI
+        ClearBusyBit(4294950911UI)
     End Sub
 
     Public Sub TimCycle_15(ByVal state As Object)
         pCom.IR_Settings(True)
-        intBusyThreads = intBusyThreads And 4294934527UI
+        ClearBusyBit(4294934527UI)
     End Sub
 
     Public Sub TimCycle_16(ByVal state As Object)
@@ -693,7 +706,7 @@ Partial Public Class frmMain
                 End If
             End If
         End If
-        intBusyThreads = intBusyThreads And 4294901759UI
+        ClearBusyBit(4294901759UI)
     End Sub
 
     Public Sub getResults(ByVal state As Object)
@@ -702,7 +715,7 @@ Partial Public Class frmMain
         b = CInt(CBool(state))
         pCom.IR_Settings(CBool(b))
         ' True clears bit 15, as TimCycle_15 does; False clears bit 0.
-        intBusyThreads = intBusyThreads And IIf(CBool(b), 4294934527UI, 4294967294UI)
+        ClearBusyBit(IIf(CBool(b), 4294934527UI, 4294967294UI))
     End Sub
 
     Public Sub refreshResults(ByVal state As Object)
