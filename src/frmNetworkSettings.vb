@@ -134,7 +134,7 @@ Public Class frmNetworkSettings
             EnableDHCP = CInt(regKey.GetValue("EnableDHCP"))
 
             ' Automatic mode is shown only when DHCP is enabled and a DHCP address was actually
-            ' recorded. Otherwise the manual octets are editable.
+            ' recorded. Otherwise manual mode is selected and the manual octets are editable.
             If DhcpIPAddress <> "" And EnableDHCP = 1 Then
                 btnDHCPmode.Active = True
                 IPedition(False)
@@ -143,6 +143,7 @@ Public Class frmNetworkSettings
                 btnDHCPmode.Active = False
                 IPedition(True)
                 btnDHCPmode.Text = arrLang("frmInternet_018")
+                EnableDHCP = 0
             End If
 
             ' Flush persists any defaults created above before the key is closed.
