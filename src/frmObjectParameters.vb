@@ -14,6 +14,7 @@ Public Class frmObjectParameters
     Dim controlParameters(16) As clsLabel2
     Dim arrLabelValue(16) As clsLabel2
     Dim scrPicture As PictureBox
+    Dim imgFile As Image
     Dim Font1 As New Font("Arial", 17, FontStyle.Regular)
     Dim clrParametryTlo As Color = Color.FromArgb(176, 181, 181)
     Dim clrParametryTloEdit As Color = Color.FromArgb(214, 220, 221)
@@ -104,6 +105,8 @@ Public Class frmObjectParameters
                     scrPicture.Left = 83 - sizeBMP.Width / 2
                     scrPicture.Size = sizeBMP
                     scrPicture.Image = img
+                    If imgFile IsNot Nothing Then imgFile.Dispose()
+                    imgFile = img
                 Else
                     ' An empty path shows the placeholder, fitted and centred the same way.
                     img = clsResources.getBitmap("no_image")
@@ -112,6 +115,8 @@ Public Class frmObjectParameters
                     scrPicture.Left = 83 - sizeBMP.Width / 2
                     scrPicture.Size = sizeBMP
                     scrPicture.Image = clsResources.getBitmap("no_image")
+                    If imgFile IsNot Nothing Then imgFile.Dispose()
+                    imgFile = Nothing
                 End If
 
                 arrLabelValue(5).Visible = True
@@ -301,7 +306,7 @@ Public Class frmObjectParameters
                 End If
                 If Val(arrDataObject.Item("Form")) < 1 Then
                     ' Rectangular channel minimums by area: below 0.09 m² 1, below 0.37 m² 2,
-                    ' below 1.49 m² 4, from 1.5 m² 5. Example: s=0.06 with N=1 keeps the warning
+                    ' below 1.49 m² 4, from 1.49 m² 5. Example: s=0.06 with N=1 keeps the warning
                     ' hidden; s=0.5 with N=3 shows it.
                     Select Case s
                         Case Is < 0.09
@@ -316,7 +321,7 @@ Public Class frmObjectParameters
                             If Val(arrDataObject.Item("N")) < 4 Then
                                 bolZminaLiczbyKratek = True
                             End If
-                        Case Is >= 1.5
+                        Case Else
                             If Val(arrDataObject.Item("N")) < 5 Then
                                 bolZminaLiczbyKratek = True
                             End If
@@ -924,6 +929,7 @@ Public Class frmObjectParameters
             arrDataObject.Add(DataCollection("I_TYPE"), "ImageType")
         End If ' if collection
         arrLabelValue(0).Enabled = True
+        Me.ResumeLayout()
     End Sub
 
     ''' <summary>
