@@ -22,6 +22,7 @@ Public Class frmObjectSelect
     Dim btnCancel As mGraphicButton
     Dim lblInfo As clsLabel2
     Dim intSelIndex As Integer
+    Dim bmpObrazPliku As Bitmap
     Public Sub New()
         InitializeComponent()
         Me.SuspendLayout()
@@ -261,7 +262,7 @@ Public Class frmObjectSelect
                         End If
                         If arrObject(intListIndex).Contains("ImageFullPath") Then
                             If Len(arrObject(intListIndex).Item("ImageFullPath")) > 0 And System.IO.File.Exists(arrObject(intListIndex).Item("ImageFullPath")) Then
-                                ObrazekObiektu.Image = New Bitmap(arrObject(intListIndex).Item("ImageFullPath").ToString)
+                                PokazObrazPliku(arrObject(intListIndex).Item("ImageFullPath").ToString)
                                 ObrazekObiektu.Visible = True
                             Else
                                 ObrazekObiektu.Image = clsResources.getBitmap("ico_110x160_Objekt")
@@ -333,6 +334,10 @@ Public Class frmObjectSelect
         ' This must mirror the index formula in FormReload, including the back shift, or a click
         ' selects a different site than the one shown.
         Dim indeks As Integer = CInt(pozycja) + (intDisplayLine * 6) - intPrzesuniecie
+        If arrObject Is Nothing Then
+            Me.ResumeLayout()
+            Exit Sub
+        End If
         intSelectObjectID = arrObject(indeks).Item("O_ID")
         intSelIndex = indeks
         If arrObject(indeks).Contains("O_INFO") Then
@@ -342,7 +347,7 @@ Public Class frmObjectSelect
         End If
         If arrObject(indeks).Contains("ImageFullPath") Then
             If Len(arrObject(indeks).Item("ImageFullPath")) > 0 And System.IO.File.Exists(arrObject(indeks).Item("ImageFullPath")) Then
-                ObrazekObiektu.Image = New Bitmap(arrObject(indeks).Item("ImageFullPath").ToString)
+                PokazObrazPliku(arrObject(indeks).Item("ImageFullPath").ToString)
                 ObrazekObiektu.Visible = True
             Else
                 ObrazekObiektu.Image = clsResources.getBitmap("ico_110x160_Objekt")
@@ -353,6 +358,12 @@ Public Class frmObjectSelect
             ObrazekObiektu.Visible = True
         End If
         Me.ResumeLayout()
+    End Sub
+    Private Sub PokazObrazPliku(ByVal strPath As String)
+        Dim bmpOld As Bitmap = bmpObrazPliku
+        bmpObrazPliku = New Bitmap(strPath)
+        ObrazekObiektu.Image = bmpObrazPliku
+        If bmpOld IsNot Nothing Then bmpOld.Dispose()
     End Sub
     Private Sub FormClose(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Close()
