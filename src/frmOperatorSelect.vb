@@ -38,6 +38,7 @@ Public Class frmOperatorSelect
     Private btnOK As mGraphicButton
     Private btnCancel As mGraphicButton
     Private lblInfo As clsLabel2
+    Private bmpOperatorFile As Bitmap
 
     Public Sub New()
         MyBase.New()
@@ -264,6 +265,13 @@ Public Class frmOperatorSelect
 
     End Sub
 
+    Private Sub LoadOperatorPhoto(ByVal strPath As String)
+        Dim bmpOld As Bitmap = bmpOperatorFile
+        bmpOperatorFile = New Bitmap(strPath)
+        ObrazekOperatora.Image = bmpOperatorFile
+        If bmpOld IsNot Nothing Then bmpOld.Dispose()
+    End Sub
+
     ' Odswiezanie formy
     Private Sub FormReload()
         Dim intCount, i As Integer
@@ -323,7 +331,7 @@ Public Class frmOperatorSelect
                             ' Falls back to the generic operator icon when the path is empty or
                             ' the file is missing.
                             If Len(arrUser((intCount))("ImageFullPath")) > 0 And IO.File.Exists(arrUser((intCount))("ImageFullPath")) Then
-                                ObrazekOperatora.Image = New Bitmap(arrUser((intCount))("ImageFullPath").ToString)
+                                LoadOperatorPhoto(arrUser((intCount))("ImageFullPath").ToString)
                                 ObrazekOperatora.Visible = True
                             Else
                                 ObrazekOperatora.Image = getBitmap("ico_110x160_Operator")
@@ -427,6 +435,11 @@ Public Class frmOperatorSelect
         ' its end.
         intCount2 = Val(strName.Substring(strName.Length - 1, 1))
 
+        If arrUser Is Nothing Then
+            Me.ResumeLayout()
+            Exit Sub
+        End If
+
         ' This must use the same page and shift as the last FormReload, or a click would map to a
         ' different user than the one shown in that row.
         intCount = intCount2 + (intDisplayLine * 6) - intPrzesuniecie
@@ -445,7 +458,7 @@ Public Class frmOperatorSelect
         'Pokazywanie zdjecia operatora jesli jest dostepne
         If arrUser((intCount)).Contains("ImageFullPath") Then
             If Len(arrUser((intCount))("ImageFullPath")) > 0 And IO.File.Exists(arrUser((intCount))("ImageFullPath")) Then
-                ObrazekOperatora.Image = New Bitmap(arrUser((intCount))("ImageFullPath").ToString)
+                LoadOperatorPhoto(arrUser((intCount))("ImageFullPath").ToString)
                 ObrazekOperatora.Visible = True
             Else
                 ObrazekOperatora.Image = getBitmap("ico_110x160_Operator")
@@ -510,15 +523,16 @@ Public Class frmOperatorSelect
         ActiveUserID = CInt(Field.Item("SET_LAST_USER"))
         Dim i As Integer
         Dim iUserExist As Boolean = False
-        ' A stored user that is no longer in arrUser is reset to 0. This loop requires arrUser to
-        ' be loaded whenever the stored ID is above 0.
+        ' A stored user that is no longer in arrUser, or with no operator left, is reset to 0.
         If ActiveUserID > 0 Then
-            For i = 0 To arrUser.Length - 1
-                If arrUser(i)("P_ID") = ActiveUserID Then
-                    iUserExist = True
-                    Exit For
-                End If
-            Next
+            If arrUser IsNot Nothing Then
+                For i = 0 To arrUser.Length - 1
+                    If arrUser(i)("P_ID") = ActiveUserID Then
+                        iUserExist = True
+                        Exit For
+                    End If
+                Next
+            End If
             If Not iUserExist Then ActiveUserID = 0
         End If
 
