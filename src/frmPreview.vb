@@ -163,6 +163,7 @@ Public Class frmPreview
 			Else
 				NewZoom = newZoomW
 			End If
+			If NewZoom > 100 Then NewZoom = 100
 			
 			PageWidth  = (prnSource.BmpPage.Width  * NewZoom)/100
 			PageHeight = (prnSource.BmpPage.Height * NewZoom)/100
@@ -336,6 +337,7 @@ Public Class frmPreview
                     prnSource.BmpPage = Nothing
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, strFormTitle)
 
             End Try
 		End If
