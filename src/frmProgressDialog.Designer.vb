@@ -17,6 +17,9 @@ Partial Class frmProgressDialog
         End If
 
         FontWindowTitle.Dispose()
+        If FontInfo IsNot Nothing Then
+            FontInfo.Dispose()
+        End If
 
         MyBase.Dispose(disposing)
     End Sub
