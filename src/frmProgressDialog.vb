@@ -92,7 +92,6 @@ Public Class frmProgressDialog
 
         gr.DrawImage(BackgroundImage, 0, 0)
 
-        gr.Dispose()
         MyBase.OnPaint(e)
     End Sub
 
