@@ -274,8 +274,8 @@ Partial Public Class frmRestore
     End Sub
 
     ''' <summary>
-    ''' Returns False after telling the user the backup folder is missing, or on any exception. It
-    ''' returns True even when no file matches.
+    ''' Returns False after telling the user the backup folder is missing, when no firmware backup
+    ''' matches, or on any exception. For database backups it returns True even when no file matches.
     ''' </summary>
     Private Function FindFiles() As Boolean
         Dim strPattern As String = ""
@@ -321,7 +321,10 @@ Partial Public Class frmRestore
                     intItr += 1
                 End If
             Else
-                ' One slot per match. With no matches the array is empty, not Nothing.
+                ' One slot per match. With no matches there is nothing to restore.
+                If FileArray.Length = 0 Then
+                    Return False
+                End If
                 ReDim arrFiles(FileArray.Length - 1)
             End If
 
@@ -457,14 +460,14 @@ Partial Public Class frmRestore
         Dim bolIsDefault As Boolean = False
 
         ' intIndex starts at 0, so pressing OK without a selection acts on the first entry, which
-        ' is passed as the default.
-        If intIndex = 0 Then
+        ' is passed as the default for database backups.
+        If intIndex = 0 AndAlso FileType_ = Constans.FileType.DataBaseBackup Then
             bolIsDefault = True
         End If
 
         ' On failure the dialog stays open so another entry can be tried. It closes only after a
         ' successful restore.
-        If Not clsDataBase.mRecoverDatabase(arrFiles(intIndex).path, bolIsDefault) Then
+        If FileType_ <> Constans.FileType.DataBaseBackup OrElse Not clsDataBase.mRecoverDatabase(arrFiles(intIndex).path, bolIsDefault) Then
             Dim frmWrong As New mDecisionWindow(cDecisionWindow.MESSAGE_BOX, _
                 cDecisionIco.EXCLAMATION, _
                 arrLang("frmRestore_005"), _
@@ -495,6 +498,8 @@ Partial Public Class frmRestore
         ' The list is cleared before searching, so a failed search leaves no entries from an
         ' earlier call.
         arrFiles = Nothing
+        intIndex = 0
+        intDisplayLine = 0
 
         Select Case FileType_
             Case Constans.FileType.DataBaseBackup
