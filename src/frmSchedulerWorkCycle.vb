@@ -112,6 +112,9 @@ Public Class frmSchedulerWorkCycle
         ReDim arrEvento(24)
 
         lblCycleBar.SendToBack()
+        For i = lblCycleBar.Controls.Count - 1 To 0 Step -1
+            lblCycleBar.Controls(i).Dispose()
+        Next
         lblCycleBar.Controls.Clear()
         For i = 0 To 24
             If arrTimeOn(intMemoryIndex, i) = True Then
@@ -147,10 +150,12 @@ Public Class frmSchedulerWorkCycle
                     ' gives 750 * 0.412 ≈ 309 px.
                     intPosNewZero = (timeTmp.Hour * 60 + timeTmp.Minute) * acc
                     x2 = intPosNewZero
+                    intLenZero = (arrZeroingTime_cyclic(intMemoryIndex) / 60) * acc
+                    intLenMeasure = (arrCyclicMeasurmentTime(intMemoryIndex) / 60) * acc
                     If intLenZero > 0 Then
                         ' Segments that would run past the right end of the bar are cut at
-                        ' intLenCSS. The length variable is shared by later slots in the same
-                        ' redraw.
+                        ' intLenCSS. The lengths are recomputed for each slot, so a cut does not
+                        ' carry over to later slots.
                         If x2 + intLenZero > intLenCSS Then
                             intLenZero = intLenCSS - x2
                         End If
@@ -314,8 +319,9 @@ Public Class frmSchedulerWorkCycle
 
         ' bolChange is rebuilt from scratch on each call. Both the per-field colours and the
         ' memory-button colours depend only on comparing the current arrays with their "_start"
-        ' copies.
+        ' copies; a memory index other than at load also sets bolChange.
         bolChange = False
+        If intMemoryIndex <> intMemoryIndex_start Then bolChange = True
         '-- Sprawdzenie czy nastąpiła zmiana któregokolwiek z parametrów
         If arrCyclicMeasurmentTime(intMemoryIndex) <> arrCyclicMeasurmentTime_start(intMemoryIndex) Then
             arrLabelH_value(6).ForeColor = Color.Red
@@ -628,9 +634,11 @@ Public Class frmSchedulerWorkCycle
     'Usuwa niepotrzebne controlki
     Private Sub ControlClear()
         Dim c As Control
-        For Each c In Me.Controls
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+            c = Me.Controls(i)
             If InStr(c.Name, "CycleBar_element") > 0 Then
-                c = Nothing
+                Me.Controls.Remove(c)
+                c.Dispose()
             End If
         Next
     End Sub
