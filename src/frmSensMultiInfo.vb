@@ -536,6 +536,13 @@ Public Class frmSensMultiInfo
                 Me.arrBackupFiles(1).Enabled = False
                 Me.arrBackupFiles(1).Disabled = True
                 Me.arrBackupFiles(1).Text = "---"
+            Else
+                Me.arrBackupFiles(0).Enabled = False
+                Me.arrBackupFiles(0).Disabled = True
+                Me.arrBackupFiles(0).Text = "---"
+                Me.arrBackupFiles(1).Enabled = False
+                Me.arrBackupFiles(1).Disabled = True
+                Me.arrBackupFiles(1).Text = "---"
             End If
         End If
 
