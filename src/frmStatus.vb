@@ -44,6 +44,7 @@ Partial Public Class frmStatus
 
     Dim strHint As String = ""
     Dim hintTh As Thread
+    Private DataBaseInfoDefaultBackColor As Color
 
     Private Belka_150x54_on As Bitmap
     Private Belka_150x54_off As Bitmap
@@ -377,6 +378,7 @@ Partial Public Class frmStatus
             AddHandler tblDataBaseInfoText(Cntr).Click, AddressOf tblDataBaseInfo_Click
             tblDataBaseInfo(Cntr).Controls.Add(tblDataBaseInfoText(Cntr))
         Next Cntr
+        DataBaseInfoDefaultBackColor = tblDataBaseInfoText(0).BackColor
         tblDataBaseInfo(0).Text = GlobalVariables.arrLang("frmStatus_056")
         tblDataBaseInfo(1).Text = GlobalVariables.arrLang("frmStatus_057")
         tblDataBaseInfo(2).Text = GlobalVariables.arrLang("frmStatus_058")
@@ -663,8 +665,12 @@ Partial Public Class frmStatus
     ''' Disk totals come from the constructor or from the last fill of tab 2.
     ''' </summary>
     Private Sub FillDataBaseInfo()
-        Dim Total As Integer
+        Dim Total As Long
         Dim DB As Collection()
+
+        For Cntr As Integer = 0 To 5
+            tblDataBaseInfoText(Cntr).BackColor = DataBaseInfoDefaultBackColor
+        Next Cntr
 
 
         ' Debug.WriteLine only outputs in debug builds.
@@ -1055,13 +1061,13 @@ Partial Public Class frmStatus
                     tblProgInfoText(5).Text &= " [" & GlobalVariables.arrLang("frmStatus_054") & "]"
                 End If
             Case Constans.Main_Temp_Sens.Dryer 'Local Dryer Tact
+                tblProgInfoText(5).Text &= " [" & GlobalVariables.arrLang("frmStatus_054") & "]"
+            Case Constans.Main_Temp_Sens.DryerFirst 'Local Dryer Tact FIRST
                 If Not GlobalVariables.pMeasureBlocks(31) Is Nothing Then
                     tblProgInfoText(5).Text &= " [" & GlobalVariables.arrLang("frmStatus_054") & "]"
                 Else
                     tblProgInfoText(5).Text &= " [" & GlobalVariables.arrLang("frmStatus_053") & "]"
                 End If
-            Case Constans.Main_Temp_Sens.DryerFirst 'Local Dryer Tact FIRST
-                tblProgInfoText(5).Text &= " [" & GlobalVariables.arrLang("frmStatus_054") & "]"
         End Select
     End Sub
 
@@ -1097,7 +1103,7 @@ Partial Public Class frmStatus
                 Thread.Sleep(250)
             Loop While Cntr < 16
             Me.Invoke(d, "") 'this invalidates Me
-            hintTh = Nothing
+            Interlocked.CompareExchange(hintTh, Nothing, Thread.CurrentThread)
         Catch ex As Exception
 
         End Try
