@@ -20,6 +20,7 @@ Public Class frmTMP
     Public Property BlockNo() As Integer
         Set(ByVal value As Integer)
             blockNo_ = value
+            UIIndex = value - &H28
             strGasName = getBlockName(blockNo_)
             anaOutBlock = GlobalVariables.pMeasureBlocks(value)
             sourceBlock = GlobalVariables.pMeasureBlocks(anaOutBlock.SourceIndex)
@@ -597,12 +598,12 @@ Public Class frmTMP
         ''''''''''''''
         '' RANGE
         ''''''''''''''
-        tmpValue = Val(labMaxValue.Text)
+        tmpValue = Val(labMaxValue.Text.Replace(",", "."))
         ' The label text is turned back into the scaled integer. With DP = 1, "12.5" becomes 125.
         ' Val always reads a period as the decimal separator.
         anaOutBlock.RangeMax = tmpValue * (10 ^ sourceBlock.baseUnit.DP)
 
-        tmpValue = Val(labMinValue.Text)
+        tmpValue = Val(labMinValue.Text.Replace(",", "."))
         anaOutBlock.RangeMin = tmpValue * (10 ^ sourceBlock.baseUnit.DP)
 
         ' Span of the scale in the same scaled units. Min 0 and max 1000 give a range of 1000.
@@ -789,7 +790,7 @@ Public Class frmTMP
             Loop While tmp < 16
 
             Me.Invoke(hintDlg, New Object() {""})
-            hintTh = Nothing
+            Interlocked.CompareExchange(hintTh, Nothing, Thread.CurrentThread)
         Catch err As Exception
             ' Helps to avoid some strange exceptions which appear weekly. 
             ' The exceptions will be catch if Me.Invoke is called when the
@@ -814,7 +815,9 @@ Public Class frmTMP
             Case 7 : tmpX = 600
         End Select
 
-        e.Graphics.DrawRectangle(New Pen(activeColor, 2), tmpX, 17, 23, 33)
+        Using framePen As New Pen(activeColor, 2)
+            e.Graphics.DrawRectangle(framePen, tmpX, 17, 23, 33)
+        End Using
     End Sub
 
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
