@@ -5,9 +5,11 @@ Partial Class frmTimeCalendar
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        For Each PlaceControl As System.Windows.Forms.Control In Me.Controls
-            PlaceControl.Dispose()
-        Next
+        If disposing Then
+            For Each PlaceControl As System.Windows.Forms.Control In Me.Controls
+                PlaceControl.Dispose()
+            Next
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
