@@ -114,7 +114,7 @@ Public Class frmTimeCalendar
             End If
         Next
         'przypisanie dni tygodnia
-        intActualWeek = DatePart("ww", datDate, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
+        intActualWeek = DatePart("ww", datDate, FirstDayOfWeek.Monday, FirstWeekOfYear.Jan1)
         For intCount = 0 To 5
             arrWeek(intCount).MainText = intActualWeek + intCount
         Next
@@ -287,6 +287,7 @@ Public Class frmTimeCalendar
         ' without a Nothing check, which relies on ShowDialog presetting LabelMonth in view mode.
         If bolEdit = False Then
             If LabelClick.Name = LabelSelect.Name Then
+                Me.ResumeLayout()
                 Exit Sub
             ElseIf LabelClick.Name <> "LabelMonth" And LabelClick.Name <> "LabelYear" Then
                 Me.ResumeLayout()
@@ -498,6 +499,7 @@ Public Class frmTimeCalendar
                     If stDateTime.Year > 2020 Then stDateTime.Year = 2000
                 End If
                 stDateTime.Month = temp
+                If stDateTime.Day > DateTime.DaysInMonth(stDateTime.Year, stDateTime.Month) Then stDateTime.Day = DateTime.DaysInMonth(stDateTime.Year, stDateTime.Month)
             Case "LabelYear"
                 temp = stDateTime.Year
                 temp += 1
@@ -564,6 +566,7 @@ Public Class frmTimeCalendar
                     If stDateTime.Year < 2000 Then stDateTime.Year = 2020
                 End If
                 stDateTime.Month = temp
+                If stDateTime.Day > DateTime.DaysInMonth(stDateTime.Year, stDateTime.Month) Then stDateTime.Day = DateTime.DaysInMonth(stDateTime.Year, stDateTime.Month)
             Case "LabelYear"
                 temp = stDateTime.Year
                 temp -= 1
