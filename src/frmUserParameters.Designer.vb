@@ -6,11 +6,13 @@ Partial Class frmUserParameters
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
-        Font1.Dispose()
+        If disposing Then
+            Font1.Dispose()
 
-        For Each single1 As Control In Me.Controls
-            single1.Dispose()
-        Next
+            For Each single1 As Control In Me.Controls
+                single1.Dispose()
+            Next
+        End If
 
         MyBase.Dispose(disposing)
     End Sub
