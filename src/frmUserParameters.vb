@@ -52,6 +52,7 @@ Public Class frmUserParameters
     Private arrLabelValue(9) As clsLabel2
 
     Private scrPicture As PictureBox
+    Private bmpPhoto As Image
 
     ''' <summary>
     ''' Replaced in CreateForm; all twenty row labels share this one instance, which Dispose
@@ -142,18 +143,25 @@ Public Class frmUserParameters
         arrLabelValue(7).Text = strGPS
 
 
-        arrLabelValue(8).Text = CType(arrData("Info"), String)
+        If Not arrData("Info") Is System.DBNull.Value Then arrLabelValue(8).Text = CType(arrData("Info"), String)
 
         '--------------------------------------------------------
         'Obraz obiektu
 
         Dim ScrI As Image
 
+        If Not bmpPhoto Is Nothing Then
+            Me.scrPicture.Image = Nothing
+            bmpPhoto.Dispose()
+            bmpPhoto = Nothing
+        End If
+
         ' LoadDataUser clears ImagePath when the stored file does not exist. A path set by
         ' ImageLoad is used as the dialog returned it.
         If Len(Me.arrData("ImagePath").ToString) > 0 Then
             'Zdjecie
             ScrI = New Bitmap(Me.arrData("ImagePath").ToString)
+            bmpPhoto = ScrI
             Dim PicView As Size = ResizePictureBox(ScrI.Size, Me.scrPicture.Size)
             ' Centres the scaled picture on (83, 92) inside the image frame. A 120×160 result
             ' gives Top 12 and Left 23.
@@ -234,7 +242,7 @@ Public Class frmUserParameters
         End If
 
         arrLabelValue(0).Enabled = True
-
+        Me.ResumeLayout()
     End Sub
 
     Private Function RevisionData() As Boolean
@@ -318,15 +326,15 @@ Public Class frmUserParameters
 
         '-------------------------------------------------------
         'Dane adresowe
-        strValue = "'" & SqlQuote(Trim(CType(arrData("City"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Postcode"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Street"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("GPS_N"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("GPS_E"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Mail"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Phone"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Region"), String))) _
-              & "', '" & SqlQuote(Trim(CType(arrData("Fax"), String))) _
+        strValue = "'" & SqlQuote(Trim(arrData("City").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Postcode").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Street").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("GPS_N").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("GPS_E").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Mail").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Phone").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Region").ToString)) _
+              & "', '" & SqlQuote(Trim(arrData("Fax").ToString)) _
               & "'"
 
 
@@ -398,10 +406,12 @@ Public Class frmUserParameters
         End If
 
 
-        ' Runs whether or not the save succeeded. arrData is replaced by the database contents,
+        ' Runs only when the save succeeded. arrData is replaced by the database contents,
         ' and change tracking restarts from them.
-        Call LoadDataUser()
-        Call FormReload()
+        If bolIsSave Then
+            Call LoadDataUser()
+            Call FormReload()
+        End If
 
         Return bolIsSave
     End Function
@@ -499,9 +509,11 @@ Public Class frmUserParameters
 
         End If
 
-        ' If LoadID is still 0 after a failure, this reload resets arrData to empty defaults.
-        Call LoadDataUser()
-        Call FormReload()
+        ' After a failure the reload is skipped, so the edits stay on screen.
+        If bolIsSave Then
+            Call LoadDataUser()
+            Call FormReload()
+        End If
 
         Return bolIsSave
 
@@ -550,7 +562,7 @@ Public Class frmUserParameters
         ' Outside edit mode, a tap on a value shows help text just as a tap on a caption does.
         If bolEdit = False Then
             'Jak nie ma edycji to dzialanie jak w labelu
-            ClickLabel(sender, e)
+            ClickLabel(controlParameters(PozName), e)
             Exit Sub
         End If
 
@@ -753,7 +765,7 @@ Public Class frmUserParameters
         arrData.Clear()
         ' arrDataStart is emptied together with arrData and refilled at the end from the loaded or
         ' default values. CheckFuelParameterChange therefore flags only edits made since the last
-        ' load, and each save path's reload resets it.
+        ' load, and the reload after a successful save resets it.
         arrDataStart.Clear()
 
         'Domyślne dane
@@ -932,7 +944,9 @@ Public Class frmUserParameters
                             ' A failed save keeps the form open so the edits stay on screen.
                             Exit Sub
                         End If
-
+                    Else
+                        ' The reason is shown in lblInfo and the form stays open.
+                        Exit Sub
                     End If
 
                 Case Constans.Answer.NO
