@@ -5,12 +5,14 @@ Partial Class frmUserSelect
 #Region " Windows Form Designer generated code "
 
     <System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
-        'any grapic resources used are disposed
-        Font1.Dispose()
-        'Dispose child controls individualy (not making use of collection methods)
-        For Each ctl As Control In Me.Controls
-            ctl.Dispose()
-        Next
+        If disposing Then
+            'any grapic resources used are disposed
+            If Font1 IsNot Nothing Then Font1.Dispose()
+            'Dispose child controls individualy (not making use of collection methods)
+            For Each ctl As Control In Me.Controls
+                ctl.Dispose()
+            Next
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
