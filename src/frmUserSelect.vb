@@ -28,6 +28,7 @@ Public Class frmUserSelect
     Dim btnCancel As mGraphicButton
 
     Dim lblInfo As clsLabel2
+    Dim bmpUser As System.Drawing.Bitmap
 
     Sub New()
         MyBase.New()
@@ -236,6 +237,13 @@ Public Class frmUserSelect
         Next i
     End Sub
 
+    Private Sub LoadFileImage(ByVal strPath As String)
+        Dim bmpOld As System.Drawing.Bitmap = bmpUser
+        bmpUser = New System.Drawing.Bitmap(strPath)
+        Obrazek.Image = bmpUser
+        If Not bmpOld Is Nothing Then bmpOld.Dispose()
+    End Sub
+
     Private Sub FormReload()
         Me.SuspendLayout()
         Dim i, j, k As Integer
@@ -277,7 +285,7 @@ Public Class frmUserSelect
                         If arrData(j).Contains("ImageFullPath") Then
                             If Len(arrData(j).Item("ImageFullPath")) > 0 And IO.File.Exists(arrData(j).Item("ImageFullPath")) Then
                                 'Załadowanie zdjęcia
-                                Obrazek.Image = (New System.Drawing.Bitmap(arrData(j).Item("ImageFullPath").ToString))
+                                LoadFileImage(arrData(j).Item("ImageFullPath").ToString)
                                 Obrazek.Visible = True
                             Else
                                 Obrazek.Image = clsResources.getBitmap("ico_110x160_Uzytkownik")
@@ -361,17 +369,23 @@ Public Class frmUserSelect
         ' rows are numbered 0 to 5.
         intNumber = Val(strName.Substring(strName.Length - 1, 1))
         'Numer klikniętej linii + krok scrolowania (6) x ilość przesunięć scrola = numer klikniętego spotkania
+        If arrData Is Nothing Then
+            Me.ResumeLayout()
+            Exit Sub
+        End If
         intCounter = intNumber + (intDisplayLine * 6) - intPrzesuniecie
         intSelectID = arrData(intCounter).Item("P_ID")
         intSelectIndex = intCounter
         'WYŚWIETLANIE INFO
         If arrData(intCounter).Contains("P_INFO") Then
             lblInfo.Text = arrLang("frmObjParam_005") & ":" & vbNewLine & arrData(intCounter).Item("P_INFO")
+        Else
+            lblInfo.Text = arrLang("frmObjParam_005") & ":"
         End If
         If arrData(intCounter).Contains("ImageFullPath") Then
             If Len(arrData(intCounter).Item("ImageFullPath")) > 0 And IO.File.Exists(arrData(intCounter).Item("ImageFullPath")) Then
                 'Załadowanie zdjęcia
-                Obrazek.Image = (New System.Drawing.Bitmap(arrData(intCounter).Item("ImageFullPath").ToString))
+                LoadFileImage(arrData(intCounter).Item("ImageFullPath").ToString)
                 Obrazek.Visible = True
             Else
                 Obrazek.Image = clsResources.getBitmap("ico_110x160_Uzytkownik")
@@ -432,12 +446,14 @@ Public Class frmUserSelect
         ' hidden until a row is clicked.
         If Not intID <= 0 Then
             Dim i As Integer
-            For i = 0 To arrData.Length - 1
-                If arrData(i).Item("P_ID") = intID Then
-                    bolFind = True
-                    Exit For
-                End If
-            Next
+            If Not arrData Is Nothing Then
+                For i = 0 To arrData.Length - 1
+                    If arrData(i).Item("P_ID") = intID Then
+                        bolFind = True
+                        Exit For
+                    End If
+                Next
+            End If
             If Not bolFind Then
                 intID = 0
             End If
