@@ -6,13 +6,15 @@ Partial Class frmWorkCycle
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
-        Font1.Dispose()
-        Font2.Dispose()
-        Font4.Dispose()
-        Dim ctl As Control
-        For Each ctl In Controls
-            ctl.Dispose()
-        Next
+        If disposing Then
+            Font1.Dispose()
+            Font2.Dispose()
+            Font4.Dispose()
+            Dim ctl As Control
+            For Each ctl In Controls
+                ctl.Dispose()
+            Next
+        End If
 
         MyBase.Dispose(disposing)
 
