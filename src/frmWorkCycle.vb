@@ -593,7 +593,7 @@ Partial Public Class frmWorkCycle
         bolRedik = False
         For i As Integer = 1 To 4
             bolMemoryRedik(i) = False ' zerowanie tymczasowe odniesie siê do wniesienia napisu tylko raz (w pêtli)
-            If arrZeroingTime_cyclic(intMemoryIndex) + arrCyclicMeasurmentTime(intMemoryIndex) > arrCyclicFullCycleTime(intMemoryIndex) Then
+            If arrZeroingTime_cyclic(i) + arrCyclicMeasurmentTime(i) > arrCyclicFullCycleTime(i) Then
                 bolMemoryRedik(i) = True
                 bolRedik = True
             End If
@@ -614,7 +614,7 @@ Partial Public Class frmWorkCycle
             Select Case GlobalVariables.YesNoCancel
                 Case Constans.Answer.YES
                     For i As Integer = 1 To 4
-                        If arrZeroingTime_cyclic(intMemoryIndex) + arrCyclicMeasurmentTime(intMemoryIndex) > arrCyclicFullCycleTime(intMemoryIndex) Then
+                        If arrZeroingTime_cyclic(i) + arrCyclicMeasurmentTime(i) > arrCyclicFullCycleTime(i) Then
                             ' YES leaves the standby phase at zero for the adjusted slot.
                             arrCyclicMeasurmentTime(i) = arrCyclicFullCycleTime(i) - arrZeroingTime_cyclic(i)
                         End If
@@ -739,7 +739,7 @@ Partial Public Class frmWorkCycle
             OutputString = textPart(strLang, lblInfo.Font, 322)
             Return OutputString
         Else
-            Return GlobalVariables.arrLang(strLang)
+            Return strLang
         End If
 
     End Function 'GetLabelInfo - metoda
@@ -813,10 +813,11 @@ Partial Public Class frmWorkCycle
                 End Select
             Else
                 If InStr(strName, "LabelH") > 0 Then ' Godziny
-                    ' Hours are limited to 0..23 and minutes to 0..60 by the keypad.
+                    ' Hours are limited to 0..23 and minutes to 0..60 by the keypad, or 0..59 for the
+                    ' end time.
                     NumKbdSet = frmKeybordNum.EditNumber(lblSender.Text.ToString(), 0, 23, arrLabelCaption(strNumberString).Text, "h", "", True, True, strCaption)
                 ElseIf InStr(strName, "LabelM") > 0 Then ' Minuty
-                    NumKbdSet = frmKeybordNum.EditNumber(lblSender.Text.ToString(), 0, 60, arrLabelCaption(strNumberString).Text, "min", "", True, True, strCaption)
+                    NumKbdSet = frmKeybordNum.EditNumber(lblSender.Text.ToString(), 0, IIf(strNumberString = 3, 59, 60), arrLabelCaption(strNumberString).Text, "min", "", True, True, strCaption)
                 End If
             End If
 
@@ -863,6 +864,7 @@ Partial Public Class frmWorkCycle
 
                 Case Constans.Answer.NO
 
+                    GlobalVariables.DCyclicSwitch = DCyclicSwitch_start
                 Case Constans.Answer.CANCEL
                     Exit Sub
             End Select
@@ -915,6 +917,7 @@ Partial Public Class frmWorkCycle
 
         ' The load must come first, because FormReload and DrawCycle index the arrays by
         ' intMemoryIndex.
+        DCyclicSwitch_start = GlobalVariables.DCyclicSwitch
         Call LoadTimeCyclic()
         Call Draw24hours()
         Call FormReload()
