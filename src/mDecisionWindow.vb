@@ -108,6 +108,7 @@ Public Class mDecisionWindow
         Dim p As Integer
 
         Me.dlgDoAfterClose = dlgDoAfterClose_
+        Me.objectForDelegate = objectForDelegate
 
         If smallFont Then
             FontInfo = FontFromLogFont(GlobalVariables.Font_14px_normal)
@@ -305,8 +306,6 @@ Public Class mDecisionWindow
 
         ' The background is drawn before the base paint.
         Grph.DrawImage(BackgroundImage, 0, 0)
-
-        Grph.Dispose()
 
 
         MyBase.OnPaint(e)
