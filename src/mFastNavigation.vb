@@ -265,6 +265,7 @@ Public Class mFastNavigation
 
         GlobalVariables.bolFastShow = False
         MyBase.Hide()
+        Me.ResumeLayout()
     End Sub
 
     Public Overloads Sub Show()
