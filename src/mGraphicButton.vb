@@ -49,10 +49,11 @@ Public Class mGraphicButton
 
     Public Property Border_LeftTop() As Color
         Get
-            Return Border1
+            Return BorderColor1
         End Get
         Set(ByVal Value As Color)
             BorderColor1 = Value
+            If BorderPen1 IsNot Nothing Then BorderPen1.Dispose()
             BorderPen1 = New Drawing.Pen(BorderColor1, BorderPenWidth)
             Invalidate()
         End Set
@@ -60,10 +61,11 @@ Public Class mGraphicButton
 
     Public Property Border_RightBottom() As Color
         Get
-            Return Border2
+            Return BorderColor2
         End Get
         Set(ByVal Value As Color)
             BorderColor2 = Value
+            If BorderPen2 IsNot Nothing Then BorderPen2.Dispose()
             BorderPen2 = New Drawing.Pen(BorderColor2, BorderPenWidth)
             Invalidate()
         End Set
