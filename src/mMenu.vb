@@ -1322,7 +1322,7 @@ Public Class mMenu
             End If
             '
         Catch ex As Exception
-            MessageBox.Show("Error:", "Database copying error:" & vbCrLf & ex.Message)
+            MessageBox.Show("Database copying error:" & vbCrLf & ex.Message, "Error:")
         End Try
         '
         Call DeselectLastBar(ClickedBar.Number)
@@ -2195,7 +2195,7 @@ Public Class mMenu
                     bwDataFlash.Write(dbArray)
                     progressBar.ProgressValue += 1
                 Else
-                    StringCounter -= 1
+                    StringCounter -= 16
                 End If
             Next
 
@@ -2272,18 +2272,20 @@ Public Class mMenu
             Else
                 value = 0
             End If
-            '
-            If CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData <> value Then
-                CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
-                Counter += 1
-            Else
-                CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
-            End If
-            If CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData <> value Then
-                CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
-                Counter += 1
-            Else
-                CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
+            ' Demo mode (86) and the Pitot factor (87) are level 2 bars.
+            If GlobalVariables.bolLevel2Pswd Then
+                If CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData <> value Then
+                    CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
+                    Counter += 1
+                Else
+                    CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
+                End If
+                If CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData <> GlobalVariables.PitotFactor Then
+                    CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
+                    Counter += 1
+                Else
+                    CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
+                End If
             End If
             ' Stored values and bar values use different units, so each comparison rescales the
             ' stored value. ZeroingTime 300 s matches bar value 5 min; MaxLeakageTestPressDrop 125
@@ -2330,6 +2332,12 @@ Public Class mMenu
             Else
                 CType(Me.BarsTable(80 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
             End If
+            If GlobalVariables.Zero2ZeroTime / 60 <> CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData Then
+                CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
+                Counter += 1
+            Else
+                CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
+            End If
             ' These bars only have handlers under the level 2 password (CreateBars case 9), so
             ' they are only compared then. Otherwise they can never turn red or count toward the
             ' save button.
@@ -2346,12 +2354,6 @@ Public Class mMenu
                     CType(Me.BarsTable(82 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
                 End If
                 Dim bolTurnOffProgram As Double
-                If GlobalVariables.Zero2ZeroTime / 60 <> CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData Then
-                    CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
-                    Counter += 1
-                Else
-                    CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.White
-                End If
                 If GlobalVariables.Zero2Measure / 60 <> CType(Me.BarsTable(83 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData Then
                     CType(Me.BarsTable(83 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).TextColor = Color.Red
                     Counter += 1
@@ -2496,21 +2498,23 @@ Public Class mMenu
         'Test mode. If Testmode is true then ofcourse red constant box is marked
         temp = ""
         ' Demo mode is written as an unquoted 0 or 1. SetTestmode is called only when the mode
-        ' actually changes.
-        If CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData = 1 Then
-            If GlobalVariables.TestMode = False Then Call SetTestmode(True)
-            temp = temp & CStr(1)
-        Else
-            If GlobalVariables.TestMode = True Then Call SetTestmode(False)
-            temp = temp & CStr(0)
-        End If
-        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_DEMO_MODE", (temp), "SET_ID=1")
+        ' actually changes. Demo mode and the Pitot factor are level 2 bars.
+        If GlobalVariables.bolLevel2Pswd Then
+            If CType(Me.BarsTable(86 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData = 1 Then
+                If GlobalVariables.TestMode = False Then Call SetTestmode(True)
+                temp = temp & CStr(1)
+            Else
+                If GlobalVariables.TestMode = True Then Call SetTestmode(False)
+                temp = temp & CStr(0)
+            End If
+            clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_DEMO_MODE", (temp), "SET_ID=1")
 
-        ' Pitot correction
-        GlobalVariables.intPitotCorr = CInt(CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData * 1000)
-        GlobalVariables.PitotFactor = CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData
-        temp = "'" & CStr(GlobalVariables.intPitotCorr) & "'"
-        clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_PITOT_FACTOR", (temp), "SET_ID=1")
+            ' Pitot correction
+            GlobalVariables.intPitotCorr = CInt(CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData * 1000)
+            GlobalVariables.PitotFactor = CType(Me.BarsTable(87 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData
+            temp = "'" & CStr(GlobalVariables.intPitotCorr) & "'"
+            clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_PITOT_FACTOR", (temp), "SET_ID=1")
+        End If
 
         'Zeroing time
         temp = ""
@@ -2556,17 +2560,19 @@ Public Class mMenu
             ' Both columns are written in one record, in the order dryer required, then F12
             ' reaction. Example value: "1, 0".
             clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_DRYER_REQUIRED, SET_F12REACTION", (temp), "SET_ID=1")
+        End If
             '
             temp = ""
             'Zero 2 zero time
             GlobalVariables.Zero2ZeroTime = CType(CType(Me.BarsTable(73 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData * 60, Integer)
             temp = GlobalVariables.Zero2ZeroTime.ToString & ", "
             'Zeroing time                        
-            GlobalVariables.Zero2Measure = CType(CType(Me.BarsTable(83 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData * 60, Integer)
+            If GlobalVariables.bolLevel2Pswd Then GlobalVariables.Zero2Measure = CType(CType(Me.BarsTable(83 - GlobalVariables.PhotonMenu.LevelStart), mMenuBar).ValueData * 60, Integer)
             temp = temp & CStr(GlobalVariables.Zero2Measure)
             ' Both times go in as seconds, in column order zero-to-zero, then before-measurement.
             clsDataBase.mSaveRecord(clsDataBase.TableName.TimeCycle, "T_ZERO2ZERO, T_BEFORE_MEASUREMENT_TIME", (temp), "T_ID = 1")
 
+        If GlobalVariables.bolLevel2Pswd Then
             'Warming mode (CPU by default)
             GlobalVariables.enWarmingMode = Constans.WarmingMode.CPU
             '
@@ -2579,6 +2585,7 @@ Public Class mMenu
                     ' Set start counter , repeat warming
                     GlobalVariables.intWarmingStarted = GlobalVariables.SecondsCounter
             End Select
+        End If
             '
             'Leakage delays
             temp = ""
@@ -2596,7 +2603,6 @@ Public Class mMenu
             temp = temp & ",'" & GlobalVariables.MaxLeakageTestPressDrop.ToString & "'"
 
             clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_LEAKAGE_TEST_DELAY, SET_LEAKAGE_TEST_TIME, SET_LEAKAGE_TEST_DROP", (temp), "SET_ID=1")
-        End If
     End Sub
 
     Private Sub SaveServiceSettingsToDB(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -2908,7 +2914,7 @@ Public Class mMenu
             If fiDestinaionDir.Exists = False Then Exit Sub
             '
             _strDestination_path = strData_Flash_Path & "flash_" & GlobalVariables.Modules(int_Slot).SerialNo & "_" & GlobalVariables.Modules(int_Slot).Name & ".bin"
-            fsDataFlash = New System.IO.FileStream(_strDestination_path, System.IO.FileMode.Open)
+            fsDataFlash = New System.IO.FileStream(_strDestination_path, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             bwDataFlash = New System.IO.BinaryReader(fsDataFlash)
             '
             If int_Slot = 0 And fiDestinaionDir.Length = 256 Then 'backup cpu
