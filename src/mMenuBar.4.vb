@@ -375,7 +375,7 @@ Partial Public Class mMenuBar
                     IniAddDeleteButton(1)
                     IniAddPrintButton(2)
                 End If
-            Case PhotonMenu.ClientsLevelStart To (PhotonMenu.ClientsLevelStart + PhotonMenu.ClientsLevelLength - 1)
+            Case PhotonMenu.ClientsLevelStart To (PhotonMenu.ClientsLevelStart + PhotonMenu.ClientsLevelLength - 2)
                 If PhotonMenu.ClientsList(BarNumber - PhotonMenu.ClientsLevelStart)("P_MODE") = 0 Then
                     IniAddViewButton(0)
                     IniAddPrintButton(1)
@@ -384,7 +384,7 @@ Partial Public Class mMenuBar
                     IniAddDeleteButton(1)
                     IniAddPrintButton(2)
                 End If
-            Case PhotonMenu.CompanyLevelStart To (PhotonMenu.CompanyLevelStart + PhotonMenu.CompanyLevelLength - 1)
+            Case PhotonMenu.CompanyLevelStart To (PhotonMenu.CompanyLevelStart + PhotonMenu.CompanyLevelLength - 2)
                 If PhotonMenu.CompanyList(BarNumber - PhotonMenu.CompanyLevelStart)("C_MODE") = 0 Then
                     IniAddViewButton(0)
                     IniAddPrintButton(1)
