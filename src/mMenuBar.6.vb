@@ -91,14 +91,14 @@ Partial Public Class mMenuBar
         If AskBeforDelete = True Then
             'first we delete the file
             Try
-                Dim IndexFilePath As String = CStr(clsDataBase.mGetField(clsDataBase.TableName.IndexFile, "I_PATCH", "I_ID= " & ValueData.ToString(), ""))
+                Dim IndexFilePath As String = CStr(clsDataBase.mGetField(clsDataBase.TableName.IndexFile, "I_PATCH", "I_ID= " & FileID.ToString(), ""))
                 ' A missing file gets no message, but the index record is still removed.
                 If System.IO.File.Exists(IndexFilePath) Then
                     System.IO.File.Delete(IndexFilePath)
                     MyMsgBox(cDecisionIco.INFO, CStr(arrLang("mDecision_080")), CStr(arrLang("mDecision_154")))
                 End If
                 'now we delete the record
-                clsDataBase.mDeleteRecords(clsDataBase.TableName.IndexFile, "I_ID = " & ValueData.ToString())
+                clsDataBase.mDeleteRecords(clsDataBase.TableName.IndexFile, "I_ID = " & FileID.ToString())
 
             Catch ex As Exception
                 ' Failures are only logged; the user sees no message.
@@ -127,7 +127,7 @@ Partial Public Class mMenuBar
             Else
                 '--- file existiert nicht - wir löschen den record
                 bolFileCopied = False
-                clsDataBase.mDeleteRecords(clsDataBase.TableName.IndexFile, "I_ID = " & ValueData.ToString())
+                clsDataBase.mDeleteRecords(clsDataBase.TableName.IndexFile, "I_ID = " & CopyFile_ID.ToString())
             End If
         Catch ex As Exception
             bolFileCopied = False
