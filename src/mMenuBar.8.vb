@@ -198,7 +198,7 @@ Partial Public Class mMenuBar
                 End If
 
             Case Constans.Work_Mode.DelayedCyclic
-                If (GlobalVariables.CyclicPhase = Constans.Cyclic.BeforeStandby) Or (GlobalVariables.CyclicPhase = Constans.Cyclic.Standby) Then
+                If (GlobalVariables.DelayedCyclicPhase = Constans.DelayedCyclic.BeforeStandby) Or (GlobalVariables.DelayedCyclicPhase = Constans.DelayedCyclic.Standby) Then
                     EnableBar()
                 Else
                     DisableBar()
