@@ -265,7 +265,6 @@ Partial Public Class mMenuBar
             End If
         End If
 
-        gr.Dispose()
     End Sub
 
     Protected Sub FlashTimer_Tick(ByVal sender As Object, ByVal e As EventArgs)
