@@ -293,6 +293,12 @@ Public Class mMenuStructure
             FindLevelsStart()
             ' Correct values of static menu (Mode = 2) values
             CorrectStaticMenu()
+            ' Help texts are keyed by absolute index, so they follow the new starts
+            LoadImagesInfo()
+            LoadPrintoutsInfo()
+            LoadTemplatesInfo()
+            ' The gas list's length is counted again only when its level is rebuilt.
+            If GasListLevelLength <= Sensors.Count Then LoadGasesInfo()
             ' Correct option count
             If Me.LevelNumber = LevelNumber Then
                 ' Only the option count of the level now on screen is refreshed. Its item names
@@ -637,7 +643,7 @@ Public Class mMenuStructure
         i = CreateFuelListLevel(Photon_Menu, FuelListStart)
 
         ' Help texts are keyed by absolute menu index, so they must be loaded after the starts and
-        ' lengths are final. RebuiltMenuLevel does not reload them.
+        ' lengths are final. RebuiltMenuLevel reloads them after a rebuild.
         LoadImagesInfo()
         LoadPrintoutsInfo()
         LoadTemplatesInfo()
@@ -796,13 +802,13 @@ Public Class mMenuStructure
                     Dim strFormat As String
                     Select Case DateFormat
                         Case Constans.Date_Format.DDMMYYYY
-                            strFormat = "dd.MM.yyyy hh:mm"
+                            strFormat = "dd.MM.yyyy HH:mm"
                         Case Constans.Date_Format.MMDDYYYY
-                            strFormat = "MM.dd.yyyy hh:mm"
+                            strFormat = "MM.dd.yyyy HH:mm"
                         Case Constans.Date_Format.YYYYMMDD
-                            strFormat = "yyyy.MM.dd hh:mm"
+                            strFormat = "yyyy.MM.dd HH:mm"
                         Case Else
-                            strFormat = "dd.MM.yyyy hh:mm"
+                            strFormat = "dd.MM.yyyy HH:mm"
                     End Select
                     Menu(i) = New mMenuItem(timecurr.ToString(strFormat), iCount, 65535, 20)
                     iRowCounter += 1
