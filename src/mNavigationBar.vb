@@ -37,6 +37,7 @@ Public Class mNavigationBar
         End Get
         Set(ByVal Value As Color)
             BorderColor_ = Value
+            If Not (BorderPen Is Nothing) Then BorderPen.Dispose()
             BorderPen = New Pen(BorderColor_, 1)
         End Set
     End Property
@@ -61,7 +62,11 @@ Public Class mNavigationBar
             MyBase.Width = Value
             Textleft = Width * SpaceRatio
             If (ButtonsAdded) Then
-                LocButtons()
+                If ControlsCount = 10 Then
+                    SpecialLocButtons()
+                Else
+                    LocButtons()
+                End If
             End If
         End Set
     End Property
@@ -251,6 +256,8 @@ Public Class mNavigationBar
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If Not (BtnTable Is Nothing) Then Array.Clear(BtnTable, 0, BtnTable.Length)
+        If Not (BorderPen Is Nothing) Then BorderPen.Dispose()
+        BorderPen = Nothing
         MyBase.Dispose(disposing)
     End Sub
 
@@ -321,7 +328,7 @@ Public Class mNavigationBar
     End Sub
 
     Public Function GetButtonVisibility(ByVal ButtonNumber As Integer) As Boolean
-        If (ControlsCount = 9) Then
+        If (ControlsCount = 7) Then
             Select Case ButtonNumber
                 Case 5 'Save
                     Return BtnTable(2).Visible
@@ -339,7 +346,7 @@ Public Class mNavigationBar
         BtnTable(1).Left = BtnTable(0).Left + BtnTable(0).Width 'Przycisk Drugi Od Lewej
 
         'Najprawszy:
-        BtnTable(5).Left = Me.Width - arrButtonNaviVisible(5) * 50 - 50 'Up
+        BtnTable(5).Left = Me.Width - arrButtonNaviVisible(6) * 50 - 50 'Up
         BtnTable(6).Left = Me.Width - 50 'Down 
 
         'Reszta
@@ -370,7 +377,7 @@ Public Class mNavigationBar
         BtnTable(3).Left = 0
         BtnTable(4).Left = 0
 
-        BtnTable(8).Left = Me.Width - arrButtonNaviVisible(8) * 50 - 50
+        BtnTable(8).Left = Me.Width - arrButtonNaviVisible(9) * 50 - 50
         BtnTable(9).Left = Me.Width - 50
 
         BtnTable(5).Left = Me.Width - 250 'Save
@@ -387,7 +394,7 @@ Public Class mNavigationBar
         BtnTable(6).Visible = IIf(arrButtonNaviVisible(6) = 1, True, False)
         BtnTable(7).Visible = IIf(arrButtonNaviVisible(7) = 1, True, False)
         BtnTable(8).Visible = IIf(arrButtonNaviVisible(8) = 1, True, False)
-        BtnTable(9).Visible = IIf(arrButtonNaviVisible(8) = 1, True, False)
+        BtnTable(9).Visible = IIf(arrButtonNaviVisible(9) = 1, True, False)
     End Sub
 
     Public Sub HideSaveButton()
