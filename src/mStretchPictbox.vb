@@ -118,10 +118,12 @@ Public Class mStretchPictbox
                     PosY = 1
             End Select
             '------------------------------------------------------------------------------------------------
-            g.DrawString(MainText_, MainFont_, New SolidBrush(MainForeColor_), PosX, PosY)
+            Using br As New SolidBrush(MainForeColor_)
+                g.DrawString(MainText_, MainFont_, br, PosX, PosY)
+            End Using
         End If
         '------------------------------------------------------------------------------------------------
-        g.Dispose() : g = Nothing
+        g = Nothing
     End Sub
     '------------------------------------------------------------------------------------------------
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
