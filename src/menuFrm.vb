@@ -59,11 +59,11 @@ Public Class frmMenu
             Array.Clear(Bars, 0, Bars.Length)
         End If
 
-        mPage = MenuStruct.MenuLevels.Item(levelIndex)
-
-        ReDim Bars(mPage.Bars.Length - 1)
+        If MenuStruct.MenuLevels.Contains(levelIndex) Then mPage = MenuStruct.MenuLevels.Item(levelIndex)
+        Bars = Nothing
 
         If mPage IsNot Nothing Then
+            ReDim Bars(mPage.Bars.Length - 1)
             For i = 0 To mPage.Bars.Length - 1
                 ctr = New ctrMenuBar(mPage.Bars(i))
                 ctr.Location = New System.Drawing.Point(0, STEP_H * i)
@@ -146,10 +146,10 @@ Public Class frmMenu
                     TargetTop = Bars(i).Top + STEP_Y
                     ' Stops before the first bar would go below the panel top. No bar moves in
                     ' that case.
-                    If (i = 0) And (TargetTop > 0) Then Exit Sub
+                    If (i = 0) And (TargetTop > 0) Then Exit For
                     ' 324 = 378 - 54 is the top of the last bar when its bottom meets the panel
                     ' bottom.
-                    If (i = Bars.Length - 1) And (TargetTop < 324) Then LastBarVisible = True : Exit Sub
+                    If (i = Bars.Length - 1) And (TargetTop < 324) Then LastBarVisible = True : Exit For
                     Bars(i).Top = TargetTop
                     If (i = Bars.Length - 1) And (TargetTop = 324) Then LastBarVisible = True
                 Next i
@@ -264,7 +264,11 @@ Public Class ctrMenuBar
 
         ' Option text sits at x 395. The right icon is drawn at 591, so a 46 px icon ends at 637,
         ' inside the 640 px bar.
-        If (Me.BarData IsNot Nothing) AndAlso (Me.BarData.OptText IsNot Nothing) Then e.Graphics.DrawString(Me.BarData.OptText, Me.Font, New SolidBrush(Me.ForeColor), 395, 3)
+        If (Me.BarData IsNot Nothing) AndAlso (Me.BarData.OptText IsNot Nothing) Then
+            Using textBrush As New SolidBrush(Me.ForeColor)
+                e.Graphics.DrawString(Me.BarData.OptText, Me.Font, textBrush, 395, 3)
+            End Using
+        End If
 
         If BarIco IsNot Nothing Then e.Graphics.DrawImage(BarIco, 3, 3)
         If BarRightIco IsNot Nothing Then e.Graphics.DrawImage(BarRightIco, 591, 3)
