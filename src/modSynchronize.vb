@@ -218,10 +218,13 @@ Module modSynchronize
                 strTemp_File = strTemp_Path & "version.txt"
                 If System.IO.File.Exists(strTemp_File) Then
                     aStreamReader = New System.IO.StreamReader(strTemp_File)
-                    ' The file text is converted to Integer implicitly. Non-numeric content
-                    ' throws, the Catch below shows it, and nothing is copied.
-                    intVersion_Usb = aStreamReader.ReadToEnd
-                    aStreamReader.Close()
+                    Try
+                        ' The file text is converted to Integer implicitly. Non-numeric content
+                        ' throws, the Catch below shows it, and nothing is copied.
+                        intVersion_Usb = aStreamReader.ReadToEnd
+                    Finally
+                        aStreamReader.Close()
+                    End Try
                 Else
                     ' A stick without version.txt counts as version 0, so it can never win the
                     ' comparison below.
@@ -233,8 +236,11 @@ Module modSynchronize
                 strTemp_File = mPhoton_S.Constans.strData_Help_Path & "version.txt"
                 If System.IO.File.Exists(strTemp_File) Then
                     aStreamReader = New System.IO.StreamReader(strTemp_File)
-                    intVersion_Dev = aStreamReader.ReadToEnd
-                    aStreamReader.Close()
+                    Try
+                        intVersion_Dev = aStreamReader.ReadToEnd
+                    Finally
+                        aStreamReader.Close()
+                    End Try
                 Else
                     ' A device without version.txt counts as 0, so any positive stick version
                     ' triggers a full copy.
