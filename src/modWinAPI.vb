@@ -115,9 +115,9 @@ Public Module modWinAPI
     Public Const FILE_BEGIN As Integer = &H0
     Public Const OF_EXIST As Integer = &H4000
     '--------------------------------------------------------------------------------------------------------------------
-    Public Declare Function ReadFile Lib "coredll.dll" (ByVal hFile As Long, ByVal Buffer() As Byte, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByRef lpOverlapped As OVERLAPPED) As Integer
-    Public Declare Function OpenFile Lib "coredll.dll" (ByVal lpFileName As String, ByRef lpReOpenBuff As OFSTRUCT, ByVal uStyle As Long) As Long
-    Public Declare Function CreateFile Lib "coredll.dll" (ByVal lpFileName As String, ByVal dwDesiredAccess As Long, ByVal dwShareMode As Long, ByVal lpSecurityAttributes As SECURITY_ATTRIBUTES, ByVal dwCreationDisposition As Long, ByVal dwFlagsAndAttributes As Long, ByVal hTemplateFile As Long) As Long
+    Public Declare Function ReadFile Lib "coredll.dll" (ByVal hFile As Integer, ByVal Buffer() As Byte, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByRef lpOverlapped As OVERLAPPED) As Integer
+    Public Declare Function OpenFile Lib "coredll.dll" (ByVal lpFileName As String, ByRef lpReOpenBuff As OFSTRUCT, ByVal uStyle As Integer) As Integer
+    Public Declare Function CreateFile Lib "coredll.dll" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByRef lpSecurityAttributes As SECURITY_ATTRIBUTES, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
 
     Public Structure SECURITY_ATTRIBUTES
         Dim nLength As Int32
@@ -130,15 +130,15 @@ Public Module modWinAPI
         Dim fFixedDisk As Byte
         Dim nErrCode As Byte
         Dim Reserved As Byte
-        Dim szPathName() As Byte
+        <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=128)> Dim szPathName() As Byte
     End Structure
 
     Public Structure OVERLAPPED
-        Dim Internal As Long
-        Dim InternalHigh As Long
-        Dim offset As Long
-        Dim OffsetHigh As Long
-        Dim hEvent As Long
+        Dim Internal As Integer
+        Dim InternalHigh As Integer
+        Dim offset As Integer
+        Dim OffsetHigh As Integer
+        Dim hEvent As Integer
     End Structure
     '--------------------------------------------------------------------------------------------------------------------
     '   Kernel application interupt
