@@ -267,6 +267,7 @@ Public Class MyTcpListener
                 While bolStopThread = False
                     Dim client As TcpClient = server.AcceptTcpClient()
                     Stream = client.GetStream()
+                    Soket = client.Client
                     cnt = 1
                     While cnt <> 0 'pętla główna
                         cnt = Stream.Read(Data, 0, Data.Length)
@@ -734,10 +735,10 @@ Public Class MyTcpListener
     'Stop watku
     'Stop thread
     Public Sub stopThreade()
+        Me.bolStopThread = True
         If server Is Nothing = False Then
             server.Stop()
         End If
-        Me.bolStopThread = True
-
+        If Soket IsNot Nothing Then Soket.Close()
     End Sub
 End Class
