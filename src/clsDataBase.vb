@@ -246,7 +246,11 @@ Partial Friend Class clsDataBase
                 .Connection = connectionMirror
                 ' While the mirror is the main connection (ReduceDataBase at start) the row is
                 ' added once.
-                If connectionMirror IsNot connection Then .ExecuteNonQuery()
+                Try
+                    If connectionMirror IsNot connection Then .ExecuteNonQuery()
+                Catch exMirror As Exception
+                    Debug.WriteLine("mAddRecord mirror ex: " & exMirror.Message)
+                End Try
             End With
 
             If intReturn = 1 Then
@@ -497,8 +501,12 @@ Partial Friend Class clsDataBase
 
             Command.CommandText = "DELETE FROM " + NazwaTablicy(bTablica) & strWhere
             intReturn = Command.ExecuteNonQuery()
-            Command.Connection = connectionMirror
-            Command.ExecuteNonQuery()
+            Try
+                Command.Connection = connectionMirror
+                Command.ExecuteNonQuery()
+            Catch exMirror As Exception
+                Debug.WriteLine("mDeleteRecords mirror ex: " & exMirror.Message)
+            End Try
 
             ' Returns False when no row matched on the main connection, even without an error.
             ' The mirror's row count is not checked.
