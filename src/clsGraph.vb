@@ -633,7 +633,9 @@ Public Class clsGraph
     End If
     If bolArchiveSession Then
       ' Tints the side panel with the same colour as the archive background.
-      e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(&H647C65)), 482, 61, 153, 246)
+      Using br As New SolidBrush(ColorFromRgb(&H647C65))
+        e.Graphics.FillRectangle(br, 482, 61, 153, 246)
+      End Using
     End If
   End Sub
 #End Region
@@ -688,7 +690,9 @@ Public Class clsGraph
       Dim bluePen As New Pen(Color.Black, 2)
       Dim blackPen As New Pen(Color.Black)
 
-      e.Graphics.FillRectangle(New SolidBrush(activeColor_), 5, valueHeight_, 10, Height - valueHeight_)
+      Using br As New SolidBrush(activeColor_)
+        e.Graphics.FillRectangle(br, 5, valueHeight_, 10, Height - valueHeight_)
+      End Using
       e.Graphics.DrawLine(blackPen, 14, 0, 14, Height)
 
       Dim pos As Integer = 0
@@ -704,6 +708,8 @@ Public Class clsGraph
         e.Graphics.DrawLine(blackPen, 5, pos, 14, pos)
         pos += 25
       Next
+      bluePen.Dispose()
+      blackPen.Dispose()
     End Sub
   End Class
 #End Region
