@@ -172,7 +172,9 @@ Public Class clsMiniGraph
         If bolArchiveSession Then
             ' In an archive session the legend column behind the four buttons is filled with a
             ' flat colour.
-            e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(&H647C65)), 536, 5, 98, 132)
+            Using br As New SolidBrush(ColorFromRgb(&H647C65))
+                e.Graphics.FillRectangle(br, 536, 5, 98, 132)
+            End Using
         End If
     End Sub
 
@@ -312,7 +314,9 @@ Public Class clsMiniGraph
         Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
             Dim txtSize As SizeF = e.Graphics.MeasureString(Me.Text, Me.Font)
             Dim txtTopMargin As Int32 = CInt((Me.Height - txtSize.Height) / 2)
-            e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), _txtLeftMarg, txtTopMargin)
+            Using br As New SolidBrush(Me.ForeColor)
+                e.Graphics.DrawString(Me.Text, Me.Font, br, _txtLeftMarg, txtTopMargin)
+            End Using
             If _active Then
                 If _IcoOn Is Nothing Then
                     e.Graphics.DrawImage(_defIcoOn, 2, 2)
@@ -321,7 +325,9 @@ Public Class clsMiniGraph
                 End If
             Else
                 ' An inactive entry has its text struck through.
-                e.Graphics.DrawLine(New Pen(Me.ForeColor, 2), _txtLeftMarg, CInt(Me.Height / 2), CInt(_txtLeftMarg + txtSize.Width), CInt(Me.Height / 2))
+                Using pen_ As New Pen(Me.ForeColor, 2)
+                    e.Graphics.DrawLine(pen_, _txtLeftMarg, CInt(Me.Height / 2), CInt(_txtLeftMarg + txtSize.Width), CInt(Me.Height / 2))
+                End Using
                 If _IcoOff Is Nothing Then
                     e.Graphics.DrawImage(_defIcoOff, 2, 2)
                 Else
