@@ -82,9 +82,13 @@ Public Class clsFlowGauge
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' With any of these errors set, the bar is replaced by "-E-" in the first colour.
         If OtherErrors(7) = True Or OtherErrors(12) = True Or OtherErrors(13) = True Then
-            e.Graphics.DrawString("-E-", Font, New SolidBrush(ColorFromRgb(arrColor(0))), New RectangleF(intStartX, intStartY, intBarWidthMax, intBarHeightMax), textFormat)
+            Using br As New SolidBrush(ColorFromRgb(arrColor(0)))
+                e.Graphics.DrawString("-E-", Font, br, New RectangleF(intStartX, intStartY, intBarWidthMax, intBarHeightMax), textFormat)
+            End Using
         Else
-            e.Graphics.FillRectangle(New SolidBrush(ColorFromRgb(arrColor(intColorIndex))), intStartX, intStartY, intBarWidth, intBarHeightMax)
+            Using br As New SolidBrush(ColorFromRgb(arrColor(intColorIndex)))
+                e.Graphics.FillRectangle(br, intStartX, intStartY, intBarWidth, intBarHeightMax)
+            End Using
         End If
     End Sub
 
