@@ -22,12 +22,14 @@ Partial Class frmAnaOuts
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        Dim infoFont As System.Drawing.Font = Me.lblInfo.Font
         Font24.Dispose()
         Font14.Dispose()
         Font14B.Dispose()
         Font18.Dispose()
         Font18B.Dispose()
         MyBase.Dispose(disposing)
+        infoFont.Dispose()
     End Sub
     'Dispose overridden to release Fonts
 
