@@ -130,6 +130,14 @@ Public Class NetworkTests
                 ' FC6 40241: the NO source (high byte) and the averaging time (low byte).
                 Dim write As Byte() = {0, 2, 0, 0, 0, 6, 1, 6, &H9D, &H31, 1, 10}
                 Assert.Equal(write, Ask(client, write, 12))
+
+                ' FC3 40240: the fuel ID, in the high byte, where FC6 sets it.
+                Assert.Equal(New Byte() {0, 3, 0, 0, 0, 5, 1, 3, 2, CByte(ActiveFuelID), 0}, Ask(client, {0, 3, 0, 0, 0, 6, 1, 3, &H9D, &H30, 0, 1}, 11))
+                ' Two requests that arrive in one segment get a reply each.
+                Dim replies As Byte() = Ask(client, {0, 4, 0, 0, 0, 6, 1, 3, &H9D, &H31, 0, 1, 0, 5, 0, 0, 0, 6, 1, 3, &H9D, &H31, 0, 1}, 22)
+                Assert.Equal(New Byte() {0, 5, 0, 0, 0, 5, 1, 3, 2, 1, 10}, replies.Skip(11))
+                ' A function the server lacks (FC16) gets the exception reply "illegal function".
+                Assert.Equal(New Byte() {0, 6, 0, 0, 0, 3, 1, &H90, 1}, Ask(client, {0, 6, 0, 0, 0, 9, 1, 16, &H9D, &H31, 0, 1, 2, 1, 10}, 9))
             End Using
         Finally
             SerwMODBUS.stopThreade()
