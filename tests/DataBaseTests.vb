@@ -45,6 +45,20 @@ Public Class DataBaseTests
     End Sub
 
     <Fact>
+    Public Sub StartWithLeftoverTablesStillMakesAMissingTable()
+        ' More tables than the program has, as an older version may leave, and one of its own gone.
+        Reopen()
+        For i As Integer = 1 To 30
+            Assert.True(clsDataBase.mExecuteQuery("CREATE TABLE Old_" & i & " (X int)"))
+        Next
+        Assert.True(clsDataBase.mExecuteQuery("DROP TABLE UserVariables"))
+        clsDataBase.Dispose()
+        NoDialog(AddressOf frmMain.StartBase)
+        ' Made again, with its two default rows.
+        Assert.Equal(2, clsDataBase.mCount(clsDataBase.TableName.UserVariables))
+    End Sub
+
+    <Fact>
     Public Sub LoadSettingsFillsTheGlobalsFromTheRows()
         Reopen()
         clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_TAVR, SET_PITOT_FACTOR, SET_DEMO_MODE, SET_MODBUS_PORT", "30, 1500, 1, 5020")
