@@ -136,6 +136,8 @@ Public Class MaintenanceTests
             WaitFor(Function() Not thProgram.IsAlive)
             WaitFor(Function() Not Field(Of Threading.Thread)(pCom, "irqThread").IsAlive)
             Assert.Contains("CS0 > 01 05 00 00 00", p.Log)
+            ' Each dryer module is set to standby, the Peltier dryer (CS6) too.
+            Assert.Contains("CS6 > 01 02 FF 00 00", p.Log)
             ' The automatic backup holds the run's closing row.
             GlobalVariables.bolWylaczProgram = False
             File.Copy(Constans.strDBAutoBackup_FilePath, Constans.strDB_FilePath, True)
