@@ -257,6 +257,8 @@ Public Class CalibrationTests
                 File.WriteAllBytes(Constans.strData_Flash_Path & "flash_" & Modules(2).SerialNo & "_" & Modules(2).Name & ".br", image)
                 Dim frm As frmIRinfo = Open(Function() New frmIRinfo(), Sub(f) f.ShowDialog(2))
                 WaitFor(Function() frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).Any(Function(c) c.Text.StartsWith("Current")))
+                ' One button for each of the two backups, and none without one.
+                Assert.Equal(2, frm.Controls.Find("MemBackups", True).First().Controls.Count)
                 TapOn(frm.Controls.Find("MemBackups", True).First().Controls.Cast(Of Control).First(Function(c) c.Text.StartsWith("Current")))
                 Yes()
                 WaitFor(Function() p.Log.Contains("CS3 > 0A 02 13 FF 03 FC FD FE FF"), 60)
