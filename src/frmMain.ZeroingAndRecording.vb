@@ -158,7 +158,7 @@ Partial Public Class frmMain
             subKalibrujO2Parox()
 
             'Analyser module in process of zeroing...
-            Proc1()
+            ZeroPVHPdiff()
 
             ' Up to three attempts. ZeroOK keeps the result of the last attempt made.
             For i As Integer = 0 To 2

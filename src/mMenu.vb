@@ -597,8 +597,8 @@ Public Class mMenu
         If cRet = Constans.Answer.YES Then
             ' Is PVN ?
             If GlobalVariables.IsPVHModul Then
-                ' With the PVH module, Proc1 runs whatever the work mode.
-                Call Proc1()
+                ' With the PVH module, ZeroPVHPdiff runs whatever the work mode.
+                Call ZeroPVHPdiff()
             Else
                 Select Case GlobalVariables.WorkMode
                     Case Constans.Work_Mode.Continous

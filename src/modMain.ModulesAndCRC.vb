@@ -36,7 +36,7 @@ Partial Public Module modMain
     ''' <summary>
     ''' Zeroes the pressure difference sensor of the PVH module, when there is one.
     ''' </summary>
-    Public Sub Proc1()
+    Public Sub ZeroPVHPdiff()
         If IsPVHModul Then pCom.GSS_ZeroPdiff(clsCom.TRANSMISSION_ROUTE.CS7_GS_PVH)
     End Sub
 
