@@ -224,7 +224,7 @@ Partial Public Class clsPrintTemplate
 
     Public Function Print() As Boolean
         Dim bolRezult As Boolean
-        Dim bolholu As Boolean = False
+        Dim bolPrinted As Boolean = False
         If PageNo = 0 Then Return False
         Dim printNo As New Object
         printNo = GlobalVariables.int_LastPrintoutNo + 1
@@ -239,7 +239,7 @@ Partial Public Class clsPrintTemplate
             End If
             Dim strName As String = "print_" & printNo.ToString & "_" & PageNo.ToString
             Dim strPath As String = Constans.strData_Printouts_Path & strName & ".png"
-            Dim strTempaltet As String = System.IO.Path.GetFileNameWithoutExtension(FileName)
+            Dim strTemplateName As String = System.IO.Path.GetFileNameWithoutExtension(FileName)
 
             Dim f As IO.FileStream = Nothing
             Try
@@ -249,7 +249,7 @@ Partial Public Class clsPrintTemplate
                 BmpPage.Save(f, System.Drawing.Imaging.ImageFormat.Png)
                 clsDataBase.mAddRecord(clsDataBase.TableName.IndexFile, "I_NAME,I_PATCH,I_TYPE,I_PRINT_NO,I_PRINT_PAGE,I_TMPL_NAME,I_INFO", _
                                                 "'" & strName & "','" & strPath.Replace("'", "''") & "'," & Constans.FileType.Printout & "," & _
-                                                printNo & "," & PageNo & ",'" & strTempaltet.Replace("'", "''") & "', '" & strName & "'")
+                                                printNo & "," & PageNo & ",'" & strTemplateName.Replace("'", "''") & "', '" & strName & "'")
                 bolRezult = True
                 If Not f Is Nothing Then
                     f.Flush()
@@ -279,9 +279,9 @@ Partial Public Class clsPrintTemplate
         If bolRezult Then
             clsDataBase.mSaveRecord(clsDataBase.TableName.Settings, "SET_PRINTOUT_NO", printNo, "SET_ID=1")
             GlobalVariables.int_LastPrintoutNo = printNo
-            bolholu = True
+            bolPrinted = True
         End If
-        Return bolholu
+        Return bolPrinted
     End Function
     Public Sub Dispose()
         If Not fonts Is Nothing Then

@@ -309,12 +309,12 @@ Public Class frmCalibrationPDif
         Dim strName As String = CType(sender, Control).Name
 
         ' The entry is limited to 500..2000 in the base unit of block 14.
-        Dim ape As NumKbdResult = frmKeybordNum.EditNumber(sngPressSource.ToString, 500, 2000, labCaption_8.Text, uBaseUnit.Name, PRESS_FORMAT, True, False, "")
-        If ape.canceled Then Exit Sub
+        Dim result As NumKbdResult = frmKeybordNum.EditNumber(sngPressSource.ToString, 500, 2000, labCaption_8.Text, uBaseUnit.Name, PRESS_FORMAT, True, False, "")
+        If result.canceled Then Exit Sub
         ' Val reads the text with a period as the decimal separator whatever the regional
         ' settings.
-        sngPressSource = Val(ape.number)
-        labPressNew_val.Text = ape.number
+        sngPressSource = Val(result.number)
+        labPressNew_val.Text = result.number
     End Sub
 
     Public Overloads Sub ShowDialog()
