@@ -53,7 +53,7 @@ Public Class clsButton
     Public TransparentBackground As Boolean
     Private ParentBg As Bitmap
 
-    Public DisabledColor As Color = ColorFromRgb(CType(4276545, Integer))
+    Public DisabledColor As Color = ColorFromRgb(4276545)
 
     Private _background As Bitmap
     Private _background_alpha As String

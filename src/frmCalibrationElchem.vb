@@ -188,7 +188,7 @@ Public Class frmCalibrationElchem
                     labDateFactory.Text = "---"
                     bolErrorFactory = True
                 ElseIf Not bolErrorFactory Then
-                    dataInt = (CType(dataInt, Integer) - CType(8388608, Integer))
+                    dataInt = (CType(dataInt, Integer) - 8388608)
                     labSignalFactory.Text = dataInt.ToString(SIGNAL_FORMAT)
                     bolErrorFactory = False
                 End If

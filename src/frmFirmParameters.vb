@@ -598,9 +598,9 @@ Public Class frmFirmParameters
         arrData.Add("", "WWW")
         arrData.Add("", "Type")
         arrData.Add("", "Info")
-        arrData.Add(CType(0, Integer), "PersonID")
+        arrData.Add(0, "PersonID")
         arrData.Add("", "PersonName")
-        arrData.Add(CType(0, Integer), "AddressID")
+        arrData.Add(0, "AddressID")
 
         arrData.Add("", "Country")
         arrData.Add("", "Region")
@@ -614,12 +614,12 @@ Public Class frmFirmParameters
         arrData.Add("", "GPS_N")
         arrData.Add("", "GPS_E")
 
-        arrData.Add(CType(0, Integer), "ImageID")
+        arrData.Add(0, "ImageID")
         arrData.Add("", "ImageName")
         arrData.Add("", "ImagePath")
         ' 255 is the image type used when there is no image. It is the same default that is
         ' restored below when the image file is missing.
-        arrData.Add(CType(255, Integer), "ImageType")
+        arrData.Add(255, "ImageType")
 
         ' A new record is always opened in edit mode, whatever ShowDialog was given.
         If LoadID = 0 Then bolEdit = True
@@ -667,10 +667,10 @@ Public Class frmFirmParameters
                 ' If the image file is no longer on disk, all image fields go back to their
                 ' defaults, so FormReload shows "no_image" and does not open a missing file.
                 If File.Exists(arrData("ImagePath").ToString) = False Then
-                    arrData.Remove("ImageID") : arrData.Add(CType(0, Integer), "ImageID")
+                    arrData.Remove("ImageID") : arrData.Add(0, "ImageID")
                     arrData.Remove("ImageName") : arrData.Add("", "ImageName")
                     arrData.Remove("ImagePath") : arrData.Add("", "ImagePath")
-                    arrData.Remove("ImageType") : arrData.Add(CType(255, Integer), "ImageType")
+                    arrData.Remove("ImageType") : arrData.Add(255, "ImageType")
                 End If
             End If
             'Osoba

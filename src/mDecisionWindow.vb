@@ -172,8 +172,8 @@ Public Class mDecisionWindow
             For p = 0 To Me.NoOfButtons - 1
                 Me.ButtonsTable(p) = New mGraphicButton()
                 With Me.ButtonsTable(p)
-                    .Width = CType(142, Integer)
-                    .Height = CType(50, Integer)
+                    .Width = 142
+                    .Height = 50
 
                     ' With Height 296: 296 - (82-50)/2 - 50 = 230, the same Top as the progress
                     ' bar.
