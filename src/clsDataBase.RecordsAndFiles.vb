@@ -124,12 +124,7 @@ Partial Friend Class clsDataBase
             If intValue = 1 Then
                 bReturn = True
             End If
-            Try
-                SqlCommTmp.Connection = connectionMirror
-                SqlCommTmp.ExecuteNonQuery()
-            Catch exMirror As Exception
-                Debug.WriteLine("mSaveRecord mirror ex: " & exMirror.Message)
-            End Try
+            ExecuteOnMirror(SqlCommTmp, "mSaveRecord")
             '----------------------------------------------------------------------------------------------------------
             '----------------------------------------------------------------------------------------------------------
         Catch ex As Exception

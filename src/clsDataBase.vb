@@ -243,14 +243,9 @@ Partial Friend Class clsDataBase
                               ") VALUES (" & strWartosc & ")"
                 .CommandType = CommandType.Text
                 intReturn = .ExecuteNonQuery()
-                .Connection = connectionMirror
                 ' While the mirror is the main connection (ReduceDataBase at start) the row is
                 ' added once.
-                Try
-                    If connectionMirror IsNot connection Then .ExecuteNonQuery()
-                Catch exMirror As Exception
-                    Debug.WriteLine("mAddRecord mirror ex: " & exMirror.Message)
-                End Try
+                If connectionMirror IsNot connection Then ExecuteOnMirror(Command, "mAddRecord")
             End With
 
             If intReturn = 1 Then
@@ -422,6 +417,19 @@ Partial Friend Class clsDataBase
         Recordsets = Nothing
 
     End Function
+    ''' <summary>
+    ''' Runs a change already made on the main database again on the mirror. A failure there is
+    ''' only logged: the change stands, and compareWithMirror finds the difference.
+    ''' </summary>
+    Private Shared Sub ExecuteOnMirror(ByVal command As SqlCeCommand, ByVal strCaller As String)
+        Try
+            command.Connection = connectionMirror
+            command.ExecuteNonQuery()
+        Catch exMirror As Exception
+            Debug.WriteLine(strCaller & " mirror ex: " & exMirror.Message)
+        End Try
+    End Sub
+
     Public Shared Function mExecuteQuery(ByVal SQLquery As String) As Boolean
         If bolWylaczProgram Then Return False
 
@@ -501,12 +509,7 @@ Partial Friend Class clsDataBase
 
             Command.CommandText = "DELETE FROM " + NazwaTablicy(bTablica) & strWhere
             intReturn = Command.ExecuteNonQuery()
-            Try
-                Command.Connection = connectionMirror
-                Command.ExecuteNonQuery()
-            Catch exMirror As Exception
-                Debug.WriteLine("mDeleteRecords mirror ex: " & exMirror.Message)
-            End Try
+            ExecuteOnMirror(Command, "mDeleteRecords")
 
             ' Returns False when no row matched on the main connection, even without an error.
             ' The mirror's row count is not checked.
