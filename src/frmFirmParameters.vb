@@ -104,14 +104,14 @@ Public Class frmFirmParameters
             scrPicture.Top = 92 - SizeX.Height / 2
             scrPicture.Left = 83 - SizeX.Width / 2
             scrPicture.Size = SizeX
-            SetPictureImage(bitmap1, True)
+            SetPictureImage(bitmap1)
         Else
             Dim bitmap1 As Bitmap = getBitmap("no_image")
             Dim SizeX As Size = ResizePictureBox(bitmap1.Size, scrPicture.Size)
             scrPicture.Top = 92 - SizeX.Height / 2
             scrPicture.Left = 83 - SizeX.Width / 2
             scrPicture.Size = SizeX
-            SetPictureImage(getBitmap("no_image"), False)
+            SetPictureImage(bitmap1)
         End If
         'Sprawdzenie czy nastąpiła zmiana parametrów.
         CheckParameterChange()
@@ -137,15 +137,13 @@ Public Class frmFirmParameters
     End Sub
 
     ''' <summary>
-    ''' Puts a new image in scrPicture. The previous image is disposed only when it was loaded
-    ''' from a file here, since bitmaps from getBitmap are not owned by this form.
+    ''' Puts a new image in scrPicture and disposes the one it replaces: a file's copy and
+    ''' getBitmap's bitmaps alike are this form's own.
     ''' </summary>
-    Private Sub SetPictureImage(ByVal img As Image, ByVal bolFromFile As Boolean)
+    Private Sub SetPictureImage(ByVal img As Image)
         Dim oldImage As Image = scrPicture.Image
-        Dim bolOldFromFile As Boolean = (scrPicture.Tag IsNot Nothing)
         scrPicture.Image = img
-        scrPicture.Tag = If(bolFromFile, CObj(True), Nothing)
-        If bolOldFromFile AndAlso oldImage IsNot Nothing Then oldImage.Dispose()
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub ClickBeep(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
