@@ -311,10 +311,7 @@ Public Class frmFirmSelect
               ' A missing or empty path falls back to the default company picture instead of
               ' failing to load the bitmap.
               If Len(arrData(j)("ImageFullPath")) > 0 And System.IO.File.Exists(arrData(j)("ImageFullPath")) = True Then
-                Dim bmpOld As Bitmap = bmpFirmImage
-                bmpFirmImage = New Bitmap(arrData(j)("ImageFullPath").ToString)
-                Obrazek.Image = bmpFirmImage
-                If bmpOld IsNot Nothing Then bmpOld.Dispose()
+                ShowFileImage(Obrazek, bmpFirmImage, arrData(j)("ImageFullPath").ToString)
                 Obrazek.Visible = True
               Else
                 Obrazek.Image = getBitmap("ico_110x160_Firma")

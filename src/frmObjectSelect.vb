@@ -262,7 +262,7 @@ Public Class frmObjectSelect
                         End If
                         If arrObject(intListIndex).Contains("ImageFullPath") Then
                             If Len(arrObject(intListIndex).Item("ImageFullPath")) > 0 And System.IO.File.Exists(arrObject(intListIndex).Item("ImageFullPath")) Then
-                                PokazObrazPliku(arrObject(intListIndex).Item("ImageFullPath").ToString)
+                                ShowFileImage(ObrazekObiektu, bmpObrazPliku, arrObject(intListIndex).Item("ImageFullPath").ToString)
                                 ObrazekObiektu.Visible = True
                             Else
                                 ObrazekObiektu.Image = clsResources.getBitmap("ico_110x160_Objekt")
@@ -347,7 +347,7 @@ Public Class frmObjectSelect
         End If
         If arrObject(indeks).Contains("ImageFullPath") Then
             If Len(arrObject(indeks).Item("ImageFullPath")) > 0 And System.IO.File.Exists(arrObject(indeks).Item("ImageFullPath")) Then
-                PokazObrazPliku(arrObject(indeks).Item("ImageFullPath").ToString)
+                ShowFileImage(ObrazekObiektu, bmpObrazPliku, arrObject(indeks).Item("ImageFullPath").ToString)
                 ObrazekObiektu.Visible = True
             Else
                 ObrazekObiektu.Image = clsResources.getBitmap("ico_110x160_Objekt")
@@ -358,12 +358,6 @@ Public Class frmObjectSelect
             ObrazekObiektu.Visible = True
         End If
         Me.ResumeLayout()
-    End Sub
-    Private Sub PokazObrazPliku(ByVal strPath As String)
-        Dim bmpOld As Bitmap = bmpObrazPliku
-        bmpObrazPliku = New Bitmap(strPath)
-        ObrazekObiektu.Image = bmpObrazPliku
-        If bmpOld IsNot Nothing Then bmpOld.Dispose()
     End Sub
     Private Sub FormClose(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Close()

@@ -265,13 +265,6 @@ Public Class frmOperatorSelect
 
     End Sub
 
-    Private Sub LoadOperatorPhoto(ByVal strPath As String)
-        Dim bmpOld As Bitmap = bmpOperatorFile
-        bmpOperatorFile = New Bitmap(strPath)
-        ObrazekOperatora.Image = bmpOperatorFile
-        If bmpOld IsNot Nothing Then bmpOld.Dispose()
-    End Sub
-
     ' Odswiezanie formy
     Private Sub FormReload()
         Dim intCount, i As Integer
@@ -331,7 +324,7 @@ Public Class frmOperatorSelect
                             ' Falls back to the generic operator icon when the path is empty or
                             ' the file is missing.
                             If Len(arrUser((intCount))("ImageFullPath")) > 0 And IO.File.Exists(arrUser((intCount))("ImageFullPath")) Then
-                                LoadOperatorPhoto(arrUser((intCount))("ImageFullPath").ToString)
+                                ShowFileImage(ObrazekOperatora, bmpOperatorFile, arrUser((intCount))("ImageFullPath").ToString)
                                 ObrazekOperatora.Visible = True
                             Else
                                 ObrazekOperatora.Image = getBitmap("ico_110x160_Operator")
@@ -458,7 +451,7 @@ Public Class frmOperatorSelect
         'Pokazywanie zdjecia operatora jesli jest dostepne
         If arrUser((intCount)).Contains("ImageFullPath") Then
             If Len(arrUser((intCount))("ImageFullPath")) > 0 And IO.File.Exists(arrUser((intCount))("ImageFullPath")) Then
-                LoadOperatorPhoto(arrUser((intCount))("ImageFullPath").ToString)
+                ShowFileImage(ObrazekOperatora, bmpOperatorFile, arrUser((intCount))("ImageFullPath").ToString)
                 ObrazekOperatora.Visible = True
             Else
                 ObrazekOperatora.Image = getBitmap("ico_110x160_Operator")

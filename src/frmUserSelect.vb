@@ -237,12 +237,6 @@ Public Class frmUserSelect
         Next i
     End Sub
 
-    Private Sub LoadFileImage(ByVal strPath As String)
-        Dim bmpOld As System.Drawing.Bitmap = bmpUser
-        bmpUser = New System.Drawing.Bitmap(strPath)
-        Obrazek.Image = bmpUser
-        If Not bmpOld Is Nothing Then bmpOld.Dispose()
-    End Sub
 
     Private Sub FormReload()
         Me.SuspendLayout()
@@ -285,7 +279,7 @@ Public Class frmUserSelect
                         If arrData(j).Contains("ImageFullPath") Then
                             If Len(arrData(j).Item("ImageFullPath")) > 0 And IO.File.Exists(arrData(j).Item("ImageFullPath")) Then
                                 'Załadowanie zdjęcia
-                                LoadFileImage(arrData(j).Item("ImageFullPath").ToString)
+                                ShowFileImage(Obrazek, bmpUser, arrData(j).Item("ImageFullPath").ToString)
                                 Obrazek.Visible = True
                             Else
                                 Obrazek.Image = clsResources.getBitmap("ico_110x160_Uzytkownik")
@@ -385,7 +379,7 @@ Public Class frmUserSelect
         If arrData(intCounter).Contains("ImageFullPath") Then
             If Len(arrData(intCounter).Item("ImageFullPath")) > 0 And IO.File.Exists(arrData(intCounter).Item("ImageFullPath")) Then
                 'Załadowanie zdjęcia
-                LoadFileImage(arrData(intCounter).Item("ImageFullPath").ToString)
+                ShowFileImage(Obrazek, bmpUser, arrData(intCounter).Item("ImageFullPath").ToString)
                 Obrazek.Visible = True
             Else
                 Obrazek.Image = clsResources.getBitmap("ico_110x160_Uzytkownik")

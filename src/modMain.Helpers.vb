@@ -134,6 +134,17 @@ Partial Public Module modMain
         End Using
     End Function
 
+    ''' <summary>
+    ''' Shows the picture in a file in box. bmpShown holds the bitmap from a file that box shows; the
+    ''' one it replaces is disposed once box no longer shows it.
+    ''' </summary>
+    Public Sub ShowFileImage(ByVal box As PictureBox, ByRef bmpShown As Bitmap, ByVal strPath As String)
+        Dim bmpOld As Bitmap = bmpShown
+        bmpShown = New Bitmap(strPath)
+        box.Image = bmpShown
+        If bmpOld IsNot Nothing Then bmpOld.Dispose()
+    End Sub
+
     ''' <summary>The file's Uri, as New Uri(path) gave it on the panel: Mono's Uri takes no "\" path.</summary>
     Public Function FileUri(ByVal strPath As String) As Uri
         Return New Uri(strPath.Replace("\"c, "/"c))
