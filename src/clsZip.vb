@@ -29,7 +29,6 @@ Public Class clsZip
         Dim ZipStream As ZipOutputStream = Nothing
         Dim ZipEntry As ZipEntry = Nothing
         Dim SourceStream As FileStream = Nothing
-        Dim ZipCheck As Crc32 = Nothing
         Dim Buff() As Byte
         Dim Cnt As Integer
         Dim ZipFileName As String
@@ -62,8 +61,6 @@ Public Class clsZip
             ZipEntry = New ZipEntry(ZipFileName)
             ZipEntry.DateTime = Date.Now
 
-            ZipCheck = New Crc32
-            ZipCheck.Reset()
             ZipEntry.Crc = GetFileCrc32(SourceStream)
             ZipStream.PutNextEntry(ZipEntry)
 
