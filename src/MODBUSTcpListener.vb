@@ -505,7 +505,7 @@ Public Class MODBUSTcpListener
                     row = ActiveUserID
                 End If
 
-                SelectOperator()
+                LoadOperator(row)
 
 
             Case 40246

@@ -2,14 +2,9 @@ Partial Public Module modMain
 
     ''' <summary>
     ''' The operator login: the operators as they are now (LoadOperator(0) reads arrUser) in
-    ''' frmOperatorSelect, then the chosen one made active. Called from the menu, the quick menu
-    ''' and the MODBUS server, whose thread hands it to the main form's.
+    ''' frmOperatorSelect, then the chosen one made active. Called from the menu and the quick menu.
     ''' </summary>
     Public Sub SelectOperator()
-        If MainForm IsNot Nothing AndAlso MainForm.InvokeRequired Then
-            MainForm.Invoke(New Dlg_NoArgs(AddressOf SelectOperator))
-            Exit Sub
-        End If
         LoadOperator(0)
         OperatorSelect = New frmOperatorSelect
         OperatorSelect.ShowDialog(True)

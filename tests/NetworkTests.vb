@@ -138,6 +138,13 @@ Public Class NetworkTests
                 Assert.Equal(New Byte() {0, 5, 0, 0, 0, 5, 1, 3, 2, 1, 10}, replies.Skip(11))
                 ' A function the server lacks (FC16) gets the exception reply "illegal function".
                 Assert.Equal(New Byte() {0, 6, 0, 0, 0, 3, 1, &H90, 1}, Ask(client, {0, 6, 0, 0, 0, 9, 1, 16, &H9D, &H31, 0, 1, 2, 1, 10}, 9))
+                ' FC6 40245: the operator written (low byte) becomes the active one, and back.
+                Dim selectOperator As Byte() = {0, 7, 0, 0, 0, 6, 1, 6, &H9D, &H35, 0, 2}
+                Assert.Equal(selectOperator, Ask(client, selectOperator, 12))
+                Assert.Equal(2, ActiveUserID)
+                selectOperator(11) = 1
+                Assert.Equal(selectOperator, Ask(client, selectOperator, 12))
+                Assert.Equal(1, ActiveUserID)
             End Using
         Finally
             SerwMODBUS.stopThreade()
