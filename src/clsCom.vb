@@ -2801,6 +2801,7 @@ Public Class clsCom
                         pMeasureBlocks(block).PressCompensType = bytes(6)
                     End If
                 End If
+                If pMeasureBlocks(block) Is Nothing Then Exit Select
                 ' Type &H5A loads the CO2 pressure table into arrPressSignals, which has rows 0 to
                 ' 5 and columns 0 to 6.
                 If pMeasureBlocks(block).PressCompensType = &H5A Then ' it's CO2 comp press
