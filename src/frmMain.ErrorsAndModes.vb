@@ -159,28 +159,28 @@ Partial Public Class frmMain
                     LeakageTestEnded = False
                     Flag_LeakageTestPassed = False
                 End If
-                ' These module commands are not behind the entry check, so they repeat on every
-                ' pass while in standby.
-                If IsPVHModul Then
-                    Dim arrbytPVHData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS7_GS_PVH, &H1E, DryerMemoType.EEPROM, True, Nothing)
-                    ' If the read returns Nothing, bytData keeps the value an earlier read in this
-                    ' call left (0 at first), and a later write uses that value.
-                    If Not arrbytPVHData Is Nothing Then bytData = arrbytPVHData(1)
-                    pCom.GSS_Restart(TRANSMISSION_ROUTE.CS7_GS_PVH, True, Nothing)
-                    pCom.GSS_SetMode(TRANSMISSION_ROUTE.CS7_GS_PVH, DryerMode.PDR_Standby, &HFF, 0, True, Nothing)
-                End If
-                If IsPeltierDryer Then
-                    ' store setings
-                    Dim arrbytDryerData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS6_GS_PDR, &H1E, DryerMemoType.EEPROM, True, Nothing)
-                    If Not arrbytDryerData Is Nothing Then bytData = arrbytDryerData(1) 'Get heater on state
-                End If
-                If IsNafionDryer Then
-                    ' store setings and set standby mode
-                    Dim arrbytDryerData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, &H1E, DryerMemoType.EEPROM, True, Nothing)
-                    If Not arrbytDryerData Is Nothing Then bytData = arrbytDryerData(1) 'Get heater on state
-                    pCom.GSS_WriteMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, &H1E, DryerMemoType.EEPROM, bytData And Not &H1, True, Nothing)  'Set all heaters off
-                    pCom.GSS_Restart(TRANSMISSION_ROUTE.CS5_GS_NDR, True, Nothing)  'Restart sensor multimodul because of effect to heaters
-                    pCom.GSS_SetMode(TRANSMISSION_ROUTE.CS5_GS_NDR, DryerMode.PDR_Standby, &HFF, 0, True, Nothing)  'Set standby mode
+                If PrevModePhase <> Mode_Phase.PLC_Standby Then
+                    If IsPVHModul Then
+                        Dim arrbytPVHData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS7_GS_PVH, &H1E, DryerMemoType.EEPROM, True, Nothing)
+                        ' If the read returns Nothing, bytData keeps the value an earlier read in this
+                        ' call left (0 at first), and a later write uses that value.
+                        If Not arrbytPVHData Is Nothing Then bytData = arrbytPVHData(1)
+                        pCom.GSS_Restart(TRANSMISSION_ROUTE.CS7_GS_PVH, True, Nothing)
+                        pCom.GSS_SetMode(TRANSMISSION_ROUTE.CS7_GS_PVH, DryerMode.PDR_Standby, &HFF, 0, True, Nothing)
+                    End If
+                    If IsPeltierDryer Then
+                        ' store setings
+                        Dim arrbytDryerData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS6_GS_PDR, &H1E, DryerMemoType.EEPROM, True, Nothing)
+                        If Not arrbytDryerData Is Nothing Then bytData = arrbytDryerData(1) 'Get heater on state
+                    End If
+                    If IsNafionDryer Then
+                        ' store setings and set standby mode
+                        Dim arrbytDryerData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, &H1E, DryerMemoType.EEPROM, True, Nothing)
+                        If Not arrbytDryerData Is Nothing Then bytData = arrbytDryerData(1) 'Get heater on state
+                        pCom.GSS_WriteMemory(TRANSMISSION_ROUTE.CS5_GS_NDR, &H1E, DryerMemoType.EEPROM, bytData And Not &H1, True, Nothing)  'Set all heaters off
+                        pCom.GSS_Restart(TRANSMISSION_ROUTE.CS5_GS_NDR, True, Nothing)  'Restart sensor multimodul because of effect to heaters
+                        pCom.GSS_SetMode(TRANSMISSION_ROUTE.CS5_GS_NDR, DryerMode.PDR_Standby, &HFF, 0, True, Nothing)  'Set standby mode
+                    End If
                 End If
                 pCom.CPU_IR_SetSettings(&H10, -1, -1, -1, -1, 0, -1, -1, -1, -1, -1)
 

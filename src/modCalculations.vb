@@ -2390,7 +2390,7 @@ Public Module modCalculations
         ' Temperatures 17 and 16 are computed here, before flow and SL read them.
         If Not pMeasureBlocks(17) Is Nothing Then 'Temp Gas
             If Not pMeasureBlocks(30) Is Nothing Then
-                pBuffers.AddValueToBuffer(17, calculate_Tgas(pBuffers.getLastValue(30), 0, pMeasureBlocks))
+                pBuffers.AddValueToBuffer(17, calculate_Tgas(pBuffers.getLastValue(30), pBuffers.getLastValue(31), pMeasureBlocks))
             Else
                 pBuffers.AddValueToBuffer(17, calculate_Tgas(0, pBuffers.getLastValue(31), pMeasureBlocks))
             End If
@@ -2398,7 +2398,7 @@ Public Module modCalculations
 
         If Not pMeasureBlocks(16) Is Nothing Then 'Temp Ambient
             If Not pMeasureBlocks(28) Is Nothing Then
-                pBuffers.AddValueToBuffer(16, calculate_Tamb(pBuffers.getLastValue(28), 0, pMeasureBlocks))
+                pBuffers.AddValueToBuffer(16, calculate_Tamb(pBuffers.getLastValue(28), pBuffers.getLastValue(29), pMeasureBlocks))
             Else
                 pBuffers.AddValueToBuffer(16, calculate_Tamb(0, pBuffers.getLastValue(29), pMeasureBlocks))
             End If

@@ -39,11 +39,16 @@ Public Class ModuleTests
     <Fact>
     Public Sub ProbeTemperaturesReachTheirBlocks()
         ' The PVH module's measurements + 32768: Pdiff, gas 180.5 °C; hose, compartment; ambient.
-        Using p As RunningProgram = Started("board PVH 0x80", "mem PVH 2 0 0 0x80 0x0D 0x87 0xD2 0x80 0xDB 0x80 0xD2 0x80")
+        Using p As RunningProgram = Started("board PVH 0x80", "mem PVH 2 0 0 0x80 0x0D 0x87 0xD2 0x80 0xDB 0x80 0xD2 0x80",
+                                            "module 1 0x71 2 5", "sensor 1 1 TgasPhoton stC 1 120.0", "sensor 1 2 TambPhoton stC 1 25.0")
             WaitFor(Function() IsPVHModul)
             WaitFor(Function() pMeasureBlocks(31) IsNot Nothing AndAlso pBuffers.getLastValue(31) = 1805)
             Assert.Equal(210, pBuffers.getLastValue(29))
             Assert.Equal(219, pBuffers.getLastValue(27))
+            ' With the analyser's own sensors fitted too, the dryer setting takes the probe's values.
+            WaitFor(Function() pMeasureBlocks(30) IsNot Nothing AndAlso pMeasureBlocks(28) IsNot Nothing AndAlso pBuffers.getLastValue(30) = 1200)
+            MainTgasSens = Constans.Main_Temp_Sens.Dryer : MainTambSens = Constans.Main_Temp_Sens.Dryer
+            WaitFor(Function() pBuffers.getLastValue(17) = 1805 AndAlso pBuffers.getLastValue(16) = 210)
         End Using
     End Sub
 
@@ -111,9 +116,10 @@ Public Class ModuleTests
     <Fact>
     Public Sub DigitalInputsStopAndStartThePlcMode()
         ' Inputs 0 and 1 high; a falling edge makes an input (normal polarity) active.
-        Using p As RunningProgram = Started("board DIO", "mem DIO 2 1 0x03")
+        Using p As RunningProgram = Started("board DIO", "mem DIO 2 1 0x03", "board NDR 0x80")
             Try
-                WaitFor(Function() IsDigitIOsConnected)
+                WaitFor(Function() IsDigitIOsConnected AndAlso IsNafionDryer)
+                Dim restarts As Func(Of Integer) = Function() Text.RegularExpressions.Regex.Matches(p.Log, "CS5 > 03 00 00 00 00").Count
                 Dim frm As frmDigitIO = Open(Function() New frmDigitIO(), Sub(f) f.ShowDialog())
                 ' Input 0: stop (the second function); input 1: start (the first).
                 TapOn(frm, "btnFunc_1")
@@ -132,6 +138,11 @@ Public Class ModuleTests
                 ModePhase = Constans.Mode_Phase.Measurements
                 File.AppendAllText(p.Dir & "input.txt", "mem DIO 2 1 0x02" & vbLf)
                 WaitFor(Function() ModePhase = Constans.Mode_Phase.PLC_Standby)
+                ' The dryer is restarted into standby once, on entering it, not again on each pass there.
+                WaitFor(Function() PrevModePhase = Constans.Mode_Phase.PLC_Standby)
+                Dim intRestarts As Integer = restarts()
+                Threading.Thread.Sleep(6000)
+                Assert.Equal(intRestarts, restarts())
                 File.AppendAllText(p.Dir & "input.txt", "mem DIO 2 1 0x00" & vbLf)
                 WaitFor(Function() ModePhase = Constans.Mode_Phase.PLC_Washing)
             Finally
