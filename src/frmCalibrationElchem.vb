@@ -97,7 +97,7 @@ Public Class frmCalibrationElchem
         intCanal = GlobalVariables.pMeasureBlocks(blockNo_).address And &HF
 
         sngPressNow = GlobalVariables.pBuffers.getLastValue(blockNo_) / intDP
-        labPressNow.Text = sngPressNow.ToString(PRESS_FORMAT)
+        labPressNow.Text = sngPressNow.ToString(uBaseUnit.Format)
 
         rxBuf = GlobalVariables.pCom.GetResult_uVDig(CType(intModule, Byte), CType(intCanal, Byte), True, Nothing)
 
@@ -131,14 +131,14 @@ Public Class frmCalibrationElchem
             ' The gas value is 16-bit with an offset of 32768. With DP = 1, raw 33268 gives (33268
             ' - 32768) / 10 = 50.
             dataInt = CType((CInt(rxBuf(4)) << 8 Or rxBuf(3)) - 32768, Integer) / intDP
-            labPressCalib.Text = dataInt.ToString(PRESS_FORMAT)
+            labPressCalib.Text = dataInt.ToString(uBaseUnit.Format)
         End If
 
         ' The entry field is seeded only while it is empty, so a value the user typed survives the
         ' one-second refresh.
         If labPressNew_val.Text.Equals("") AndAlso Not (rxBuf Is Nothing) Then
             sngPressSource = dataInt
-            labPressNew_val.Text = sngPressSource.ToString(PRESS_FORMAT)
+            labPressNew_val.Text = sngPressSource.ToString(uBaseUnit.Format)
         End If
 
         rxBuf = GlobalVariables.pCom.ReadMemory_EE(CType(intModule, Byte), 256 + (intCanal * 16) + 5, clsCom.Sensor_MemType.EEPROM, clsCom.TRANSMISSION_ROUTE.CS3_IR_CPU, True, Nothing)
@@ -172,7 +172,7 @@ Public Class frmCalibrationElchem
                     bolErrorFactory = True
                 Else
                     dataInt = (dataInt - 32768) / intDP
-                    labPressFactory.Text = dataInt.ToString(PRESS_FORMAT)
+                    labPressFactory.Text = dataInt.ToString(uBaseUnit.Format)
                     bolErrorFactory = False
                 End If
             End If
@@ -324,7 +324,7 @@ Public Class frmCalibrationElchem
         Dim result As NumKbdResult
 
         ' Entry is limited to 20 through 20000 in the block's base unit.
-        result = frmKeybordNum.EditNumber(sngPressSource.ToString, 20, 20000, labCaption_8.Text, uBaseUnit.Name, PRESS_FORMAT, True, False, "")
+        result = frmKeybordNum.EditNumber(sngPressSource.ToString, 20, 20000, labCaption_8.Text, uBaseUnit.Name, uBaseUnit.Format, True, False, "")
         If result.canceled Then Exit Sub
         ' Val reads the keypad text. The label keeps the text as typed.
         sngPressSource = CType(Val(result.number), Single)

@@ -1196,7 +1196,7 @@ skipPt:
                             End If
 
                         End If
-                    Case Correction_Type.NewCorrection
+                    Case Correction_Type.NewCorrection, Correction_Type.Other
 
                         tmpAdrBuff(0) = bufNew(I_) Mod 256
                         tmpAdrBuff(1) = bufNew(I_) >> 8 And &HFF
@@ -1205,8 +1205,9 @@ skipPt:
                         tmpAdrBuff(2) = (bufNew(I_) >> 16 And &HFF) + 128
                         tmpAdrBuff(3) = 0
 
-                    ' Only Factory and NewCorrection have data to write. Any other type ends the
-                    ' loop and reports failure.
+                    ' Only Factory, NewCorrection and Other (a history entry, whose curve was put in
+                    ' bufNew when it was selected) have data to write. Any other type ends the loop
+                    ' and reports failure.
                     Case Else
                         errorInProgress = True
                         Exit For
@@ -1280,6 +1281,7 @@ loop_end:
 
     Private Sub FillCorrectionsList()
         cbCorrectionsList.Items.Clear()
+        bolNewAdded = False
         Dim tmpCorr As CorrectionInfo
         Dim tmpData() As Collection
         Dim index As Integer = -1

@@ -100,6 +100,16 @@ Public Class CalibrationTests
                 CloseAll()
             End Try
         End Using
+        ' A sensor of one decimal (12.3 ppm; its calibration 50.7 ppm: 507 + 32768): the pressures keep the decimal.
+        Using p As New RunningProgram("sensor 3 0 CO_ELCH ppm 1 12.3", "mem 3 0 258 0xFB 0x81")
+            Try
+                Dim frm As frmCalibrationElchem = Open(Function() New frmCalibrationElchem With {.BlockNo = BLOCK_NUMBER.CO}, Sub(f) f.ShowDialog())
+                WaitFor(Function() TextOf(frm, "labPressCalib").Trim() <> "" AndAlso Val(TextOf(frm, "labPressNow")) > 0)
+                Assert.Equal({"50.7", "12.3"}, {TextOf(frm, "labPressCalib").Trim(), TextOf(frm, "labPressNow").Trim()})
+            Finally
+                CloseAll()
+            End Try
+        End Using
     End Sub
     Private Const IR As String = "sensor 2 0 CO2_IR Procent 2 3.10"
     ''' <summary>Its range, which the program reads at the start: 4 ppm a step, divider 1.</summary>
@@ -152,6 +162,29 @@ Public Class CalibrationTests
                 WaitFor(Function() p.Log.LastIndexOf("CS3 > 0A 02 11 64 00") > p.Log.IndexOf("CS3 > 0A 02 13 2A 00"))
                 TapOn(frm, "btnClose")
                 WaitFor(Function() Not frm.Visible)
+                ' Opened again and calibrated again: the first calibration is now a previous one in the list.
+                frm = Open(Function() New frmCalibrationIR(BLOCK_NUMBER.CO2_Photon), Sub(f) f.ShowDialog())
+                Dim listText As Func(Of String) = Function() CStr(frm.Invoke(New Func(Of String)(Function() frm.cbCorrectionsList.Text)))
+                WaitFor(Function() listText().StartsWith(CStr(arrLang("frmCalibIR_022"))))
+                OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "10"))
+                TapOn(frm, "btnCalib")
+                Yes()
+                WaitFor(Function() listText().StartsWith(CStr(arrLang("frmCalibIR_022"))), 60)
+                ' The reference gas typed after the list is read again makes a new correction, not an edit of its first (stored) entry.
+                OnScreen(Sub() TypeIn(Of frmKeybordNum)(frm, "labGasCalib", "10"))
+                Assert.Equal(CStr(arrLang("frmCalibIR_023")), listText())
+                ' The first calibration chosen and restored: its curve (10 uV at 0 %) is written to the sensor at page 768.
+                OnScreen(Sub() frm.cbCorrectionsList.SelectedIndex = frm.cbCorrectionsList.Items.Count - 3)
+                WaitFor(Function() Not frm.btnRestore.Disabled)
+                TapOn(frm.btnRestore)
+                Yes()
+                Dim strInfo As String = Nothing
+                WaitFor(Function()
+                            strInfo = TextOf(frm, "lblInfo")
+                            Return strInfo = CStr(arrLang("frmCalibPdif_019")) OrElse strInfo = CStr(arrLang("frmCalibPdif_018"))
+                        End Function, 60)
+                Assert.Equal(CStr(arrLang("frmCalibPdif_019")), strInfo)
+                Assert.Contains("CS3 > 0A 02 13 00 03 0A 00 80", p.Log)
             Finally
                 CloseAll()
             End Try
