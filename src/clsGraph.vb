@@ -446,7 +446,7 @@ Public Class clsGraph
     value = graph_.getLastAvrHeight(activeVariable_) + 62
     If (value >= 92) And (value <= 267) Then
       labAvr.Top = value - 10
-    ElseIf (value < 82) Then
+    ElseIf (value < 92) Then
       labAvr.Top = 82
     Else
       labAvr.Top = 267

@@ -213,7 +213,7 @@ Public Class frmExport
                             ElseIf Me.arrSessionID(intZ).Item("S_TYPE") = Constans.Work_Mode.XL Then
                                 intData = &H20
                             ElseIf Me.arrSessionID(intZ).Item("S_TYPE") = Constans.Work_Mode._3XL Then
-                                intData = &H20 + CByte(Me.arrSessionID(intZ).Item("R_CYCLE_NUMBER"))
+                                intData = &H20 + CByte(drResults.Item("R_CYCLE_NUMBER"))
 
                             ElseIf Me.arrSessionID(intZ).Item("S_TYPE") = Constans.Work_Mode.Cyclic Then
                             ElseIf Me.arrSessionID(intZ).Item("S_TYPE") = Constans.Work_Mode.nPoint Then

@@ -95,6 +95,28 @@ Public Class SessionTests
             OnScreen(Sub() Assert.True(bolMenuVisible))
             Dim strCsv As String = File.ReadAllText(Directory.GetFiles(strStick & "mPhoton/results/", "session_" & SID & "_*.csv").Single())
             Assert.Contains("""20,9"";""%"";""35"";""ppm"";", strCsv)
+
+            ' As a 3XL session (cycle 2 on its rows), its RP export lands on the stick with the mode byte &H20 + the cycle.
+            clsDataBase.mSaveRecord(clsDataBase.TableName.Session, "S_TYPE", "@type", "S_ID = @id", New Object() {"@type", CInt(Constans.Work_Mode._3XL), "@id", SID})
+            clsDataBase.mSaveRecord(clsDataBase.TableName.Result, "R_CYCLE_NUMBER", "@cycle", "R_SESSION_1 = @id", New Object() {"@cycle", 2, "@id", SID})
+            OnProgram(Sub()
+                          Tap(StatusBar)
+                          Tap(QuickMenu.Controls.OfType(Of mGraphicButton)().First(Function(b) b.Number = 5))
+                          TapExtra(Bar(PhotonMenu.SessionsLevelStart), 0)
+                      End Sub)
+            frm = OnForm(Of frmExport)(Sub(f)
+                                           CType(f.Controls("cbFileType"), ComboBox).SelectedIndex = 1
+                                           Tap(f.Controls("btnExport"))
+                                       End Sub)
+            Yes()
+            ' CSV chosen back before the close, as the window keeps its last file type (registry) for the next export.
+            frm.BeginInvoke(New MethodInvoker(Sub()
+                                                  CType(frm.Controls("cbFileType"), ComboBox).SelectedIndex = 0
+                                                  Tap(frm.Controls("btnClose"))
+                                              End Sub))
+            WaitFor(Function() frm.IsDisposed)
+            Dim bytRp As Byte() = File.ReadAllBytes(Assert.Single(Directory.GetFiles(strStick & "mPhoton/results/", "session_" & SID & "_*.rp")))
+            Assert.Equal(&H22, CInt(bytRp(2)))
         End Using
     End Sub
 
@@ -114,6 +136,24 @@ Public Class SessionTests
 
             MainForm.Invoke(New MethodInvoker(Sub() Tap(NaviBar.BtnTable(LeftBtn.ExitOffline))))
             Assert.False(bolArchiveSession)
+
+            ' A session at 21.00 % after a first row at 20.00 %: on the graph screen its average, near the top, is labelled there (from 82), not at the bottom (267).
+            File.WriteAllLines(p.Dir & "input.txt", {O2.Replace("20.90", "20.00")})
+            WaitFor(Function() pBuffers.getLastValue(0) = 2000)
+            OnProgram(Sub() Tap(NaviBar.BtnTable(5)))
+            Yes()
+            WaitFor(Function() session_1ID > 0 AndAlso clsDataBase.mCount(clsDataBase.TableName.Result, "R_SESSION_1=" & session_1ID) >= 1)
+            Dim SID2 As Integer = session_1ID
+            File.WriteAllLines(p.Dir & "input.txt", {O2.Replace("20.90", "21.00")})
+            WaitFor(Function() clsDataBase.mCount(clsDataBase.TableName.Result, "R_SESSION_1=" & SID2) >= 10, 40)
+            OnProgram(Sub() Tap(NaviBar.BtnTable(5)))
+            Yes()
+            WaitFor(Function() session_1ID = 0)
+            OnProgram(Sub() clsGraph.loadSession(SID2))
+            WaitFor(Function() bolArchiveSession)
+            OnProgram(Sub() Tap(NaviBar.BtnTable(8)))
+            WaitFor(Function() bigGraph.labMinVal.Text = "20.00")
+            OnScreen(Sub() Assert.InRange(bigGraph.labAvr.Top, 82, 150))
         End Using
     End Sub
 
