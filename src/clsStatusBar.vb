@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Status bar across the top of the screen (640 x 50). Each icon has a slot in arrStatusIcolist,
 ''' and arrStatusVisible holds its state: 255 means the control was never created, 0 means created
-''' but removed, 1 means created and counted as shown by ReLocate.
+''' but removed, 1 means created and counted as shown by ReLocate (the flow gauge, FlowGauge, has no
+''' entry in arrStatusIcolist and is not moved).
 ''' </summary>
 Public Class clsStatusBar
     Inherits System.Windows.Forms.Control
@@ -350,7 +351,7 @@ Public Class clsStatusBar
     ''' hidden icon.
     ''' </summary>
     Public Sub HideStatusIco(ByVal IcoName As IcoStatus)
-        If arrStatusVisible(IcoName) = 255 Then Return
+        If arrStatusVisible(IcoName) = 255 OrElse arrStatusIcolist(IcoName) Is Nothing Then Return
         arrStatusIcolist(IcoName).Visible = False
     End Sub
 
@@ -582,7 +583,7 @@ Public Class clsStatusBar
         Select Case IcoName
             Case IcoStatus.AVRTime
                 AddHandler arrStatusIcolist(IcoName).Click, AddressOf ShowParameterMenu
-            Case IcoStatus.Continous, IcoStatus.Cyclic, IcoStatus.TimeTable, IcoStatus.XL, IcoStatus._3XL, IcoStatus.nPoint
+            Case IcoStatus.Continous, IcoStatus.Cyclic, IcoStatus.DelayedCyclic, IcoStatus.TimeTable, IcoStatus.XL, IcoStatus._3XL, IcoStatus.nPoint
                 AddHandler arrStatusIcolist(IcoName).Click, AddressOf ShowWorkModesMenu
         End Select
     End Sub
@@ -611,7 +612,7 @@ Public Class clsStatusBar
     ''' </summary>
     Public Sub RemoveStatusIco(ByVal IcoName As IcoStatus)
 
-        If arrStatusVisible(IcoName) <> 255 Then
+        If arrStatusVisible(IcoName) <> 255 AndAlso arrStatusIcolist(IcoName) IsNot Nothing Then
 
             arrStatusVisible(IcoName) = 0
             arrStatusIcolist(IcoName).Visible = False
@@ -631,7 +632,7 @@ Public Class clsStatusBar
     Public Sub ReLocate()
         Dim VisibleIco As Integer = 0
         For i As Integer = 0 To arrStatusVisible.Length - 1 Step 1
-            If arrStatusVisible(i) = 1 Then
+            If arrStatusVisible(i) = 1 AndAlso arrStatusIcolist(i) IsNot Nothing Then
                 arrStatusIcolist(i).Left = 640 - Clock.Width - 10 - arrStatusIcolist(i).Width * (VisibleIco + 1)
                 VisibleIco = VisibleIco + 1
             End If

@@ -234,6 +234,15 @@ Public Class MenuTests
                  End Sub)
         Assert.Equal(5, PhotonMenu.LevelNumber)
         Assert.True(bolMenuVisible)
+        ' The delayed cyclic mode's status bar icon opens them too.
+        OnScreen(Sub()
+                     MainMenu.CloseMenu(Nothing, Nothing)
+                     WorkMode = Constans.Work_Mode.DelayedCyclic
+                     StatusBar.RefreshStatusBar()
+                     Tap(Field(Of StatusControl())(StatusBar, "arrStatusIcolist")(IcoStatus.DelayedCyclic))
+                 End Sub)
+        Assert.Equal(5, PhotonMenu.LevelNumber)
+        Assert.True(bolMenuVisible)
     End Sub
 
 End Class
