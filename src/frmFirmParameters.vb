@@ -94,7 +94,7 @@ Public Class frmFirmParameters
 
         If Len(arrData("ImagePath").ToString) > 0 Then
             Dim bitmap1 As Bitmap
-            Using bmpFile As New Bitmap(arrData("ImagePath").ToString)
+            Using bmpFile As Bitmap = BitmapFromFile(arrData("ImagePath").ToString)
                 bitmap1 = New Bitmap(bmpFile)
             End Using
             Dim SizeX As Size = ResizePictureBox(bitmap1.Size, scrPicture.Size)

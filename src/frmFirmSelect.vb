@@ -431,7 +431,7 @@ Public Class frmFirmSelect
       If arrData(intIndexMain).Contains("ImageFullPath") = True Then
         fullpath = arrData(intIndexMain)("ImageFullPath")
         If fullpath.Length > 0 And System.IO.File.Exists(fullpath) = True Then
-          bmpFirmImage = New Bitmap(fullpath)
+          bmpFirmImage = BitmapFromFile(fullpath)
           Obrazek.Image = bmpFirmImage
           Obrazek.Visible = True
         Else

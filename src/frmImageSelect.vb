@@ -149,7 +149,7 @@ Public Class frmImageSelect
 
                     If File.Exists(arrImageData(intRekord)("I_PATCH").ToString) Then
 
-                        ico = New Bitmap(arrImageData(intRekord)("I_PATCH").ToString)
+                        ico = BitmapFromFile(arrImageData(intRekord)("I_PATCH").ToString)
 
                     Else
 
@@ -384,8 +384,8 @@ Public Class frmImageSelect
         For i = 0 To 2
             ' BOX-y ze zdjeciami
             arrImagePicture(i) = New mStretchPictbox
-            ' Only picture boxes get a name ending in the slot digit, which SelectImage reads
-            ' back.
+            ' Pictures, captions and frames get names ending in the slot digit, which SelectImage
+            ' reads back.
             arrImagePicture(i).Name = "arrImagePicture_" & i
             arrImagePicture(i).Size = New Size(constBmpWidth, constBmpHeight)
             ' Slots 0 to 2 form the top row and slots 3 to 5 the bottom row, with columns 210
@@ -403,6 +403,7 @@ Public Class frmImageSelect
             arrImageStartLeft(i) = arrImagePicture(i).Location.X
             ' Napis z nazwa
             arrImageName(i) = New mStretchPictbox
+            arrImageName(i).Name = "arrImageName_" & i
             arrImageName(i).MainText = "image " & i
             arrImageName(i).MainFont = Font4
             arrImageName(i).TextAlign = mStretchPictbox.TextAlignType.MiddleCenter
@@ -418,6 +419,7 @@ Public Class frmImageSelect
 
             ' Ramki dookolna zdjecia
             arrImageEnclave(i) = New mStretchPictbox
+            arrImageEnclave(i).Name = "arrImageEnclave_" & i
             ' The frame is 205x180 and starts 3 pixels left of and above the picture.
             arrImageEnclave(i).Size = New Size(constBmpWidth + 8, constBmpHeight + 30)
             arrImageEnclave(i).Location = New Point(7 + (i * 210), 7)
@@ -440,6 +442,7 @@ Public Class frmImageSelect
             arrImageStartLeft(i) = arrImagePicture(i).Location.X
             ' Napis z nazwa
             arrImageName(i) = New mStretchPictbox
+            arrImageName(i).Name = "arrImageName_" & i
             arrImageName(i).MainText = "image " & i
             arrImageName(i).MainFont = Font4
             arrImageName(i).TextAlign = mStretchPictbox.TextAlignType.MiddleCenter
@@ -454,6 +457,7 @@ Public Class frmImageSelect
 
             ' Ramki dookolna zdjecia
             arrImageEnclave(i) = New mStretchPictbox
+            arrImageEnclave(i).Name = "arrImageEnclave_" & i
             arrImageEnclave(i).Size = New Size(constBmpWidth + 8, constBmpHeight + 30)
             ' 2 * 100 - 8 = 192, which is 3 pixels above the bottom row's top of 195, matching the
             ' top row's 7 against 10.

@@ -371,7 +371,7 @@ Public Class frmImageSelect2
             Dim imageDim As ImageDimensions = JPEGImageDimensions(arrImageData(intIndex).path)
             If imageDim.IsAccepted = True Then 'obrazek jest właściwy
 
-                Me.ObrazekPliku.Image = New Bitmap(arrImageData(intIndex).path)
+                Me.ObrazekPliku.Image = BitmapFromFile(arrImageData(intIndex).path)
                 With lblInfo
                     .Text &= vbCrLf & imageDim.Width.ToString & " x " & imageDim.Height.ToString
                 End With

@@ -99,7 +99,7 @@ Public Class frmObjectParameters
                 ' Bitmap constructor throws for a path that does not exist. LoadDataObject clears
                 ' ImagePath when the file is missing at load.
                 If Len(arrDataObject.Item("ImagePath").ToString()) > 0 Then
-                    img = New Bitmap(arrDataObject.Item("ImagePath").ToString)
+                    img = BitmapFromFile(arrDataObject.Item("ImagePath").ToString)
                     sizeBMP = modMain.ResizePictureBox(img.Size, scrPicture.Size)
                     scrPicture.Top = 92 - sizeBMP.Height / 2
                     scrPicture.Left = 83 - sizeBMP.Width / 2

@@ -160,7 +160,7 @@ Public Class frmUserParameters
         ' ImageLoad is used as the dialog returned it.
         If Len(Me.arrData("ImagePath").ToString) > 0 Then
             'Zdjecie
-            ScrI = New Bitmap(Me.arrData("ImagePath").ToString)
+            ScrI = BitmapFromFile(Me.arrData("ImagePath").ToString)
             bmpPhoto = ScrI
             Dim PicView As Size = ResizePictureBox(ScrI.Size, Me.scrPicture.Size)
             ' Centres the scaled picture on (83, 92) inside the image frame. A 120×160 result

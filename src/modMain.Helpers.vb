@@ -140,7 +140,7 @@ Partial Public Module modMain
     ''' </summary>
     Public Sub ShowFileImage(ByVal box As PictureBox, ByRef bmpShown As Bitmap, ByVal strPath As String)
         Dim bmpOld As Bitmap = bmpShown
-        bmpShown = New Bitmap(strPath)
+        bmpShown = BitmapFromFile(strPath)
         box.Image = bmpShown
         If bmpOld IsNot Nothing Then bmpOld.Dispose()
     End Sub

@@ -176,6 +176,27 @@ Public Class RecordTests
                  End Sub)
         Assert.Equal(CInt(mGetField(TableName.Company, "C_ID", "C_NAME = 'acmex'")), HomeCompanyID)
         Assert.Equal(HomeCompanyID, Setting("SET_HOME_COMPANY"))
+
+        ' Of two stored images, the caption of the second slot in the image select window gives the firm the second one.
+        Dim strImages As String = Constans.strData_Image_Path
+        IO.Directory.CreateDirectory(strImages)
+        Dim intImage As Integer
+        For Each strName As String In {"a.jpg", "b.jpg"}
+            Using bmp As New Drawing.Bitmap(120, 90)
+                bmp.Save(strImages.Replace("\"c, "/"c) & strName, Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
+            intImage = mAddRecord(TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE", "'" & strName & "', '" & strImages & strName & "', " & CInt(ImageType.BitMap))
+        Next
+        OnScreen(Sub()
+                     OpenMenu(PhotonMenu.Database)
+                     Tap(Bar(41))
+                     FillAndSave(Of frmFirmParameters)(Sub(f)
+                                                           WhenShown(Of frmImageSelect)(Sub(s) Tap(Field(Of mStretchPictbox())(s, "arrImageName")(1)))
+                                                           Tap(f.Controls.Find("arrLabelValue 5", True)(0))
+                                                       End Sub)
+                     TapExtra(BarNamed("acmex"), 0)
+                 End Sub)
+        Assert.Equal(intImage, CInt(mGetField(TableName.Company, "C_IMAGE", "C_NAME = 'acmex'")))
     End Sub
 
     ''' <summary>An object of firm 1 and person 2 burning fuel 3, editable, in the menu.</summary>
