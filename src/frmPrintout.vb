@@ -136,7 +136,7 @@ Public Class frmPrintout
 	StatusBar.HideQuickMenuIco()
 
 	Me.TopMost = True
-	' Mono shows no disabled form modally (the panel did); FormReload disables it while no page is loaded.
+	' Mono shows no disabled form modally (the panel did), and the designer starts it disabled.
 	Me.Enabled = True
 	MyBase.ShowDialog()
 	End Sub
@@ -324,8 +324,8 @@ Public Class frmPrintout
 	End Sub
 
 	Private Sub FormReload()
-	' The designer starts the form disabled. Only the branch that has a page sets Enabled back to
-	' True.
+	' The designer starts the form disabled, and it is disabled while it reloads. Both branches set
+	' Enabled back to True, so a form without a page can still be closed.
 	Me.Enabled = False
 	StatusBar.Text = strFormTitle
 
@@ -339,13 +339,14 @@ Public Class frmPrintout
 		btnPrint.Enabled = False
 		lblInfo.Text = textPart(prnSource.ErrorMessage, lblInfo.Font, 322)
 		arrLabelCaption(3).Text = arrLang("frmPrint_003") & ": 0/0"
+		Me.Enabled = True
 		Exit Sub
 	End If
 
 		btnPrint.Enabled = True
 
 		Dim sz As Size
-		sz = ResizePictureBox(prnSource.BmpPage.Size, Me.picPreview.Size)
+		sz = ResizePictureBox(prnSource.BmpPage.Size, New Size(406, 368))
 		' 184 and 203 are half of the original 368x368... preview box height and width (406x368),
 		' so the image is centred on the box's starting centre. For a 300x200 result: Top = 3 +
 		' 184 - 100 = 87 and Left = 4 + 203 - 150 + 1 = 58.
@@ -443,6 +444,7 @@ Public Class frmPrintout
 		If Me.lastSelected = cmbTemplate.SelectedIndex Then Exit Sub
 		Me.tmplPatch = arrTmpl(cmbTemplate.SelectedIndex)
 		prnSource.FileName = Me.tmplPatch
+		Me.picPreview.Image = Nothing
 		prnSource.Load()
 		Me.lastSelected = cmbTemplate.SelectedIndex
 	End Sub
@@ -521,6 +523,7 @@ Public Class frmPrintout
 		' from going below page 1.
 		If prnSource.PageNo = 1 Then Exit Sub
 
+		Me.picPreview.Image = Nothing
 		prnSource.setPage(prnSource.PageNo - 1)
 		FormReload()
 	End Sub
@@ -529,6 +532,7 @@ Public Class frmPrintout
 		' Stops the page number from going past MaxPage.
 		If prnSource.PageNo = prnSource.MaxPage Then Exit Sub
 
+		Me.picPreview.Image = Nothing
 		prnSource.setPage(prnSource.PageNo + 1)
 		FormReload()
 	End Sub

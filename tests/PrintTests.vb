@@ -55,6 +55,31 @@ Public Class PrintTests
             For Each strField As String In {"First name: Ada", "Last name: Stoker", "Phone: 555 0101", "Street: Kiln Lane 4", "City: Brno"}
                 Assert.Contains(strField, strPage)
             Next
+            ' Two more templates, one with a second (landscape) page and one whose file is gone: the preview keeps its size over the pages, and the window stays usable.
+            Dim strPath As String = CStr(clsDataBase.mGetField(clsDataBase.TableName.IndexFile, "I_PATCH", "I_TYPE = @type", "", New Object() {"@type", CInt(FileType.Tmpl_Person)}))
+            File.WriteAllText(strPath.Replace("tmplPerson", "tmplTwo"), File.ReadAllText(strPath).Replace("</pages>", "<page orientation=""Landscape"" format=""A4""><label x0=""15"" y0=""15"" font=""title"">Two</label></page></pages>"))
+            For Each strName As String In {"Two", "Gone"}
+                clsDataBase.mAddRecord(clsDataBase.TableName.IndexFile, "I_NAME, I_PATCH, I_TYPE", "@name, @path, @type", New Object() {"@name", strName, "@path", strPath.Replace("tmplPerson", "tmpl" & strName), "@type", CInt(FileType.Tmpl_Person)})
+            Next
+            OnProgram(Sub() PrintOut(FileType.Tmpl_Person, intID))
+            Dim frm As frmPrintout = OnForm(Of frmPrintout)(Sub(f) f.Focus())
+            WaitFor(Function() prnSource.Loaded AndAlso frm.Enabled)
+            Dim cmb As ComboBox = CType(frm.Controls.Find("cmbTemplate", True)(0), ComboBox)
+            Dim pic As Control = frm.Controls.Find("picPreview", True)(0)
+            Dim btnNext As Control = frm.Controls.Find("btnScrollUp", True)(0)
+            frm.Invoke(New MethodInvoker(Sub() cmb.SelectedIndex = cmb.Items.IndexOf("Two")))
+            WaitFor(Function() prnSource.Loaded AndAlso frm.Enabled AndAlso btnNext.Enabled)
+            Dim previewSize As Func(Of Drawing.Size) = Function() CType(frm.Invoke(New Func(Of Drawing.Size)(Function() pic.Size)), Drawing.Size)
+            Dim szFirst As Drawing.Size = previewSize()
+            frm.Invoke(New MethodInvoker(Sub() Tap(btnNext)))
+            WaitFor(Function() prnSource.PageNo = 2 AndAlso frm.Enabled)
+            frm.Invoke(New MethodInvoker(Sub() Tap(frm.Controls.Find("btnScrollDown", True)(0))))
+            WaitFor(Function() prnSource.PageNo = 1 AndAlso frm.Enabled)
+            Assert.Equal(szFirst, previewSize())
+            frm.Invoke(New MethodInvoker(Sub() cmb.SelectedIndex = cmb.Items.IndexOf("Gone")))
+            Dim bolUsable As Boolean = CBool(frm.Invoke(New Func(Of Boolean)(Function() frm.Enabled)))
+            frm.Invoke(New MethodInvoker(Sub() Tap(frm.Controls.Find("btnClose", True)(0))))
+            Assert.True(bolUsable)
         End Using
     End Sub
 
