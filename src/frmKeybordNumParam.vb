@@ -101,6 +101,7 @@ Partial Public Class frmKeybordNum
                         GlobalVariables.numKeybord.cbUnits.SelectedIndex = GlobalVariables.numKeybord.BaseUnit
                     Else
                         GlobalVariables.numKeybord.cbUnits.Items.Clear()
+                        GlobalVariables.numKeybord.Unit = getUnit(unit)
                     End If
                 Catch ex As NullReferenceException
                     GlobalVariables.numKeybord.cbUnits.Items.Clear()
@@ -587,6 +588,7 @@ Partial Public Class frmKeybordNum
         _okClick = False
         ' The question appears only for a changed value that currently passes the checks. YES
         ' keeps the edit as OK would, NO discards it, and CANCEL leaves the dialog open.
+        If Not func.Equals("") Then MakeOperation()
         If Not (OldNumber = x1) And Not bolFormatRangeError Then
             Dim dw As New mDecisionWindow(cDecisionWindow.YES_NO_CANCEL,
                                           cDecisionIco.EXCLAMATION,
@@ -611,6 +613,7 @@ Partial Public Class frmKeybordNum
     Private Sub OK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' An out-of-range or misformatted value keeps the dialog open.
+        If Not func.Equals("") Then MakeOperation()
         If Not CheckRange(x1) Then Exit Sub
 
         _okClick = True

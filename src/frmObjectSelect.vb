@@ -392,9 +392,9 @@ Public Class frmObjectSelect
         bolCancelVisible = btnCancelVisible
         FormReload()
         MyBase.ShowDialog()
-        ' The company comes from the row at intSelIndex: the last clicked row, else the stored
-        ' active site's row, else row 0. This runs after Cancel too.
-        If arrObject IsNot Nothing Then ActiveCompanyID = arrObject(intSelIndex).Item("O_Firm")
+        ' The company comes from the row at intSelIndex: the row confirmed with OK, else the stored
+        ' active site's row, else row 0. After Cancel from another clicked row it is left as it was.
+        If arrObject IsNot Nothing AndAlso intSelectObjectID = ActiveObjectID Then ActiveCompanyID = arrObject(intSelIndex).Item("O_Firm")
     End Sub
     Private Sub mTemp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Snapshot Then SnapShot("pendrive", Nothing)

@@ -219,11 +219,22 @@ Public Class MenuTests
     Public Sub ATimetableTimeEditedIsSaved()
         OnScreen(Sub()
                      OpenMenu(PhotonMenu.ModesMode)
-                     FillAndSave(Of frmSchedulerWorkCycle)(Sub(f) TypeIn(Of frmKeybordNum)(f, "arrLabelM_value 6", "45"))
+                     FillAndSave(Of frmSchedulerWorkCycle)(Sub(f)
+                                                               TypeIn(Of frmKeybordNum)(f, "arrLabelM_value 6", "45")
+                                                               ' The same time typed as a sum left pending at OK (30 + 15): OK applies it, so 45 is saved.
+                                                               TypeIn(Of frmKeybordNum)(f, "arrLabelM_value 6", "30+15")
+                                                           End Sub)
                      TapExtra(Bar(44), 1)
                  End Sub)
         Dim rec As Collection = clsDataBase.mGetRecord(clsDataBase.TableName.TimeCycle, "*", "T_ID=1")
         Assert.Equal(45 * 60, CInt(rec("T_PERIOD_M" & rec("T_PERIOD_MEMORY_INDEX").ToString & "_MEASURMENT_TIME")) Mod 3600)
+        ' A keypad for a unit the Unit table has no record of (kW, a user variable's own) returns that unit, not the timetable keypad's (min).
+        Dim res As NumKbdResult = Nothing
+        OnScreen(Sub()
+                     WhenShown(Of frmKeybordNum)(Sub(k) TypeOn(k, "50"))
+                     res = frmKeybordNum.EditNumber("5", 0, 1000, "y", "kW", "", False, False)
+                 End Sub)
+        Assert.Equal("kW", res.unit)
     End Sub
 
     <Fact>

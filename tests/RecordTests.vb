@@ -219,6 +219,21 @@ Public Class RecordTests
         Assert.Equal(3, ActiveFuelID)
         Assert.Equal(13.1F, Fuel_CO2max)
         Assert.Equal(1, ClientCompanyID)
+        ' Another firm's site tapped in the list, then Cancel: the active site and its company stay.
+        Dim intFirm As Integer = mAddRecord(TableName.Company, "C_NAME, C_PERSON, C_ADDRESS, C_MODE", "'acme', 2, " & NewAddress() & ", 1")
+        mAddRecord(TableName.Object_tab, "O_NAME, O_FIRM, O_PERSON, O_ADDRESS, O_FUEL_NAME, O_X, O_Y, O_MODE", "'stove', " & intFirm & ", 2, " & NewAddress() & ", 3, '1', '1', 1")
+        Dim intObject As Integer = ActiveObjectID
+        Dim intCompany As Integer = ActiveCompanyID
+        OnScreen(Sub()
+                     OpenMenu(107)
+                     WhenShown(Of frmObjectSelect)(Sub(f)
+                                                       Tap(f.Controls.OfType(Of mFrameLabel)().First(Function(p) p.Text.StartsWith("stove")))
+                                                       Tap(f.Controls("btnCancel"))
+                                                   End Sub)
+                     Tap(Bar(110))
+                 End Sub)
+        Assert.Equal(intObject, ActiveObjectID)
+        Assert.Equal(intCompany, ActiveCompanyID)
     End Sub
 
     <Fact>
