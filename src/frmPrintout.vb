@@ -455,6 +455,7 @@ Public Class frmPrintout
 		' path.
 		Me.btnPrint.Enabled = False
 		Me.btnClose.Enabled = False
+		Me.picPreview.Image = Nothing
 		bolPrinting = True
 
 		Dim po As ProgressObj
