@@ -93,10 +93,7 @@ Public Class frmFirmParameters
         arrLabelValue(6).Text = arrData("Info") 'komentarz
 
         If Len(arrData("ImagePath").ToString) > 0 Then
-            Dim bitmap1 As Bitmap
-            Using bmpFile As Bitmap = BitmapFromFile(arrData("ImagePath").ToString)
-                bitmap1 = New Bitmap(bmpFile)
-            End Using
+            Dim bitmap1 As Bitmap = BitmapFromFile(arrData("ImagePath").ToString)
             Dim SizeX As Size = ResizePictureBox(bitmap1.Size, scrPicture.Size)
             ' Centres the photo on (83, 92), the middle of the 167x185 row. For example, a 157x120
             ' result gives Top 92-60 = 32 and Left 83-78.5 = 4.5, which Integer conversion rounds

@@ -158,8 +158,6 @@ Partial Public Class frmMain
                     LeakageTestDrop = 0
                     LeakageTestEnded = False
                     Flag_LeakageTestPassed = False
-                End If
-                If PrevModePhase <> Mode_Phase.PLC_Standby Then
                     If IsPVHModul Then
                         Dim arrbytPVHData() As Byte = pCom.GSS_ReadMemory(TRANSMISSION_ROUTE.CS7_GS_PVH, &H1E, DryerMemoType.EEPROM, True, Nothing)
                         ' If the read returns Nothing, bytData keeps the value an earlier read in this
