@@ -15,9 +15,10 @@ for class in $(ls tests/*Tests.vb | xargs -n1 basename | sed "s/\.vb$//"); do
     if [ $# -gt 0 ]; then [[ "$*" == *"Tests.$class."* ]] || continue; filter=; fi
     # A class whose process ends without its summary (Mono aborts now and then: where the program
     # aborts a thread of its own, or where its X11 driver finds the invalid areas of a window changed
-    # by another thread) runs once more; twice fails.
+    # by another thread; or its runtime hangs at exit after the tests, killed after 10 minutes) runs
+    # once more; twice fails.
     for attempt in 1 2; do
-        LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow $filter "$@" > "$log" 2>&1
+        timeout -s KILL 600 env LD_PRELOAD="$PWD/tests/bin/Debug/net48/libcepanel.so" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll -noshadow $filter "$@" > "$log" 2>&1
         rc=$?
         cat "$log"
         grep -q "TEST EXECUTION SUMMARY" "$log" && break
