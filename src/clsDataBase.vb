@@ -81,6 +81,8 @@ Partial Friend Class clsDataBase
                 frm.Dispose()
             Else
                 Try
+                    ' The failed file is closed first, so that it can be replaced and reopened.
+                    CloseBase()
                     File.Delete(strDB_FilePath)
                     File.Copy(strDBmirror_FilePath, strDB_FilePath)
                     OpenBase(Nothing)

@@ -425,6 +425,24 @@ Public Class clsStatusBar
                 End If
 
             Case IcoStatus.nPoint
+
+                If arrStatusVisible(IcoStatus.nPoint) = 255 Then
+                    arrStatusIcolist(IcoStatus.nPoint) = New StatusControl(1)
+                    arrStatusIcolist(IcoStatus.nPoint).AddIco(0, ico_status_nPoint, 50)
+
+                    arrStatusIcolist(IcoStatus.nPoint).Left = 514
+                    arrStatusIcolist(IcoStatus.nPoint).ResetIcos()
+
+                    Me.Controls.Add(arrStatusIcolist(IcoStatus.nPoint))
+                    arrStatusIcolist(IcoStatus.nPoint).BringToFront()
+
+                    arrStatusVisible(IcoStatus.nPoint) = 1
+                    AddStatusHandler(IcoStatus.nPoint)
+
+                Else
+                    arrStatusVisible(IcoStatus.nPoint) = 1
+                    arrStatusIcolist(IcoStatus.nPoint).Visible = True
+                End If
             Case IcoStatus.Continous
 
                 If arrStatusVisible(IcoStatus.Continous) = 255 Then

@@ -1108,6 +1108,7 @@ skipPt:
             End If
         Catch exc As OverflowException
             graphCalib.GraphPoints(2) = Nothing
+            intCurveError = Curve_Errors.OverFlow
             Exit Sub
         Finally
             lblInfo.Text = textPart(getCurveErrorTxt(intCurveError), lblInfo.Font, 382)
@@ -1270,9 +1271,8 @@ loop_end:
         TimerRead.Enabled = Not val
         txtRefGas.Enabled = Not val
         cbCorrectionsList.Enabled = Not val
-        ' Calibrate availability follows only whether a reference gas was entered, whatever val
-        ' is.
-        btnCalibrate.Disabled = Not bolRefGasSet
+        ' Once unblocked, Calibrate is available when a reference gas was entered.
+        btnCalibrate.Disabled = val Or Not bolRefGasSet
         btnRestore.Disabled = val
         btnZeroing.Enabled = Not val
         btnClearHistory.Enabled = Not val

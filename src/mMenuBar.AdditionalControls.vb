@@ -242,7 +242,7 @@ Partial Public Class mMenuBar
                 AdditionalControls(1).IcoFilePath = "btn_m_glowne_pump_2"
                 AdditionalControls(1).Code = 3
                 AdditionalControls(2).IcoFilePath = "btn_m_glowne_pump_3"
-                AdditionalControls(2).Code = 2
+                AdditionalControls(2).Code = 4
                 AdditionalControls(3).IcoFilePath = "btn_m_glowne_pump_off"
                 AdditionalControls(3).Code = 1
             Case 32 'Jasnosc wyswietlacza

@@ -236,10 +236,10 @@ Public Module modCalculations
 
     ''' <summary>
     ''' Picks the ambient temperature source according to MainTambSens. Analyser and Dryer each use
-    ''' one source and fail if it is absent. The "First" settings fall back to the other source when
-    ''' the preferred one is absent or has 4 or more errors, a stricter limit than the "&gt; 4" used
-    ''' elsewhere. Block 16 copies the errors of the chosen source. A setting outside these four
-    ''' returns 0 and leaves block 16's errors as they were.
+    ''' one source and fail if it is absent. The "First" settings fall back to the other source,
+    ''' where it is present, when the preferred one is absent or has 4 or more errors, a stricter
+    ''' limit than the "&gt; 4" used elsewhere. Block 16 copies the errors of the chosen source. A
+    ''' setting outside these four returns 0 and leaves block 16's errors as they were.
     ''' </summary>
     Friend Function calculate_Tamb(ByVal TambPhoton As Integer, ByVal TambDryer As Integer, _
                                     ByVal measureBlocks As measurementBlock()) As Integer
@@ -265,7 +265,7 @@ Public Module modCalculations
                     Return TambDryer
                 End If
             Case Constans.Main_Temp_Sens.AnalyserFirst
-                If Not measureBlocks(28) Is Nothing AndAlso measureBlocks(28).errors < 4 Then
+                If Not measureBlocks(28) Is Nothing AndAlso (measureBlocks(28).errors < 4 OrElse measureBlocks(29) Is Nothing) Then
                     measureBlocks(16).errors = measureBlocks(28).errors
 
                     Return TambPhoton
@@ -275,7 +275,7 @@ Public Module modCalculations
                     Return TambDryer
                 End If
             Case Constans.Main_Temp_Sens.DryerFirst
-                If Not measureBlocks(29) Is Nothing AndAlso measureBlocks(29).errors < 4 Then
+                If Not measureBlocks(29) Is Nothing AndAlso (measureBlocks(29).errors < 4 OrElse measureBlocks(28) Is Nothing) Then
                     measureBlocks(16).errors = measureBlocks(29).errors
 
                     Return TambDryer
@@ -315,7 +315,7 @@ Public Module modCalculations
                     Return TgasDryer
                 End If
             Case Constans.Main_Temp_Sens.AnalyserFirst
-                If Not measureBlocks(30) Is Nothing AndAlso measureBlocks(30).errors < 4 Then
+                If Not measureBlocks(30) Is Nothing AndAlso (measureBlocks(30).errors < 4 OrElse measureBlocks(31) Is Nothing) Then
                     measureBlocks(17).errors = measureBlocks(30).errors
 
                     Return TgasPhoton
@@ -325,7 +325,7 @@ Public Module modCalculations
                     Return TgasDryer
                 End If
             Case Constans.Main_Temp_Sens.DryerFirst
-                If Not measureBlocks(31) Is Nothing AndAlso measureBlocks(31).errors < 4 Then
+                If Not measureBlocks(31) Is Nothing AndAlso (measureBlocks(31).errors < 4 OrElse measureBlocks(30) Is Nothing) Then
                     measureBlocks(17).errors = measureBlocks(31).errors
 
                     Return TgasDryer
@@ -421,14 +421,14 @@ Public Module modCalculations
 
         Select Case GlobalVariables.LambdaEquationType
             Case Constans.LambdaCompute.BY_O2
-                If measureBlocks(0) Is Nothing OrElse O2 = 20.95F Or measureBlocks(0).errors > 4 Then
+                If measureBlocks(0) Is Nothing OrElse O2 = 20.95F OrElse measureBlocks(0).errors > 4 Then
                     measureBlocks(93).errors = 6
                     Return -32768
                 End If
 
                 lambda = 20.95F / (20.95F - O2 / (Math.Pow(10, measureBlocks(0).baseUnit.DP)))
             Case Else
-                If measureBlocks(98) Is Nothing OrElse CO2 = 0 Or measureBlocks(98).errors > 4 Then
+                If measureBlocks(98) Is Nothing OrElse CO2 = 0 OrElse measureBlocks(98).errors > 4 Then
                     measureBlocks(93).errors = 6
                     Return -32768
                 End If
@@ -706,9 +706,9 @@ Public Module modCalculations
     ''' <summary>
     ''' Removes the CH4 cross-sensitivity from CO2. CH4 % / 10 indexes POPR_CO2, interpolated
     ''' between neighbours, and the result is the per mille of CO2 to subtract. Example: CH4 25 % →
-    ''' 2.5 → 29 + (42 − 29) × 0.5 = 35.5, so CO2 raw 4000 loses 142 and becomes 3858. CH4 must lie
-    ''' between 0 and 120 % to keep the index inside the table. Both channels must be in percent, or
-    ''' CO2 is returned unchanged.
+    ''' 2.5 → 29 + (42 − 29) × 0.5 = 35.5, so CO2 raw 4000 loses 142 and becomes 3858. A negative
+    ''' CH4 counts as 0, and CH4 must stay below 120 % to keep the index inside the table. Both
+    ''' channels must be in percent, or CO2 is returned unchanged.
     ''' </summary>
     Public Function Correct_CO2byCH4(ByVal CO2 As Integer) As Integer
         If CO2 = -32768 Then Return CO2
@@ -725,6 +725,8 @@ Public Module modCalculations
         Dim step2 As Integer
         Dim base As Integer
 
+        ' A reading just below zero, as after zeroing, is taken as 0.
+        If PCH4 < 0 Then PCH4 = 0
         step1 = Int(PCH4)
         PCH4 -= step1
         base = POPR_CO2(step1)
@@ -760,6 +762,7 @@ Public Module modCalculations
         Dim step2 As Integer
         Dim base As Integer
 
+        If PCO2 < 0 Then PCO2 = 0
         step1 = Int(PCO2)
         PCO2 -= step1
 
@@ -1982,6 +1985,8 @@ Public Module modCalculations
                     If result = 0 Or result = UShort.MaxValue Then
                         pMeasureBlocks(0).errors = 6
                         pBuffers.AddValueToBuffer(0, -32768)
+                        ' The CPU below gets -32768, the failure marker, for 65535 as for 0.
+                        result = 0
                     Else
                         pMeasureBlocks(0).errors = 0
                         ' O2 below zero after the offset is clamped to 0.

@@ -178,6 +178,9 @@ Public Class CalibrationTests
                 WaitFor(Function() Not frm.btnRestore.Disabled)
                 TapOn(frm.btnRestore)
                 Yes()
+                ' While it writes, Calibrate is blocked with the rest of the form.
+                WaitFor(Function() frm.btnRestore.Disabled)
+                Assert.True(frm.btnCalibrate.Disabled)
                 Dim strInfo As String = Nothing
                 WaitFor(Function()
                             strInfo = TextOf(frm, "lblInfo")

@@ -42,6 +42,11 @@ Public Class DataBaseTests
         NoDialog(AddressOf clsDataBase.InitBase)
         Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.Session))
         Assert.True(clsDataBase.compareWithMirror())
+        ' A main file that is no database any more is replaced by its mirror at the next start.
+        clsDataBase.Dispose()
+        File.WriteAllText(Constans.strDB_FilePath, "not a database")
+        NoDialog(AddressOf clsDataBase.InitBase)
+        Assert.Equal(1, clsDataBase.mCount(clsDataBase.TableName.Session))
     End Sub
 
     <Fact>

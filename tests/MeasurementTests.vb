@@ -125,4 +125,41 @@ Public Class MeasurementTests
         Assert.Null(Modules(2))
         Assert.NotNull(Modules(1))
     End Sub
+
+    <Fact>
+    Public Sub ReadingsBelowZeroFailedOrMissingStillLetEveryValueBeComputed()
+        StartMeasuring()
+        ' IR CO2 and CH4 just below zero, as after zeroing; lambda from O2, which this analyser has
+        ' no sensor for; its own gas and ambient probes chosen first, and no dryer; CO.
+        Dim CO2 As Integer() = {&H30, Constans.SENSOR_CODE.CO2_IR, -5, 2, Constans.UnitSS.Procent}
+        Dim CH4 As Integer() = {&H31, Constans.SENSOR_CODE.CH4_IR, -5, 2, Constans.UnitSS.Procent}
+        Dim Tgas As Integer() = {&H40, Constans.SENSOR_CODE.TgasPhoton, 1200, 1, Constans.UnitSS.stC}
+        Dim Tamb As Integer() = {&H41, Constans.SENSOR_CODE.TambPhoton, 250, 1, Constans.UnitSS.stC}
+        LambdaEquationType = Constans.LambdaCompute.BY_O2
+        MainTgasSens = Constans.Main_Temp_Sens.AnalyserFirst : MainTambSens = Constans.Main_Temp_Sens.AnalyserFirst
+        Pass(Reply(CO2, CH4, Tgas, Tamb, CO))
+        Tgas(2) = 1210
+        Pass(Reply(CO2, CH4, Tgas, Tamb, CO))
+        ' The readings after CO2 and CH4 are still taken, and lambda fails.
+        Assert.Equal(1210, pBuffers.getLastValue(30))
+        Assert.Equal(-32768, pBuffers.getLastValue(93))
+
+        ' The probes missing from four replies: with nothing to fall back on, both temperatures
+        ' stay the probes', errors and all.
+        For i As Integer = 1 To 4
+            Pass(Reply(CO2, CH4, CO))
+        Next
+        Assert.Equal(4, pMeasureBlocks(17).errors)
+        Assert.Equal(4, pMeasureBlocks(16).errors)
+
+        ' In test mode, the probe module's O2 reading 65535 (invalid) reaches the CPU as a failure.
+        Pass(Reply(O2))
+        Try
+            TestMode = True : IsPVHModul = True : PVHData.O2Parox = UShort.MaxValue
+            Pass(Reply(O2))
+            Assert.Equal(New Byte() {0, 0}, mainCPUSettingsOrder.Skip(14).Take(2).ToArray())
+        Finally
+            TestMode = False : IsPVHModul = False
+        End Try
+    End Sub
 End Class

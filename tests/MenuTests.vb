@@ -245,15 +245,17 @@ Public Class MenuTests
                  End Sub)
         Assert.Equal(5, PhotonMenu.LevelNumber)
         Assert.True(bolMenuVisible)
-        ' The delayed cyclic mode's status bar icon opens them too.
-        OnScreen(Sub()
-                     MainMenu.CloseMenu(Nothing, Nothing)
-                     WorkMode = Constans.Work_Mode.DelayedCyclic
-                     StatusBar.RefreshStatusBar()
-                     Tap(Field(Of StatusControl())(StatusBar, "arrStatusIcolist")(IcoStatus.DelayedCyclic))
-                 End Sub)
-        Assert.Equal(5, PhotonMenu.LevelNumber)
-        Assert.True(bolMenuVisible)
+        ' The n-point and delayed cyclic modes' status bar icons open them too.
+        For Each mode In {(Constans.Work_Mode.nPoint, IcoStatus.nPoint), (Constans.Work_Mode.DelayedCyclic, IcoStatus.DelayedCyclic)}
+            OnScreen(Sub()
+                         MainMenu.CloseMenu(Nothing, Nothing)
+                         WorkMode = mode.Item1
+                         StatusBar.RefreshStatusBar()
+                         Tap(Field(Of StatusControl())(StatusBar, "arrStatusIcolist")(mode.Item2))
+                     End Sub)
+            Assert.Equal(5, PhotonMenu.LevelNumber)
+            Assert.True(bolMenuVisible)
+        Next
     End Sub
 
 End Class
